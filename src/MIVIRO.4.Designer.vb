@@ -1,0 +1,52 @@
+Partial Class MIVIRO
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
+    Friend WithEvents MnuShape As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents MnuCvSolve As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PikShape As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MnuThSolve As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PikTh As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PikThNegative As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MnuIndex As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents PikRN As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PikRNnegative As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Aspheric As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Obstruct As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DAT As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MnuCA As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents SelectON As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectOFF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PikShapeNegative As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MnuThick As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents MnuSP As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents Lens As System.Windows.Forms.DataGridView
+    Friend WithEvents MnuShapeSolve As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents MnuThicSolve As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents MnuCV1Solve As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MnuThic1Solve As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents dlgSave As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents dlgOpen As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents MultiMTF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NxAbbe As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuDlsOptim As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuGE_DLS As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuVigSet As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MenuGE_NMS As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Sep22 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ReferCatalog As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MyCatalog As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SchottCtlg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HOYActlg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OHARActlg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HIKARIctlg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SumitaCtlg As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MyCtlgSave As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents SingleSpot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MultipleSpot As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PSF As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents PrimeWavLenLabel As System.Windows.Forms.Label
+    Public WithEvents PrimeWavLenBox As System.Windows.Forms.TextBox
+    Friend WithEvents FFT_Mtf As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Direct_Mtf As System.Windows.Forms.ToolStripMenuItem
+End Class
