@@ -9,17 +9,9 @@ Imports System.Convert
 
 Partial Module ComAnalysis
 
-    Public SchottIndex(,), HoyaIndex(,), OharaIndex(,), HikariIndex(,), SumitaIndex(,) _
-    , SchottCoef(,), HoyaCoef(,), OharaCoef(,), HikariCoef(,), SumitaCoef(,) As Double
-
     ' 開口制限光 Stop
 
-    ''' <summary>
-    ''' The *1 values are entrance heights on surface 1, and the *stp values are the same rays'
-    ''' heights at the stop.
-    ''' </summary>
-    Public Chief1, RimYU1, RimYL1, RimXU1, RimYUstp, RimYLstp, RimXUstp _
-    , PlaneY1, PlaneX1, PlaneZ1, PlaneYe, PlaneXe, PlaneZe, FANG As Double
+    Public Chief1 As Double
 
     ' RayStop按分
     ' 開口制限面での高さ Ystp, Xstp から,瞳上の光線位置を按分で求める。

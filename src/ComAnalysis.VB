@@ -453,6 +453,10 @@ Partial Module ComAnalysis
 
     'temp value for cocurent ray tracing
 
+    ''' <summary>
+    ''' The *1 values are entrance heights on surface 1, and the *stp values are the same rays'
+    ''' heights at the stop.
+    ''' </summary>
     Public RimYU1 As Double
     Public RimYL1 As Double
     Public RimXU1 As Double

@@ -5,7 +5,6 @@ Module DEFINI
     Public InEndV As Short
     Public TempText As String
     Public Msurf As Short
-    Public Th() As Double
     Public Sub InnerZoom(ByRef Back3 As Object, ByRef Thf As Object, ByRef THB As Object)
 		Dim Szoom As Short
 		Dim s1 As Short

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
-Imports System._AppDomain
 Imports System.Runtime.InteropServices
 Imports System.Math
 Partial Friend Class LevenMarqOptim

@@ -9,14 +9,6 @@ Imports Microsoft.Win32
 Imports System.IO
 Imports System.Runtime.InteropServices
 Partial Module NMinterface
-    ''' <summary>
-    ''' Indexed as (NsaveFlg, wave, ray number), with ray numbers 1-based over successful rays only.
-    ''' SaveSPDR, SaveSPDRy and SaveSPDRx keep one result per NsaveFlg.
-    ''' </summary>
-    Public SaveSPDY(,,) As Double, SaveSPDX(,,) As Double, SaveSPDL(,,) As Double, _
-   SaveSPDK(,,) As Double, SaveSPDM(,,) As Double, SaveSPDR() As Double, _
-   SaveSPDRy() As Double, SaveSPDRx() As Double
-
     '======================================================================================
     Private Sub OptimSPDNM2(ByRef NsaveFlg _
             , ByRef yobj, ByRef xobj, ByRef zobj _

@@ -36,6 +36,10 @@ Partial Module NMinterface          'used for NelderMead.EXE (PL Chief calculati
     Public SaveSPDchiefM(5) As Double  'used for SPD analysis
 
 
+    ''' <summary>
+    ''' Indexed as (NsaveFlg, wave, ray number), with ray numbers 1-based over successful rays only.
+    ''' SaveSPDR, SaveSPDRy and SaveSPDRx keep one result per NsaveFlg.
+    ''' </summary>
     Public SaveSPDY(5, 5, 1024) As Double  'used for SPD analysis
     Public SaveSPDX(5, 5, 1024) As Double  'used for SPD analysis
     Public SaveSPDL(5, 5, 1024) As Double  'used for SPD analysis
