@@ -352,10 +352,10 @@ ExitKuridasi2:
         Dim Xmoji As String
         Dim KK As Short
 
-        KK = CObj(My.Forms.MIVIRO.Controls("Lens")).Col   '(2012.10.30)
+        KK = My.Forms.MIVIRO.Lens.CurrentCell.ColumnIndex   '(2012.10.30)
 
 
-        Learn = Val(CObj(My.Forms.MIVIRO.Controls("Lens")).Text)
+        Learn = Val(My.Forms.MIVIRO.Lens.CurrentCell.Value)
         ' Zero is checked first because Abs(0) < 0.00001 would otherwise select exponent format.
         If Learn = 0.0 Then
             Xmoji = VB6.Format(Learn, "0.000000")
@@ -367,11 +367,11 @@ ExitKuridasi2:
         ' Columns 1 and 3 are right-aligned in 16 characters, and the wavelength columns 7 to 6 +
         ' Nwave plus the next column in 13; any other column keeps its text as typed.
         If KK = 1 Or KK = 3 Then
-            CObj(My.Forms.MIVIRO.Controls("Lens")).Text = VB6.Format(Xmoji, "@@@@@@@@@@@@@@@@")
+            My.Forms.MIVIRO.Lens.CurrentCell.Value = VB6.Format(Xmoji, "@@@@@@@@@@@@@@@@")
         ElseIf 7 <= KK And KK <= 6 + Nwave Then
-            CObj(My.Forms.MIVIRO.Controls("Lens")).Text = VB6.Format(Xmoji, "@@@@@@@@@@@@@")
+            My.Forms.MIVIRO.Lens.CurrentCell.Value = VB6.Format(Xmoji, "@@@@@@@@@@@@@")
         ElseIf KK = 6 + Nwave + 1 Then
-            CObj(My.Forms.MIVIRO.Controls("Lens")).Text = VB6.Format(Xmoji, "@@@@@@@@@@@@@")
+            My.Forms.MIVIRO.Lens.CurrentCell.Value = VB6.Format(Xmoji, "@@@@@@@@@@@@@")
         End If
 
     End Sub

@@ -55,20 +55,19 @@ Partial Module DEFINI
     ''' </summary>
     Public Sub LensKetaSoroe()
         Dim ci, ri, rn As Short
-        ri = My.Forms.MIVIRO.Controls("Lens").Row
-        ci = My.Forms.MIVIRO.Controls("Lens").Col
-        rn = My.Forms.MIVIRO.Controls("Lens").Rows - 1
+        Dim Lens As DataGridView = My.Forms.MIVIRO.Lens
+        ri = Lens.CurrentCell.RowIndex
+        ci = Lens.CurrentCell.ColumnIndex
+        rn = Lens.RowCount - 1
         ' Row 0 is not visited. Only columns 3 to 7 are processed.
         For k As Short = 1 To rn
-            My.Forms.MIVIRO.Controls("Lens").Row = k
-            My.Forms.MIVIRO.Controls("Lens").Col = 3 : Call LensDisp()
-            My.Forms.MIVIRO.Controls("Lens").Col = 4 : Call LensDisp()
+            Lens.CurrentCell = Lens.Item(3, k) : Call LensDisp()
+            Lens.CurrentCell = Lens.Item(4, k) : Call LensDisp()
             For j As Short = 5 To 7
-                My.Forms.MIVIRO.Controls("Lens").Col = j : Call LensDisp()
+                Lens.CurrentCell = Lens.Item(j, k) : Call LensDisp()
             Next
         Next
-        My.Forms.MIVIRO.Controls("Lens").Row = ri
-        My.Forms.MIVIRO.Controls("Lens").Col = ci
+        Lens.CurrentCell = Lens.Item(ci, ri)
     End Sub
 #Region "30.MemoryClip Sub"
     Public Sub MemoryClip(ByRef Moji As String, ByRef WindowOutFlag As Integer)

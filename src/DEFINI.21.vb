@@ -521,9 +521,6 @@ SetPara:
 
 		' Object-to-image distance and magnification are shown only for a finite object.
 		If Th(0) <> 0.0# Then
-			Tansaku.Controls("Kekka").CurrentX = 100
-			Tansaku.Controls("Kekka").CurrentY = 100 + TSizeY * 9
-
 			ax = 8 ''22.09.2018
 			ay = 8 + MyHeight * 9
 			ObjBFW = CalSum + Th(0) + Bm4

@@ -436,10 +436,10 @@ ErrorFinal:
             Yi = 0.0#
             Xi = 0.0#
             If (ComAnalysis.RayAiming = 1) Then
-                CLAPi = Yi * Clap(ASTOP)
-                CLAPj = Xi * Clap(ComAnalysis.ASTOP)
-                CLAPs = DrawRefVL(K0) * Clap(ComAnalysis.ASTOP)
-                CLAPe = DrawRefVU(K0) * Clap(ComAnalysis.ASTOP)
+                CLAPi = Yi * DEFINI.Clap(ASTOP)
+                CLAPj = Xi * DEFINI.Clap(ComAnalysis.ASTOP)
+                CLAPs = DrawRefVL(K0) * DEFINI.Clap(ComAnalysis.ASTOP)
+                CLAPe = DrawRefVU(K0) * DEFINI.Clap(ComAnalysis.ASTOP)
             Else
                 If (ComAnalysis.IncidentTelecen = 1 And ComAnalysis.ASTOP = 0) Then
                     Yray = YC

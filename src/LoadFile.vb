@@ -49,7 +49,7 @@ Friend Class LoadFile
 		' FilePattern needs at least one item here; when AspFileFlag is 0, LoadFile_Load adds
 		' three patterns before calling this method. Any error raised in this method jumps to
 		' ErrorHandler.
-		FilePattern.Text = FilePattern.GetItemString(0) 'Default pattern
+		FilePattern.Text = VB6.GetItemString(FilePattern, 0) 'Default pattern
 		File1.Pattern = FilePattern.Text
 		FileMei.Text = ""
 
@@ -67,7 +67,7 @@ Friend Class LoadFile
                 FilePattern.Items.Add("*.*")
                 FilePattern.Items.Add("*.miviro")
                 FilePattern.Items.Add("*.txt")
-                FilePattern.Text = FilePattern.GetItemString(0)
+                FilePattern.Text = VB6.GetItemString(FilePattern, 0)
                 File1.Pattern = FilePattern.Text
             Else
                 tmpName = DEFINI.LensDataFile
@@ -89,7 +89,7 @@ Friend Class LoadFile
                 FilePattern.Items.Add("*.*")
                 FilePattern.Items.Add("*.miviro")
                 FilePattern.Items.Add("*.txt")
-                FilePattern.Text = FilePattern.GetItemString(0)
+                FilePattern.Text = VB6.GetItemString(FilePattern, 0)
                 File1.Pattern = FilePattern.Text
                 File1.Pattern = FilePattern.Text
                 Dir1.Path = Mid(tmpName, 1, tmpFileNameLen - 1)

@@ -25,6 +25,7 @@ Partial Friend Class MIVIRO
         Dim InputText As String = e.KeyChar 'これが今打たれた1文字
         Dim KeyBS As String = Chr(Keys.Back) 'バックスペースの文字コード
         Dim KeyRet As String = Chr(Keys.Return) 'リターンの文字コード
+        Dim KeyEsc As String = Chr(Keys.Escape)
 
         Dim MinusSign As String = "-"
         Dim PointSign As String = "."

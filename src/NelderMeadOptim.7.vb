@@ -32,7 +32,7 @@ Partial Friend Class NelderMeadOptim
             NVScopeBox.Text = VB6.Format(NVScopeBox.Text, "@@@@@@@@@@@@@@@@")
             KeyAscii = 0
         Else
-            Call InpFloat(NVScopeBox, 16, (VB.Chr(KeyAscii)))
+            Call InpFloat(NVScopeBox, 16, (VB.Chr(KeyAscii)), 0S)
             KeyAscii = 0
         End If
         ' Every branch above sets KeyAscii to 0, so the key is always swallowed and the box never
@@ -186,7 +186,7 @@ Partial Friend Class NelderMeadOptim
             ThScopeBox.Text = VB6.Format(ThScopeBox.Text, "@@@@@@@@@@@@@@@@")
             KeyAscii = 0
         Else
-            Call InpFloat(ThScopeBox, 16, (VB.Chr(KeyAscii)))
+            Call InpFloat(ThScopeBox, 16, (VB.Chr(KeyAscii)), 0S)
             KeyAscii = 0
         End If
         eventArgs.KeyChar = VB.Chr(KeyAscii)
@@ -258,7 +258,7 @@ Partial Friend Class NelderMeadOptim
             VariScopeBox.Text = VB6.Format(VariScopeBox.Text, "@@@@@@@@@@@@@@@@")
             KeyAscii = 0
         Else
-            Call InpFloat(VariScopeBox, 16, (VB.Chr(KeyAscii)))
+            Call InpFloat(VariScopeBox, 16, (VB.Chr(KeyAscii)), 0S)
             KeyAscii = 0
         End If
         eventArgs.KeyChar = VB.Chr(KeyAscii)
@@ -395,7 +395,7 @@ Partial Friend Class NelderMeadOptim
             EscapeHsBox.Text = VB6.Format(EscapeHsBox.Text, "@@@@@@@@@@@@@@@@")
             KeyAscii = 0
         Else
-            Call InpFloat(EscapeHsBox, 16, (VB.Chr(KeyAscii)))
+            Call InpFloat(EscapeHsBox, 16, (VB.Chr(KeyAscii)), 0S)
             KeyAscii = 0
         End If
         eventArgs.KeyChar = VB.Chr(KeyAscii)
@@ -467,7 +467,7 @@ Partial Friend Class NelderMeadOptim
             EscWscaleBox.Text = VB6.Format(EscWscaleBox.Text, "@@@@@@@@@@@@@@@@")
             KeyAscii = 0
         Else
-            Call InpFloat(EscWscaleBox, 16, (VB.Chr(KeyAscii)))
+            Call InpFloat(EscWscaleBox, 16, (VB.Chr(KeyAscii)), 0S)
             KeyAscii = 0
         End If
         eventArgs.KeyChar = VB.Chr(KeyAscii)

@@ -56,9 +56,9 @@ Friend Class RayEval2
         ' Only a lower limit above the upper one is refused.
         If VJYlo > VJYup Then
             If Language = "ENG" Then
-                MsgBox(Message:="(Y-Up Lim) is smaller than (Y-Low Lim).", Buttons:=MsgBoxStyle.ApplicationModal + MsgBoxStyle.Exclamation, Title:=AppName)
+                MsgBox(Prompt:="(Y-Up Lim) is smaller than (Y-Low Lim).", Buttons:=MsgBoxStyle.ApplicationModal + MsgBoxStyle.Exclamation, Title:=AppName)
             Else
-                MsgBox(Message:="Y-光線束の下限値より上限値が小さい", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
+                MsgBox(Prompt:="Y-光線束の下限値より上限値が小さい", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
             End If
             RayYloBox.Focus()
             Exit Sub
@@ -70,27 +70,27 @@ Friend Class RayEval2
             If Language = "ENG" Then
 
                 If VJYlo < -1 Or VJYlo > 1 Then
-                    MsgBox(Message:="It should be -1.0<=(Low Lim)<=1.0 for Wide Ray Aiming mode.", Buttons:=MsgBoxStyle.ApplicationModal + MsgBoxStyle.Exclamation, Title:=AppName)
+                    MsgBox(Prompt:="It should be -1.0<=(Low Lim)<=1.0 for Wide Ray Aiming mode.", Buttons:=MsgBoxStyle.ApplicationModal + MsgBoxStyle.Exclamation, Title:=AppName)
                     RayYloBox.Focus()
                     Exit Sub
                 End If
 
 
                 If VJYup < -1 Or VJYup > 1 Then
-                    MsgBox(Message:="It should be -1.0<=(Up Lim)<=1.0 for Wide Ray Aiming mode.", Buttons:=MsgBoxStyle.ApplicationModal + MsgBoxStyle.Exclamation, Title:=AppName)
+                    MsgBox(Prompt:="It should be -1.0<=(Up Lim)<=1.0 for Wide Ray Aiming mode.", Buttons:=MsgBoxStyle.ApplicationModal + MsgBoxStyle.Exclamation, Title:=AppName)
                     RayYupBox.Focus()
                     Exit Sub
                 End If
             Else
                 If VJYlo < -1 Or VJYlo > 1 Then
-                    MsgBox(Message:="光線照準が‘広角’モードのとき-1.0≦下限値≦1.0が必要です。", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
+                    MsgBox(Prompt:="光線照準が‘広角’モードのとき-1.0≦下限値≦1.0が必要です。", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
                     RayYloBox.Focus()
                     Exit Sub
                 End If
 
 
                 If VJYup < -1 Or VJYup > 1 Then
-                    MsgBox(Message:="光線照準が‘広角’のとき-1.0≦上限値≦1.0が必要です。", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
+                    MsgBox(Prompt:="光線照準が‘広角’のとき-1.0≦上限値≦1.0が必要です。", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
                     RayYupBox.Focus()
                     Exit Sub
                 End If
@@ -100,9 +100,9 @@ Friend Class RayEval2
         VJXup = Val(RayXupBox.Text)
         If VJXlo > VJXup Then
             If Language = "ENG" Then
-                MsgBox(Message:="(X-Up Lim) is smaller than (X-Low Lim).", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
+                MsgBox(Prompt:="(X-Up Lim) is smaller than (X-Low Lim).", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
             Else
-                MsgBox(Message:="X-光線束の下限値より上限値が小さい", Title:=AppName)
+                MsgBox(Prompt:="X-光線束の下限値より上限値が小さい", Title:=AppName)
             End If
             RayXloBox.Focus()
             Exit Sub
@@ -110,23 +110,23 @@ Friend Class RayEval2
         If RayAiming = 1 Then
             If Language = "ENG" Then
                 If VJXlo < -1 Or VJXlo > 1 Then
-                    MsgBox(Message:="It should be -1.0<=(Low Lim)<=1.0 for Wide Ray Aiming mode.", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
+                    MsgBox(Prompt:="It should be -1.0<=(Low Lim)<=1.0 for Wide Ray Aiming mode.", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
                     RayXloBox.Focus()
                     Exit Sub
                 End If
                 If VJXup < -1 Or VJXup > 1 Then
-                    MsgBox(Message:="It should be -1.0<=(Up Lim)<=1.0 for Wide Ray Aiming mode.", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
+                    MsgBox(Prompt:="It should be -1.0<=(Up Lim)<=1.0 for Wide Ray Aiming mode.", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
                     RayXupBox.Focus()
                     Exit Sub
                 End If
             Else
                 If VJXlo < -1 Or VJXlo > 1 Then
-                    MsgBox(Message:="光線照準が‘広角’モードのとき-1.0≦下限値≦1.0が必要です。", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
+                    MsgBox(Prompt:="光線照準が‘広角’モードのとき-1.0≦下限値≦1.0が必要です。", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
                     RayXloBox.Focus()
                     Exit Sub
                 End If
                 If VJXup < -1 Or VJXup > 1 Then
-                    MsgBox(Message:="光線照準が‘広角’モードのとき-1.0≦上限値≦1.0が必要です。", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
+                    MsgBox(Prompt:="光線照準が‘広角’モードのとき-1.0≦上限値≦1.0が必要です。", Buttons:=MsgBoxStyle.Exclamation, Title:=AppName)
                     RayXupBox.Focus()
                     Exit Sub
                 End If
@@ -141,26 +141,26 @@ Friend Class RayEval2
             NY = Val(RayYNbrBox.Text)
             ' The bound of 21 matches the "Max21" caption beside both count boxes.
             If NY <= 0 Or NY > 21 Then
-                MsgBox(Message:="Number of Rays is invalid.", Buttons:=MsgBoxStyle.OkCancel, Title:=AppName)
+                MsgBox(Prompt:="Number of Rays is invalid.", Buttons:=MsgBoxStyle.OkCancel, Title:=AppName)
                 RayYNbrBox.Focus()
                 Exit Sub
             End If
             NX = Val(RayXNbrBox.Text)
             If NX <= 0 Or NX > 21 Then
-                MsgBox(Message:="Number of Rays is invalid.", Buttons:=MsgBoxStyle.OkCancel, Title:=AppName)
+                MsgBox(Prompt:="Number of Rays is invalid.", Buttons:=MsgBoxStyle.OkCancel, Title:=AppName)
                 RayXNbrBox.Focus()
                 Exit Sub
             End If
         Else
             NY = Val(RayYNbrBox.Text)
             If NY <= 0 Or NY > 21 Then
-                MsgBox(Message:="Y-光線束の光線本数が範囲外です。", Buttons:=MsgBoxStyle.OkCancel, Title:=AppName)
+                MsgBox(Prompt:="Y-光線束の光線本数が範囲外です。", Buttons:=MsgBoxStyle.OkCancel, Title:=AppName)
                 RayYNbrBox.Focus()
                 Exit Sub
             End If
             NX = Val(RayXNbrBox.Text)
             If NX <= 0 Or NX > 21 Then
-                MsgBox(Message:="X-光線束の光線本数が範囲外です。", Title:=AppName)
+                MsgBox(Prompt:="X-光線束の光線本数が範囲外です。", Title:=AppName)
                 RayXNbrBox.Focus()
                 Exit Sub
             End If
@@ -183,9 +183,9 @@ Friend Class RayEval2
             ' grows without bound near 90 degrees and changes sign beyond it.
             If Math.Abs(WAY) >= 90 Then
                 If Language = "ENG" Then
-                    MsgBox(Message:="Field Angle must be less than 90deg.", Title:=AppName)
+                    MsgBox(Prompt:="Field Angle must be less than 90deg.", Title:=AppName)
                 Else
-                    MsgBox(Message:="90度以上の角度が指定されました", Title:=AppName)
+                    MsgBox(Prompt:="90度以上の角度が指定されました", Title:=AppName)
                 End If
                 RayObjY(0).Focus()
                 Exit Sub
@@ -221,7 +221,7 @@ Friend Class RayEval2
             Else
                 LF = "指定物点に対する主光線を追跡できません"
             End If
-            MsgBox(Message:=LF, Title:=AppName)
+            MsgBox(Prompt:=LF, Title:=AppName)
             RayInterFace = 11
             Cursor.Current = System.Windows.Forms.Cursors.Default
             Exit Sub

@@ -37,7 +37,7 @@ Partial Friend Class Rout
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Dim resources As System.Resources.ComponentResourceManager = New System.Resources.ComponentResourceManager(GetType(Rout))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Rout))
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         Me.MainMenu1 = New System.Windows.Forms.MenuStrip()
         Me.MnuClose = New System.Windows.Forms.ToolStripMenuItem()
@@ -166,7 +166,7 @@ Partial Friend Class Rout
         MnuDirect = 1
 
         '----05/04/21----------
-        If MIVIRO.ComAnalysis.Language = "ENG" Then
+        If ComAnalysis.Language = "ENG" Then
             Me.Text = "MTF"
             ' A suffix is added only when DiffNote is 1: FftDirectFlag 0 gives FFT, 1 gives direct
             ' integral, and any other value leaves plain "MTF".
@@ -200,7 +200,7 @@ Partial Friend Class Rout
         native_vyB = height * 1.1 * 2
         PinSpacing = height * 1.1
 
-        total = PinSpacing * MIVIRO.ComAnalysis.MTFstepNbr * 1.2
+        total = PinSpacing * ComAnalysis.MTFstepNbr * 1.2
         ' The canvas only grows and never shrinks. For example, a line height of 17 gives a
         ' spacing of 18.7, and 100 steps need 2244, which stays under the initial 3000.
         If total >= Me.DrawP.Height Then Me.DrawP.Height = total
@@ -210,7 +210,7 @@ Partial Friend Class Rout
         native_vxx = height * 0.5
         native_vyB = height * 0.5
 
-        G.DrawString(MIVIRO.ComAnalysis.MojiSave, XX, Brushes.Black, native_vxx, native_vyB)
+        G.DrawString(ComAnalysis.MojiSave, XX, Brushes.Black, native_vxx, native_vyB)
         ' Without this exit, the normal path would run on into the error handler.
         Exit Sub
 
@@ -218,17 +218,17 @@ Rout_Error:
         Cursor.Current = Cursors.Default
 
         FileClose(9)
-        If MIVIRO.ComAnalysis.Language = "ENG" Then
+        If ComAnalysis.Language = "ENG" Then
             If Err.Number = 76 Then
-                MsgBox("File Path not found.--rout.MultiMTFOut" & vbCrLf & outstr, , MIVIRO.DEFINI.AppName)
+                MsgBox("File Path not found.--rout.MultiMTFOut" & vbCrLf & outstr, , DEFINI.AppName)
             Else
-                MsgBox("Unexpected Error ocurred.--rout.MultiMTFOut", , MIVIRO.DEFINI.AppName)
+                MsgBox("Unexpected Error ocurred.--rout.MultiMTFOut", , DEFINI.AppName)
             End If
         Else
             If Err.Number = 76 Then
-                MsgBox("パスが見つかりません。--rout.MultiMTFOut" & vbCrLf & outstr, , MIVIRO.DEFINI.AppName)
+                MsgBox("パスが見つかりません。--rout.MultiMTFOut" & vbCrLf & outstr, , DEFINI.AppName)
             Else
-                MsgBox("予期しないエラーが発生しました--rout.MultiMTFOut", , MIVIRO.DEFINI.AppName)
+                MsgBox("予期しないエラーが発生しました--rout.MultiMTFOut", , DEFINI.AppName)
             End If
         End If
 
