@@ -344,6 +344,7 @@ Partial Module DEFINI
     Public ResAF, ResAD, ResCV, ResCC, ResAE, ResAG As Object
     Public AspPlotFlag As Short
     Public AspSplineMode As Short
+    Public AspSizeF As SizeF
     Public NOBS As Integer
     Public NPARM As Short
     Public Ktyp As Short

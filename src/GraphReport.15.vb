@@ -6,6 +6,8 @@ Imports Microsoft.VisualBasic.Compatibility
 Imports System.io
 Partial Friend Class GraphReport
 	Inherits System.Windows.Forms.Form
+	' Kofm holds the spot size per field from OptimSPDFunc2; both are sized in SingleSpotGeneration.
+	Dim Kofm(), Dsgn() As Double
 	''' <summary>
 	''' Traces a grid of pupil samples for one object point and stores one slot per sample that
 	''' falls inside the pupil circle, including blocked ones. NoTransFlag is 1 only when no sample

@@ -581,23 +581,6 @@ LOOP_EXIT1:
 
     End Sub
 
-    Private Sub EscapeHsConicScopeBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EscapeHsBox.Leave
-        Dim TranDutyMAV As Double
-
-        Temptext = ""
-
-        TranDutyMAV = Val(EscapeHsBox.Text)
-        If TranDutyMAV = 0 Then
-            EscapeHsBox.Text = VB6.Format(TranDutyMAV, "0.000000")
-        ElseIf System.Math.Abs(TranDutyMAV) >= 100000 Or System.Math.Abs(TranDutyMAV) < 0.00001 Then
-            EscapeHsBox.Text = VB6.Format(TranDutyMAV, "0.000000E+00")
-        Else
-            EscapeHsBox.Text = VB6.Format(TranDutyMAV, "0.000000")
-        End If
-        EscapeHsBox.Text = VB6.Format(EscapeHsBox.Text, "@@@@@@@@@@@@@@@@")
-
-    End Sub
-
     Private Sub DampScaleBox_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles DampScaleBox.Click
         DampScaleBox.SelectAll()
     End Sub

@@ -38,7 +38,7 @@ Partial Friend Class NelderMeadOptim
 			EscHscaleBox.SelectAll()
 		End If
 	End Sub
-	Private Sub EscHscaleBox_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles EscWscaleBox.KeyUp
+	Private Sub EscHscaleBox_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles EscHscaleBox.KeyUp
 		If e.KeyCode = System.Windows.Forms.Keys.Escape Then
 			EscHscaleBox.Text = EscHscaleBox.Tag
 			EscHscaleBox.SelectAll()

@@ -6,6 +6,15 @@ Partial Friend Class Operands
 	Inherits System.Windows.Forms.Form
 #Region "Private Methods"
 	''' <summary>
+	''' Lays out the fields of the newly chosen type at once, filled from the element named in
+	''' OpeNbrBox, or from the empty record 0 when that number names no element.
+	''' </summary>
+	Private Sub OpeTypComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OpeTypComboBox.SelectedIndexChanged
+		Dim iNbr As Short = Val(OpeNbrBox.Text)
+		If iNbr < 1 Or iNbr > Noperand Then iNbr = 0
+		EditDispOnOpeTypCombo(iNbr)
+	End Sub
+	''' <summary>
 	''' Lays out the operand fields for the type currently shown in OpeTypComboBox and fills the
 	''' visible boxes from stored operand record iNbr. The layout follows the combo text, not the
 	''' stored OpeType, so the two can differ. iNbr must be a valid index into the OptimizeCom
@@ -58,7 +67,7 @@ Partial Friend Class Operands
 		Select Case ToolType
 			' System-level operand with no object value, reference point or number field, so every
 			' optional input is hidden.
-			Case "SYSEFL"
+			Case "SYSEFL "
 				ObjLabel.Visible = False
 				OpeObjBox.Visible = False
 				RefLabel.Visible = False

@@ -230,7 +230,7 @@ Friend Class RayEval2
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         CurrentWave = 1
 
-        ' The dialog is hidden and the other windows are disabled only after a successful trace.
+        ' The dialog is hidden only after a successful trace, and the other windows stay disabled.
         ' FormClosed undoes the MIVIRO and LensDrawG changes under the same LensDrawnFlag test.
         Me.Visible = False
         MIVIRO.Enabled = False
@@ -263,6 +263,32 @@ Friend Class RayEval2
     ''' </summary>
     Private Sub RayEval2_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
         Rout.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Joined in New. Fills the boxes from the values of the last run (a lens file sets them when
+    ''' it opens) in the format each box uses on Leave, and keeps the main windows disabled until
+    ''' FormClosed.
+    ''' </summary>
+    Private Sub RayEval2_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+        HelpProvider1.HelpNamespace = My.Application.Info.DirectoryPath & "\hlp\MIVIRO.chm"
+        If Language = "ENG" Then
+            Text = "Ray Fan Numeric Analysis"
+            MenuClose.Text = "Close" : Help.Text = "Help"
+            ExeButton.Text = "Execute" : CloseButton.Text = "Cancel"
+            LabelP1.Text = "Focus Shift"
+        End If
+        RayObjY(0).Text = Str(FanObjYV(0)) : RayObjY_Leave(RayObjY(0), eventArgs)
+        Parm1Box.Text = Str(DefocusZ) : Parm1Box_Leave(Parm1Box, eventArgs)
+        RayYloBox.Text = Str(RayYloV) : RayYloBox_Leave(RayYloBox, eventArgs)
+        RayYupBox.Text = Str(RayYupV) : RayYupBox_Leave(RayYupBox, eventArgs)
+        RayYNbrBox.Text = RayYNbrV : RayYNbrBox_Leave(RayYNbrBox, eventArgs)
+        RayXloBox.Text = Str(RayXloV) : RayXloBox_Leave(RayXloBox, eventArgs)
+        RayXupBox.Text = Str(RayXupV) : RayXupBox_Leave(RayXupBox, eventArgs)
+        RayXNbrBox.Text = RayXNbrV : RayXNbrBox_Leave(RayXNbrBox, eventArgs)
+        TopMost = True
+        MIVIRO.Enabled = False
+        If LensDrawnFlag = 1 Then LensDrawG.Enabled = False
     End Sub
 
     Private Sub RayEval2_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed

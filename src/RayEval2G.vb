@@ -43,6 +43,40 @@ Friend Class RayEval2G
 
   End Sub
 
+  ''' <summary>
+  ''' Joined in New. MultiComaSpot, set by the caller, picks ray fans (0) or multiple spot
+  ''' diagrams (1). The boxes show that mode's object heights of the last run and its defocus
+  ''' (in mode 1 the step between the spot columns), in the format each box uses on Leave.
+  ''' </summary>
+  Private Sub RayEval2G_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Dim I As Short
+    HelpProvider1.HelpNamespace = My.Application.Info.DirectoryPath & "\hlp\MIVIRO.chm"
+    If Language = "ENG" Then
+      Text = "Ray Fan Graphic Analysis"
+      MenuClose.Text = "Close" : Help.Text = "Help"
+      GraphOut.Text = "Execute" : CloseButton.Text = "Cancel"
+      LabelP1.Text = "Focus Shift"
+      PromptComment.Text = "Plots ray fans for the given object points."
+    End If
+    If MultiComaSpot = 1 Then
+      If Language = "ENG" Then
+        Text = "Multiple Spot Diagram" : LabelP1.Text = "Defocus Step Size"
+        PromptComment.Text = "Plots spot diagrams for the given object points."
+      Else
+        Text = "複数スポットダイアグラム" : LabelP1.Text = "デフォーカスステップ間隔"
+        PromptComment.Text = "指定された複数物点に対するスポットダイアグラムを出力表示します。"
+      End If
+    End If
+    For I = 0 To 4
+      RayObjY(I).Text = Str(IIf(MultiComaSpot = 1, SPDobjYV(I + 1), FanObjYV(I + 1)))
+      RayObjY_Leave(RayObjY(I), eventArgs)
+    Next
+    Parm1Box.Text = Str(IIf(MultiComaSpot = 1, SPDstepV, DefocusZ))
+    Parm1Box_Leave(Parm1Box, eventArgs)
+    MIVIRO.Enabled = False
+    If LensDrawnFlag = 1 Then LensDrawG.Enabled = False
+  End Sub
+
   'この画面を閉じる時
   Private Sub RayEval2G_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
     '出力座標への書き込み

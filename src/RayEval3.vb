@@ -504,6 +504,29 @@ ErrorHandler:
         End If
     End Sub
 
+    ''' <summary>
+    ''' Joined in New. Fills the eleven object heights, the eleven axial ray heights and the
+    ''' defocus from ComAnalysis (a lens file sets 1.0 down to 0.0 when it opens), in the format each
+    ''' box uses on Leave, and keeps the main windows disabled until the dialog closes.
+    ''' </summary>
+    Private Sub RayEval3_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+        Dim Msurfa As Short
+        HelpProvider1.HelpNamespace = My.Application.Info.DirectoryPath & "\hlp\MIVIRO.chm"
+        If Language = "ENG" Then
+            Text = "Field Analysis"
+            MenuClose.Text = "Close" : Help.Text = "Help"
+            ExeButton.Text = "Numeric Output" : GraphOut.Text = "Graph Output" : CloseButton.Text = "Cancel"
+            LabelP1.Text = "Focus Shift"
+        End If
+        For Msurfa = 1 To 11
+            ObjY(Msurfa - 1).Text = Str(ComAnalysis.PLObjY(Msurfa)) : ObjY_Leave(ObjY(Msurfa - 1), eventArgs)
+            AxialY(Msurfa - 1).Text = Str(ComAnalysis.PLAxialY(Msurfa)) : AxialY_Leave(AxialY(Msurfa - 1), eventArgs)
+        Next Msurfa
+        Parm1Box.Text = Str(ComAnalysis.DefocusZ) : Parm1Box_Leave(Parm1Box, eventArgs)
+        MIVIRO.Enabled = False
+        If LensDrawnFlag = 1 Then LensDrawG.Enabled = False
+    End Sub
+
     Private Sub RayEval3_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Saves this dialog's position as an offset from MIVIRO.
         OutPY = Me.Top - MIVIRO.Top
