@@ -8,6 +8,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
     Public MustInherit Class BaseControlArray(Of T As Component)
         Inherits Component
+        Implements ISupportInitialize
 
         Private ReadOnly members As New SortedDictionary(Of Short, T)
 
@@ -55,6 +56,12 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
         End Sub
 
         Protected MustOverride Sub HookUpEvents(ByVal member As T)
+
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
     End Class
 
     ''' <summary>Arrays of controls that raise Click, Enter, Leave and the key events.</summary>
