@@ -1,0 +1,90 @@
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Starts the program once, as its own start does (My.Application.Run on a thread of its own, a trial
+''' user when no licence file is there), and runs the tests' steps on that thread. Message boxes are
+''' answered as a user would: by the next answer queued, else with their first button; their texts are kept.
+''' Other modal dialogs are handed to the handler queued for them.
+''' </summary>
+Public Module Ui
+    Public ReadOnly Messages As New List(Of String)
+    Public ReadOnly Answers As New Queue(Of DialogResult)
+    Public ReadOnly Dialogs As New Queue(Of Action(Of Form))
+    Private main As Form
+    Private ReadOnly ready As New ManualResetEvent(False)
+
+    Public ReadOnly Property MainForm As Global.MIVIRO.MIVIRO
+        Get
+            Start()
+            Return CType(main, Global.MIVIRO.MIVIRO)
+        End Get
+    End Property
+
+    Public Sub Start()
+        If main IsNot Nothing Then Return
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim ui As New Thread(AddressOf RunProgram)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.IsBackground = True
+        ui.Start()
+        If Not ready.WaitOne(120000) Then Throw New TimeoutException("the main window did not open")
+    End Sub
+
+    Private Sub RunProgram()
+        Dim answerer As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answerer.Tick, AddressOf Answer
+        answerer.Start()
+        Dim opened As EventHandler = Nothing
+        opened = Sub()
+                     If Application.OpenForms.Count = 0 OrElse Not TypeOf Application.OpenForms(0) Is Global.MIVIRO.MIVIRO Then Return
+                     RemoveHandler Application.Idle, opened
+                     main = Application.OpenForms(0)
+                     ready.Set()
+                 End Sub
+        AddHandler Application.Idle, opened
+        Global.MIVIRO.My.MyProject.Application.Run(New String() {})
+    End Sub
+
+    Private Sub Answer(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            If Not f.Modal OrElse Not f.Visible Then Continue For
+            Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+            If text IsNot Nothing Then
+                Messages.Add(CStr(text.GetValue(f)))
+                Dim buttons As Button() = f.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).ToArray()
+                Dim wanted As DialogResult = If(Answers.Count > 0, Answers.Dequeue(), buttons(0).DialogResult)
+                buttons.First(Function(b) b.DialogResult = wanted).PerformClick()
+            ElseIf Dialogs.Count > 0 Then
+                Dialogs.Dequeue()(f)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Runs a step on the program's thread and gives back its exception, if any.</summary>
+    Public Sub Run(ByVal steps As Action)
+        Start()
+        Dim failure As Exception = Nothing
+        main.Invoke(Sub()
+                        Try
+                            steps()
+                        Catch ex As Exception
+                            failure = ex
+                        End Try
+                    End Sub)
+        If failure IsNot Nothing Then Throw New TargetInvocationException(failure)
+    End Sub
+
+    Public Function Run(Of T)(ByVal steps As Func(Of T)) As T
+        Dim result As T
+        Run(Sub() result = steps())
+        Return result
+    End Function
+
+    ''' <summary>Lets the program's thread handle what is waiting (paints, timers, dialogs).</summary>
+    Public Sub Settle()
+        Run(Sub() Application.DoEvents())
+    End Sub
+End Module
