@@ -739,8 +739,9 @@ Partial Module ComAnalysis
     Public EvalMode As Short
     Public ICENT As Short  'for paraxial angle calc in ComChiefPop
     'temp cupy of EvalMode 1=from axial to other object
-    Public NCENT As Short
-    Public CENEPS As Double
+    ' Step budget and tolerance (lens units) of the stop searches RAYCENstop, RAYsagittal and RayStop.
+    Public NCENT As Short = 100
+    Public CENEPS As Double = 0.000001
     Public REFSES As Double
     Public CENINC As Double
     Public EFA As Double
