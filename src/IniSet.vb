@@ -19,8 +19,6 @@ Partial Module DEFINI
         ' DataMemory and MoveMemory hold rows 1 to 1001; Tansaku reports MaxMoveStepNbr - 1.
         LimDataMemory = 1000 : MaxMoveStepNbr = 1001
         DrawObjNbrMax = 10      ' DrawObjYV(10)
-        ' Ray aiming: NCENT traces at most (the pupil search steps by 1% of the rim), CENEPS in lens units.
-        NCENT = 100 : CENEPS = 0.000001
         RayRefMaxkai = 100
         ' Bounds of a glass variable: refractive index N1 and Abbe number NV.
         RNmin = 1.4 : RNmax = 2.2 : NVmin = 15.0# : NVmax = 100.0#
