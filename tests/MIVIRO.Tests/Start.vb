@@ -1,7 +1,21 @@
+Imports MIVIRO.DEFINI
+
 Public Class Start
+    ''' <summary>The start takes a new user's trial path, and File › Open reads a lens file into the grid.</summary>
     <Fact>
-    Public Sub TrialUserReachesTheMainWindow()
-        Ui.Start()
-        Assert.Equal(1S, Ui.Run(Function() Global.MIVIRO.DEFINI.TrialFlag))
+    Public Sub TrialUserOpensALensFile()
+        Dim main = Ui.MainForm
+        Assert.Equal(1S, Ui.Run(Function() TrialFlag))
+        Assert.Contains(Ui.Messages, Function(m) m.StartsWith("Unregistered user license works."))
+        Ui.ChooseFile(Path.GetFullPath("Lenses/cooke.miviro"))
+        Ui.Run(Sub() main.Menu_Open_Lens(32).PerformClick())
+        Ui.Run(Sub()
+                   Assert.Equal(7S, Msurf)
+                   Assert.Equal(8, main.Lens.RowCount)
+                   Assert.Equal("-158.650000", main.Lens.Item(0, 2).Value)
+                   Assert.Equal("F2", main.Lens.Item(4, 3).Value)
+                   Assert.Equal(1 / 21.25, cv(1), 12)
+                   Assert.Equal(4.9, Th(2), 12)
+               End Sub)
     End Sub
 End Class

@@ -9,7 +9,7 @@ Imports System.Threading
 ''' answered as a user would: by the next answer queued, else with their first button; their texts are kept.
 ''' Other modal dialogs are handed to the handler queued for them.
 ''' </summary>
-Public Module Ui
+Friend Module Ui
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Answers As New Queue(Of DialogResult)
     Public ReadOnly Dialogs As New Queue(Of Action(Of Form))
@@ -41,8 +41,11 @@ Public Module Ui
         opened = Sub()
                      If Application.OpenForms.Count = 0 OrElse Not TypeOf Application.OpenForms(0) Is Global.MIVIRO.MIVIRO Then Return
                      RemoveHandler Application.Idle, opened
-                     main = Application.OpenForms(0)
-                     ready.Set()
+                     ' The start asks its first question while the main window loads: it is ready once shown.
+                     AddHandler Application.OpenForms(0).Shown, Sub(f, e)
+                                                                    main = CType(f, Form)
+                                                                    ready.Set()
+                                                                End Sub
                  End Sub
         AddHandler Application.Idle, opened
         Global.MIVIRO.My.MyProject.Application.Run(New String() {})
@@ -81,6 +84,19 @@ Public Module Ui
         Dim result As T
         Run(Sub() result = steps())
         Return result
+    End Function
+
+    ''' <summary>Answers the next file dialog with this file, as a user typing its name and pressing Open (or Save).</summary>
+    Public Sub ChooseFile(ByVal file As String)
+        Dialogs.Enqueue(Sub(f)
+                            Dim boxes = AllControls(f).OfType(Of ComboBox)().Where(Function(c) c.GetType() Is GetType(ComboBox))
+                            boxes.First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                            AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+                        End Sub)
+    End Sub
+
+    Public Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
     ''' <summary>Lets the program's thread handle what is waiting (paints, timers, dialogs).</summary>
