@@ -51,7 +51,14 @@ Friend Module Ui
         Global.MIVIRO.My.MyProject.Application.Run(New String() {})
     End Sub
 
+    Private ReadOnly answered As New List(Of Form)
+
     Private Sub Answer(sender As Object, e As EventArgs)
+        ' Mono leaves an answered message box undisposed, and its finalizer fails at exit on a box that has an owner.
+        For Each closed As Form In answered.Where(Function(f) Not f.Visible).ToArray()
+            closed.Dispose()
+            answered.Remove(closed)
+        Next
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             If Not f.Modal OrElse Not f.Visible Then Continue For
             Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
@@ -60,6 +67,7 @@ Friend Module Ui
                 Dim buttons As Button() = f.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).ToArray()
                 Dim wanted As DialogResult = If(Answers.Count > 0, Answers.Dequeue(), buttons(0).DialogResult)
                 buttons.First(Function(b) b.DialogResult = wanted).PerformClick()
+                answered.Add(f)
             ElseIf Dialogs.Count > 0 Then
                 Dialogs.Dequeue()(f)
             End If
