@@ -82,9 +82,10 @@ Partial Class LevenMarqOptim
 
     ''' <summary>
     ''' Activated runs each time the dialog regains focus, so all boxes are refilled from the stored
-    ''' values. Any text not yet stored is overwritten.
+    ''' values. Any text not yet stored is overwritten. Shown fills them too, for Mono raises no
+    ''' Activated on a window that no window manager activates.
     ''' </summary>
-    Private Sub LevenMarqOptim_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
+    Private Sub LevenMarqOptim_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated, Me.Shown
         Dim Val1 As Double
         Label_msg.Text = ""
         ' &H80000005 is an OLE system colour, so the label follows the Windows palette instead of
