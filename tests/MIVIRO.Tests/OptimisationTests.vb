@@ -22,7 +22,7 @@ Public Class OptimisationTests
         Dim work As String = Path.Combine(Path.GetTempPath(), "optim-tests", name)
         Directory.CreateDirectory(Path.GetDirectoryName(work))
         File.Copy(Path.GetFullPath("Lenses/" & name), work, True)
-        If Ui.Run(Function() EditOpen) = 1 Then AnswerNo()
+        If Ui.Run(Function() EditOpen) = 1 Then Ui.Answers.Enqueue(DialogResult.No)
         Ui.ChooseFile(work)
         Ui.Run(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
         Return work
@@ -32,13 +32,8 @@ Public Class OptimisationTests
     Public Sub Dispose() Implements IDisposable.Dispose
         Ui.Run(Sub() Application.OpenForms.OfType(Of Global.MIVIRO.OptimHyouji)().ToList().ForEach(Sub(f) f.Close()))
         If Ui.Run(Function() EditOpen) = 0 Then Return
-        AnswerNo()
+        Ui.Answers.Enqueue(DialogResult.No)
         Ui.Run(Sub() Ui.MainForm.EditClose.PerformClick())
-    End Sub
-
-    ''' <summary>Queues "No" for the next Yes/No box: Mono gives its No button the result Cancel (and Yes none).</summary>
-    Private Shared Sub AnswerNo()
-        Ui.Answers.Enqueue(DialogResult.Cancel)
     End Sub
 
     Private Shared Function Dialog(Of F As Form)() As F
@@ -93,7 +88,7 @@ Public Class OptimisationTests
 
         OpenLens("cooke.miviro")
         Assert.Equal(0S, Ui.Run(Function() Nvariab))
-        AnswerNo()
+        Ui.Answers.Enqueue(DialogResult.No)
         Ui.ChooseFile(work)
         Ui.Run(Sub() main.Menu_Open_Lens(32).PerformClick())
         Ui.Run(Sub()
