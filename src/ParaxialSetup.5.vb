@@ -37,6 +37,7 @@ Partial Friend Class ParaxialSetup
 		' Only from here are the dialog's temp values copied into the system values. Until OK is
 		' pressed, the entries change nothing outside the dialog.
 		SysApertureSpec = tempSysApertureSpec
+		SysFieldSpec = tempSysFieldSpec
 		
 		SAY0 = tempSAY0
 		SAY1 = tempSAY1
