@@ -64,13 +64,9 @@ Public Class SetupTests
         Return Application.OpenForms.OfType(Of T)().First()
     End Function
 
-    ''' <summary>File › Open. A lens already open is let go as the answer No to "save the current lens to file?" does:
-    ''' Ui.Answers cannot pick No under Mono, whose message box buttons carry no DialogResult.</summary>
+    ''' <summary>File › Open, answering No to "save the current lens to file?" when a lens is open.</summary>
     Private Shared Sub OpenLens(ByVal file As String)
-        Ui.Run(Sub()
-                   EditOpen = 0
-                   NewDataFlag = 0
-               End Sub)
+        If Ui.Run(Function() EditOpen) = 1 Then Ui.Answers.Enqueue(DialogResult.No)
         Ui.ChooseFile(Path.GetFullPath(file))
         Ui.Run(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
     End Sub
