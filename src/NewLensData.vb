@@ -300,6 +300,8 @@ Friend Class NewLensData
 		' surfaces 1 to 3 are the lens and surface 4 is the image.
 		Msurfi = Val(NbrData.Text) + 1
 		Nwavei = Val(NbrWave.Text)
+		' The trial's limit, as NbrData_KeyPress sets it: OK may be pressed without Enter in NbrData.
+		If TrialFlag = 1 Then LensUpLimNbr = 10
 		' All fields are checked again here. NbrData_Leave reformats without a range check, so an
 		' out-of-range surface count can reach this point.
 		If Language = "ENG" Then
