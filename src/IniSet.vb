@@ -23,6 +23,7 @@ Partial Module DEFINI
         ' Bounds of a glass variable: refractive index N1 and Abbe number NV.
         RNmin = 1.4 : RNmax = 2.2 : NVmin = 15.0# : NVmax = 100.0#
         LrowHeight = 24         ' the lens grid's row template height
+        DefaultPattern = "*.txt" ' the pattern IniSave does not store
 
         If Not IO.File.Exists("Noss.nss") Then Exit Sub
         On Error GoTo LocalError
