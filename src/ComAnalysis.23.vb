@@ -165,9 +165,9 @@ Partial Module ComAnalysis
             '	  First trace fan of rays in Yimage direction
 
             For J = 1 To RayYNbrV
-                ' The relative pupil coordinate starts at 1 and steps down by tempYrel. For a -1
+                ' The relative pupil coordinate starts at RayYupV and steps down by tempYrel. For a -1
                 ' to 1 range with 21 rays, ray 11 lands on 0.
-                YFanYreL(J) = 1 - (J - 1) * tempYrel
+                YFanYreL(J) = RayYupV - (J - 1) * tempYrel
                 Ytmp = YtmpHi - (J - 1) * temp1
                 Xtmp = 0
                 NxtmpSt = 0

@@ -420,8 +420,8 @@ Partial Module ComAnalysis
     Public LdrawWidth As Integer
     Public LdrawHeight As Integer
     Public LdrawState As Integer
-    Public LdrawWidthIni As Integer
-    Public LdrawHeightIni As Integer
+    Public LdrawWidthIni As Integer = 800
+    Public LdrawHeightIni As Integer = 600
     Public OptimHyoujiTop As Single 'BACK FROM STOP button ENABLED MODE
     Public OptimHyoujiLeft As Single 'BACK FROM STOP button ENABLED MODE
     Public OptimHyoujiWidth As Single 'OPT
@@ -832,10 +832,10 @@ Partial Module ComAnalysis
 
 #Region "  Lens setup sheet and Jenses coff  "
     Public DrawObjNbrMax As Short 'lens skeslch
-    Public DrawObjNbrV As Short 'load group data computed fron generalisedd abe.
-    Public DrawZoomFactor As Double
-    Public DrawMoveFactor As Double
-    Public DrawScaleFactor As Double  'MnuZoomOut.Click   'MnuZoomIn.Click
+    Public DrawObjNbrV As Short = 5 'load group data computed fron generalisedd abe.
+    Public DrawZoomFactor As Double = 0.2
+    Public DrawMoveFactor As Double = 0.1
+    Public DrawScaleFactor As Double = 1.0#  'MnuZoomOut.Click   'MnuZoomIn.Click
 
     Public LenScaX As Double    'units of setting sheet  lens length from rt to lft end
     Public LenSca As Double
@@ -853,7 +853,7 @@ Partial Module ComAnalysis
     Public LenBefore As Double
     Public LenAfter As Double
     Public LenEPplot As Short
-    Public LenRayPlot As Short
+    Public LenRayPlot As Short = 1
     Public LenDummyPlot As Short
     Public PlotSingleRayFlag As Short
 #End Region

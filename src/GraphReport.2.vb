@@ -349,20 +349,12 @@ Partial Friend Class GraphReport
 #End Region
 
     ''' <summary>
-    ''' PrintWindow asks the window to render itself into the bitmap. Flag 0 includes the non-client
-    ''' area, which is why the bitmap uses Width and Height instead of the client size.
+    ''' DrawToBitmap asks the control to render itself into the bitmap, border included, which is
+    ''' why the bitmap uses Width and Height instead of the client size.
     ''' </summary>
     Public Function CaptureControl3(ByVal ctrl As Control) As Bitmap
         Dim bmp As New Bitmap(ctrl.Width, ctrl.Height)
-        Dim gr As Graphics = Graphics.FromImage(bmp)
-        ' While the HDC is held, the Graphics cannot be drawn on. It must be released before
-        ' Dispose.
-        Dim dc As IntPtr = gr.GetHdc()
-
-        Call PrintWindow(ctrl.Handle, dc, 0)
-
-        gr.ReleaseHdc(dc)
-        gr.Dispose()
+        ctrl.DrawToBitmap(bmp, New Rectangle(0, 0, bmp.Width, bmp.Height))
         Return bmp
     End Function
     Private Declare Function BitBlt2 Lib "gdi32.dll" (ByVal hdcDest As IntPtr, ByVal nXDest As Integer, ByVal nYDest As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hdcSrc As IntPtr, ByVal nXSrc As Integer, ByVal nYSrc As Integer, ByVal dwRop As Integer) As Boolean

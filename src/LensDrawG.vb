@@ -1921,8 +1921,8 @@ L999:
         ' Size is set before the checks below because they use Me.Height and Me.Width. A top edge
         ' in the lowest 20% of the primary screen moves up to bottom-align; screen height 1080 and
         ' form height 600 give top 480.
-        Me.Width = ComAnalysis.LdrawWidth
-        Me.Height = ComAnalysis.LdrawHeight
+        Me.Width = ComAnalysis.LdrawWidthIni
+        Me.Height = ComAnalysis.LdrawHeightIni
         If (Me.Top >= System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height * 0.8) Then
             Me.Top = System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height - Me.Height
         End If
@@ -2038,8 +2038,8 @@ L999:
     Private Sub LensDrawG_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ComAnalysis.OutLY = Me.Top - My.Forms.MIVIRO.Top
         ComAnalysis.OutLX = Me.Left - My.Forms.MIVIRO.Left
-        ComAnalysis.LdrawWidth = Me.Width
-        ComAnalysis.LdrawHeight = Me.Height
+        ComAnalysis.LdrawWidthIni = Me.Width
+        ComAnalysis.LdrawHeightIni = Me.Height
         ComAnalysis.LensDrawnFlag = 0
     End Sub
 

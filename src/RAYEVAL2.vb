@@ -277,6 +277,11 @@ Friend Class RayEval2
             MenuClose.Text = "Close" : Help.Text = "Help"
             ExeButton.Text = "Execute" : CloseButton.Text = "Cancel"
             LabelP1.Text = "Focus Shift"
+            MidashiLabel1.Text = "Object height (fraction of the field)" : ObjYLabel.Text = "Y Obj Ht"
+            MidashiLabe2.Text = "Ray fans (limits are fractions of the entrance aperture)"
+            Label1.Text = "Y-Fan" : Label3.Text = "X-Fan"
+            RayLabel1.Text = "Y-Low Lim" : RayLabel2.Text = "Y-Up Lim" : RayLabel3.Text = "Nbr of Rays(Max21)"
+            RayLabel4.Text = "X-Low Lim" : RayLabel5.Text = "X-Up Lim" : RayLabel6.Text = "Nbr of Rays(Max21)"
         End If
         RayObjY(0).Text = Str(FanObjYV(0)) : RayObjY_Leave(RayObjY(0), eventArgs)
         Parm1Box.Text = Str(DefocusZ) : Parm1Box_Leave(Parm1Box, eventArgs)

@@ -57,6 +57,11 @@ Friend Class RayEval2G
       GraphOut.Text = "Execute" : CloseButton.Text = "Cancel"
       LabelP1.Text = "Focus Shift"
       PromptComment.Text = "Plots ray fans for the given object points."
+      MidashiLabel1.Text = "Object heights (fractions of the field)"
+      Label1.Text = "Enter them from left to right in descending order; a point not below the one before it is ignored."
+      For I = 0 To 4
+        ObjYLabel(I).Text = "Y Obj Ht" & (I + 1)
+      Next
     End If
     If MultiComaSpot = 1 Then
       If Language = "ENG" Then

@@ -517,6 +517,8 @@ ErrorHandler:
             MenuClose.Text = "Close" : Help.Text = "Help"
             ExeButton.Text = "Numeric Output" : GraphOut.Text = "Graph Output" : CloseButton.Text = "Cancel"
             LabelP1.Text = "Focus Shift"
+            MidashiLabel1.Text = "Object heights are fractions of the field, axial ray heights fractions of the aperture."
+            ObjYLabel.Text = "Y Obj Ht" : Label1.Text = "Axial Ray Ht"
         End If
         For Msurfa = 1 To 11
             ObjY(Msurfa - 1).Text = Str(ComAnalysis.PLObjY(Msurfa)) : ObjY_Leave(ObjY(Msurfa - 1), eventArgs)
