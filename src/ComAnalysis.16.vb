@@ -10,7 +10,7 @@ Partial Module ComAnalysis
         IndexText = ""
         st = ""
         On Error GoTo ErrorHandler
-        pathString = My.Application.Info.DirectoryPath & "\Gcl\MyGlassCtlg"
+        pathString = My.Application.Info.DirectoryPath & "\Sav\MyGlassCtlg"
         FileOpen(8, pathString, OpenMode.Input)
 
         ' The first line is skipped unread; a blank line ends the list, and "$" lines are skipped

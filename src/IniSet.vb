@@ -23,6 +23,7 @@ Partial Module DEFINI
         ' Bounds of a glass variable: refractive index N1 and Abbe number NV.
         RNmin = 1.4 : RNmax = 2.2 : NVmin = 15.0# : NVmax = 100.0#
         LrowHeight = 24         ' the lens grid's row template height
+        HyoujiWidth = 700 : HyoujiHeight = 500   ' the result table's first size; Hyouji keeps the user's size after
 
         If Not IO.File.Exists("Noss.nss") Then Exit Sub
         On Error GoTo LocalError

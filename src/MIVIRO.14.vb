@@ -56,6 +56,7 @@ Partial Friend Class MIVIRO
         ReadMfgCatalog(Nm)
         Nm = "_SUMITAforMIVIRO"
         ReadMfgCatalog(Nm)
+        ReadMyGlassCtlg()
         If RelStageFlag = 777888 Then UserInfo.Visible = False
         Call SSopen()
         Call Form_Initialize()

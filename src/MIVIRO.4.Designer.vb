@@ -41,7 +41,7 @@ Partial Class MIVIRO
     Friend WithEvents OHARActlg As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents HIKARIctlg As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SumitaCtlg As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MyCtlgSave As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents MyCtlgSave As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SingleSpot As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MultipleSpot As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PSF As System.Windows.Forms.ToolStripMenuItem

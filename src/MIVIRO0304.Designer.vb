@@ -120,7 +120,7 @@ Partial Class MIVIRO
         Me.OHARActlg = New System.Windows.Forms.ToolStripMenuItem
         Me.HIKARIctlg = New System.Windows.Forms.ToolStripMenuItem
         Me.SumitaCtlg = New System.Windows.Forms.ToolStripMenuItem
-        Me.MyCtlgSave = New System.Windows.Forms.ToolStripTextBox
+        Me.MyCtlgSave = New System.Windows.Forms.ToolStripMenuItem
         Me.Evaluation = New System.Windows.Forms.ToolStripMenuItem
         Me.ParaxialTrace = New System.Windows.Forms.ToolStripMenuItem
         Me.Seidel3abe = New System.Windows.Forms.ToolStripMenuItem
