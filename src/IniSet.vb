@@ -24,6 +24,7 @@ Partial Module DEFINI
         RNmin = 1.4 : RNmax = 2.2 : NVmin = 15.0# : NVmax = 100.0#
         LrowHeight = 24         ' the lens grid's row template height
         DefaultPattern = "*.txt" ' the pattern IniSave does not store
+        HyoujiWidth = 700 : HyoujiHeight = 500   ' the result table's first size; Hyouji keeps the user's size after
 
         If Not IO.File.Exists("Noss.nss") Then Exit Sub
         On Error GoTo LocalError
