@@ -17,23 +17,12 @@ Public Class CatalogAnalysisTests
         End Get
     End Property
 
-    ''' <summary>
-    ''' File › Open. An open lens is left unsaved, as answering No to "save the current lens?" does: the fixture
-    ''' can press only a message box's first button under Mono.
-    ''' </summary>
-    Private Shared Sub OpenLens(ByVal file As String)
-        Ui.Run(Sub() EditOpen = 0)
-        Ui.ChooseFile(Path.GetFullPath(file))
-        Ui.Run(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
-    End Sub
-
-    ''' <summary>Leaves no window of these jobs and no lens open for the next test, as closing them and answering No would.</summary>
+    ''' <summary>Leaves no window of these jobs open for the next test, as closing them would.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Ui.Run(Sub()
                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot Ui.MainForm AndAlso x.Visible).ToArray()
                        f.Close()
                    Next
-                   EditOpen = 0
                End Sub)
     End Sub
 
@@ -78,7 +67,7 @@ Public Class CatalogAnalysisTests
     <Fact>
     Public Sub GlassCatalogListsEachGlassWithTheIndicesOfItsFormula()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         Dim lines = Ui.Run(Function() GlassClipFor("Schott", main.SchottCtlg))
         CheckCatalog("Gcl/_SCHOTTforMIVIRO", 9, lines)
         lines = Ui.Run(Function() GlassClipFor("Ohara", main.OHARActlg))
@@ -135,7 +124,7 @@ Public Class CatalogAnalysisTests
         Dim glass = "_C" & DateTime.Now.Ticks.ToString().Substring(8)
         Dim lens = Path.Combine(Path.GetTempPath(), "catmisc-userglass.miviro")
         File.WriteAllText(lens, File.ReadAllText("Lenses/catmisc-twogroup.miviro").Replace(" F2 ", " " & glass & " "))
-        OpenLens(lens)
+        Ui.OpenLens(lens)
         Ui.Run(Sub()
                    main.MyCtlgSave.Visible = True
                    main.MyCatalog.Visible = True
@@ -165,7 +154,7 @@ Public Class CatalogAnalysisTests
     <Fact>
     Public Sub ComponentAnalysisGivesEachGroupItsOwnFocalLength()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/catmisc-twogroup.miviro")
+        Ui.OpenLens("Lenses/catmisc-twogroup.miviro")
         Ui.Run(Sub() main.BubunAllUnit.PerformClick())
         Dim gaps = {0.0, 4, 10, 3}
         Ui.Run(Sub()
@@ -190,7 +179,7 @@ Public Class CatalogAnalysisTests
     <Fact>
     Public Sub FrontGroupFocusingBringsTheImageBackToTheImagePlane()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/catmisc-twogroup.miviro")
+        Ui.OpenLens("Lenses/catmisc-twogroup.miviro")
         Dim bfd = ImageDistance(1, 4, {0.0, 4, 10, 3}, Double.PositiveInfinity)
         Ui.Run(Sub() main.MenuMaeKuri.PerformClick())
         Dim t = Ui.Run(Function() Forms.Tansaku)
@@ -218,7 +207,7 @@ Public Class CatalogAnalysisTests
     <Fact>
     Public Sub TrialAndFaultPathsStopWithTheirMessages()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/catmisc-twogroup.miviro")
+        Ui.OpenLens("Lenses/catmisc-twogroup.miviro")
         Dim from As Integer
         Dim refused = Sub(item As ToolStripItem, message As String)
                           from = Ui.Messages.Count
@@ -255,7 +244,7 @@ Public Class CatalogAnalysisTests
     <Fact>
     Public Sub HelpAndInformationMenus()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/catmisc-twogroup.miviro")
+        Ui.OpenLens("Lenses/catmisc-twogroup.miviro")
         ' Help goes to the active window: the windows other tests left open are closed first.
         Ui.Run(Sub()
                    Forms.ELSMSG.Close()

@@ -9,13 +9,6 @@ Public Class FilesTests
         Return Math.Sqrt(1 + 1.03961212 * w2 / (w2 - 0.00600069867) + 0.231792344 * w2 / (w2 - 0.0200179144) + 1.01046945 * w2 / (w2 - 103.560653))
     End Function
 
-    ''' <summary>File › Open, as a user picks the file; an open lens is not saved.</summary>
-    Private Shared Sub Open(ByVal file As String)
-        If Ui.Run(Function() EditOpen) = 1 Then Ui.Answers.Enqueue(DialogResult.No)
-        Ui.ChooseFile(file)
-        Ui.Run(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
-    End Sub
-
     ''' <summary>Closes the lens editor without saving, so that the next test in the run finds no lens open.</summary>
     Private Shared Sub CloseEditor()
         If Ui.Run(Function() EditOpen) = 0 Then Return
@@ -32,7 +25,7 @@ Public Class FilesTests
     Public Sub OpenReadsTheLensAndTheRecentListOpensItAgain()
         Dim main = Ui.MainForm
         Dim singlet = Path.GetFullPath("Lenses/files-singlet.miviro")
-        Open(singlet)
+        Ui.OpenLens(singlet)
         Ui.Run(Sub()
                    Assert.Equal(3S, Msurf)
                    Assert.Equal(3S, Nwave)
@@ -49,7 +42,7 @@ Public Class FilesTests
                    Assert.EndsWith("[" & singlet & "]", main.Text)
                End Sub)
 
-        Open(Path.GetFullPath("Lenses/cooke.miviro"))
+        Ui.OpenLens("Lenses/cooke.miviro")
         Assert.Equal(7S, Ui.Run(Function() Msurf))
         Dim from = Ui.Messages.Count
         Ui.Answers.Enqueue(DialogResult.No)
@@ -76,7 +69,7 @@ Public Class FilesTests
         Dim main = Ui.MainForm
         Dim file = Path.Combine(Path.GetTempPath(), "files-save.miviro")
         IO.File.Copy("Lenses/files-triplet.miviro", file, True)
-        Open(file)
+        Ui.OpenLens(file)
         Dim lens = Function() New Object() {Msurf, Nwave, ASTOP, SAY1, FANG, RayAiming, Rd.Take(9).ToArray(), Th.Take(9).ToArray(), GLname.Take(9).ToArray(), Clap.Take(9).ToArray(),
                                             Enumerable.Range(0, 9).SelectMany(Function(j) {Rn(j, 1), Rn(j, 2), Rn(j, 3)}).ToArray()}
         Dim before = Ui.Run(Function()
@@ -89,8 +82,8 @@ Public Class FilesTests
         Assert.Equal({"332", "8", "3"}, lines(1).Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
         Assert.StartsWith("RTG  3  -20.25   1  F2", lines(11))
 
-        Open(Path.GetFullPath("Lenses/cooke.miviro"))
-        Open(file)
+        Ui.OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens(file)
         Assert.Equal(before, Ui.Run(lens))
         Assert.Equal("Triplet, edited", Ui.Run(Function() main.AspDataName.Text))
         CloseEditor()
@@ -99,7 +92,7 @@ Public Class FilesTests
     <Fact>
     Public Sub NewLensMakesAnEmptyLensWithinTheTrialLimit()
         Dim main = Ui.MainForm
-        Open(Path.GetFullPath("Lenses/cooke.miviro"))
+        Ui.OpenLens("Lenses/cooke.miviro")
         ' The surface limit as the start leaves it, before any file has been read.
         Ui.Run(Sub() LensUpLimNbr = 99)
         Dim from = Ui.Messages.Count
@@ -136,9 +129,9 @@ Public Class FilesTests
     Public Sub RefusalsOfTheFileMenu()
         Dim main = Ui.MainForm
         Dim notitle = Path.GetFullPath("Lenses/files-notitle.miviro")
-        Open(Path.GetFullPath("Lenses/cooke.miviro"))
+        Ui.OpenLens("Lenses/cooke.miviro")
         Dim from = Ui.Messages.Count
-        Open(notitle)
+        Ui.OpenLens(notitle)
         Assert.Equal("save the current lens to file?|Identifier for lens not defined.", Said(from))
         Ui.Run(Sub()
                    Assert.False(main.Lens.Visible)
@@ -147,7 +140,7 @@ Public Class FilesTests
                    Assert.DoesNotContain(main._Menu_File_0.DropDownItems.Cast(Of ToolStripItem)(), Function(m) CStr(m.Tag) = notitle)
                End Sub)
 
-        Open(Path.GetFullPath("Lenses/cooke.miviro"))
+        Ui.OpenLens("Lenses/cooke.miviro")
         from = Ui.Messages.Count
         Dim saveDialog As Form = Nothing
         Ui.Dialogs.Enqueue(Sub(f)

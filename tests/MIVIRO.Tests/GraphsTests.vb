@@ -48,15 +48,6 @@ Public Class GraphsTests
         Return Trace(Cooke, y1, degrees)(6)
     End Function
 
-    Private Shared Sub Open(lens As String)
-        ' A lens already open brings the question whether to save it first. Ui.Answers cannot say No
-        ' to it (the buttons of Mono's message box carry no DialogResult), so the test does what No
-        ' does before the file dialog: it leaves the editor.
-        Ui.Run(Sub() DEFINI.EditOpen = 0)
-        Ui.ChooseFile(Path.GetFullPath("Lenses/" & lens))
-        Ui.Run(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
-    End Sub
-
     Private Shared Sub Settle()
         For i = 1 To 5
             Ui.Settle()
@@ -78,7 +69,7 @@ Public Class GraphsTests
     <Fact>
     Public Sub LensDrawingDrawsEachFieldsRayThroughTheStopAndZoomsAndMoves()
         Dim main = Ui.MainForm
-        Open("cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         ' Edit › Drawn Rays: one ray per field through the top of the stop, field 1.0 (blue) and 0.0 (magenta).
         Ui.Run(Sub() main.DrawCondition.PerformClick())
         Ui.Run(Sub()
@@ -116,7 +107,7 @@ Public Class GraphsTests
     <Fact>
     Public Sub RayFanValuesEqualTheTracedTransverseErrors()
         Dim main = Ui.MainForm
-        Open("cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         ' Evaluate › Ray Fan Graphic Analysis for fields 1.0 and 0.0: the value at the pupil edge (+1,
         ' the top of the stop) is the traced ray's height less the chief ray's on the image plane.
         Ui.Run(Sub() main.RayAbeForObjGraph.PerformClick())
@@ -161,7 +152,7 @@ Public Class GraphsTests
         Dim main = Ui.MainForm
         ' Lenses/graphs-landscape.miviro: stop (surface 1), 15 in front of a plano-convex singlet
         ' R 50, thickness 6, index 1.5168, image plane 92.79353 behind it; field 25 degrees.
-        Open("graphs-landscape.miviro")
+        Ui.OpenLens("Lenses/graphs-landscape.miviro")
         Ui.Run(Sub() main.LongiAbe.PerformClick())
         Ui.Run(Sub() F.Forms.RayEval3.GraphOut.PerformClick())
         Assert.True(Ui.Run(Function() F.Forms.AbeDrawG2.Visible))
@@ -183,7 +174,7 @@ Public Class GraphsTests
     <Fact>
     Public Sub TrialUserGetsReportAButNoCopiesReportsBOrCOrNewDrawingConditions()
         Dim main = Ui.MainForm
-        Open("cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         Dim seen = Ui.Messages.Count
         Ui.Run(Sub() main.LensDrawButton.PerformClick())
         Ui.Run(Sub() F.Forms.LensDrawG.CopyGraph.PerformClick())

@@ -22,9 +22,7 @@ Public Class OptimisationTests
         Dim work As String = Path.Combine(Path.GetTempPath(), "optim-tests", name)
         Directory.CreateDirectory(Path.GetDirectoryName(work))
         File.Copy(Path.GetFullPath("Lenses/" & name), work, True)
-        If Ui.Run(Function() EditOpen) = 1 Then Ui.Answers.Enqueue(DialogResult.No)
-        Ui.ChooseFile(work)
-        Ui.Run(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
+        Ui.OpenLens(work)
         Return work
     End Function
 
@@ -137,11 +135,6 @@ Public Class OptimisationTests
         Dim main = Ui.MainForm
         OpenLens("optim-singlet-efl.miviro")
         File.Delete("_BeforeOpt.bak")
-        ' The run draws the lens, and nothing gives the drawing window its size before a first
-        ' drawing (LdrawWidth and LdrawHeight stay 0; reported): give it one, as a closed drawing would.
-        Ui.Run(Sub()
-                   ComAnalysis.LdrawWidth = 800 : ComAnalysis.LdrawHeight = 500
-               End Sub)
         Ui.Run(Sub() main.MenuDlsOptim.PerformClick())
         Dim l = Dialog(Of Global.MIVIRO.LevenMarqOptim)()
         Dim progress As New List(Of String)

@@ -64,13 +64,6 @@ Public Class SetupTests
         Return Application.OpenForms.OfType(Of T)().First()
     End Function
 
-    ''' <summary>File › Open, answering No to "save the current lens to file?" when a lens is open.</summary>
-    Private Shared Sub OpenLens(ByVal file As String)
-        If Ui.Run(Function() EditOpen) = 1 Then Ui.Answers.Enqueue(DialogResult.No)
-        Ui.ChooseFile(Path.GetFullPath(file))
-        Ui.Run(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
-    End Sub
-
     Private Shared Function MessagesSince(ByVal count As Integer) As String()
         Return Ui.Messages.Skip(count).ToArray()
     End Function
@@ -80,7 +73,7 @@ Public Class SetupTests
     <Fact>
     Public Sub ParaxialSetupTakesApertureStopMagnificationAndField()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         Dim f = Efl(CookeR, CookeT, CookeN)
         Dim a = Trace(CookeR, CookeT, CookeN, 1, 6, 1, 0, 1), b = Trace(CookeR, CookeT, CookeN, 1, 6, 0, 1, 1)
         ' Object distance d0 for magnification m = 1/u' of a ray leaving the axial object point with slope 1.
@@ -125,7 +118,7 @@ Public Class SetupTests
     <Fact>
     Public Sub ParaxialSetupRefusesBadEntries()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         Dim before = Ui.Messages.Count
         Dim p = CType(OpenModal(main.ParaSetOpen), Global.MIVIRO.ParaxialSetup)
         Ui.Run(Sub()
@@ -151,7 +144,7 @@ Public Class SetupTests
     <Fact>
     Public Sub EvaluationConditionsRecomputeCatalogIndices()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/setup-doublet.miviro")
+        Ui.OpenLens("Lenses/setup-doublet.miviro")
         Ui.Run(Sub() main.GeneralCond.PerformClick())
         Ui.Run(Sub()
                    Dim g = Opened(Of Global.MIVIRO.General)()
@@ -181,7 +174,7 @@ Public Class SetupTests
     <Fact>
     Public Sub EvaluationConditionsRefuseBadEntries()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/setup-doublet.miviro")
+        Ui.OpenLens("Lenses/setup-doublet.miviro")
         Ui.Run(Sub() main.GeneralCond.PerformClick())
         Dim before = Ui.Messages.Count
         Ui.Run(Sub()
@@ -209,7 +202,7 @@ Public Class SetupTests
     <Fact>
     Public Sub ScalingGivesTheAskedFocalLength()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/setup-doublet.miviro")
+        Ui.OpenLens("Lenses/setup-doublet.miviro")
         Dim traced = Function()
                          Dim r(3), t(3) As Double
                          For j = 1 To 3
@@ -249,7 +242,7 @@ Public Class SetupTests
     <Fact>
     Public Sub ScalingRefusesBadTargets()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/setup-doublet.miviro")
+        Ui.OpenLens("Lenses/setup-doublet.miviro")
         Dim before = Ui.Messages.Count
         Ui.Run(Sub() main.EflScaling.PerformClick())
         Ui.Run(Sub()
@@ -280,7 +273,7 @@ Public Class SetupTests
         Dim main = Ui.MainForm
         Dim copy = Path.Combine(Path.GetTempPath(), "setup-scales.miviro")
         File.Copy("Lenses/setup-doublet.miviro", copy, True)
-        OpenLens(copy)
+        Ui.OpenLens(copy)
         Ui.Run(Sub() main.AbeScale.PerformClick())
         Ui.Run(Sub()
                    Dim o = Opened(Of Global.MIVIRO.AbeDrawOption)()
@@ -301,7 +294,7 @@ Public Class SetupTests
                End Sub)
         Assert.Contains(File.ReadAllLines(copy), Function(l) l.StartsWith("GRS1") AndAlso l.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(1) = "0.5")
         Ui.Run(Sub() SAscaleV = 0)
-        OpenLens(copy)
+        Ui.OpenLens(copy)
         Ui.Run(Sub() main.AbeScale.PerformClick())
         Ui.Run(Sub()
                    Dim o = Opened(Of Global.MIVIRO.AbeDrawOption)()
@@ -317,7 +310,7 @@ Public Class SetupTests
     <Fact>
     Public Sub SystemSettingsOfATrialUser()
         Dim main = Ui.MainForm
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         Dim before = Ui.Messages.Count
         Dim diffNoteWas = Ui.Run(Function() DiffNote), iterationsWere = Ui.Run(Function() NM_ItMaxDefault)
         Ui.Run(Sub() main.SysDefault(6).PerformClick())

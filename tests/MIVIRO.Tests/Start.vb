@@ -7,9 +7,7 @@ Public Class Start
         Dim main = Ui.MainForm
         Assert.Equal(1S, Ui.Run(Function() TrialFlag))
         Assert.Contains(Ui.Messages, Function(m) m.StartsWith("Unregistered user license works."))
-        If Ui.Run(Function() EditOpen) = 1 Then Ui.Answers.Enqueue(DialogResult.No) ' the save prompt of a lens left open
-        Ui.ChooseFile(Path.GetFullPath("Lenses/cooke.miviro"))
-        Ui.Run(Sub() main.Menu_Open_Lens(32).PerformClick())
+        Ui.OpenLens("Lenses/cooke.miviro")
         Ui.Run(Sub()
                    Assert.Equal(7S, Msurf)
                    Assert.Equal(8, main.Lens.RowCount)

@@ -104,6 +104,13 @@ Friend Module Ui
                         End Sub)
     End Sub
 
+    ''' <summary>File › Open of this file, as a user picks it; a lens left open is not saved (No to the prompt).</summary>
+    Public Sub OpenLens(ByVal file As String)
+        If Run(Function() Global.MIVIRO.DEFINI.EditOpen) = 1 Then Answers.Enqueue(DialogResult.No)
+        ChooseFile(Path.GetFullPath(file))
+        Run(Sub() MainForm.Menu_Open_Lens(32).PerformClick())
+    End Sub
+
     Public Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
