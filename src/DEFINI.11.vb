@@ -32,7 +32,7 @@ Partial Module DEFINI
     End Sub
     Sub LensDispV(ByRef V As Object)
         ' The "@" placeholders right-align the value in a 16-character field.
-        My.Forms.MIVIRO.Controls("Lens").Text = VB6.Format(V, "@@@@@@@@@@@@@@@@")
+        My.Forms.MIVIRO.Lens.CurrentCell.Value = VB6.Format(V, "@@@@@@@@@@@@@@@@")
         If KetaFlag = 1 Then LensDisp()
     End Sub
 #End Region

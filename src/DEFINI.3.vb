@@ -194,7 +194,7 @@ Partial Module DEFINI
         MIVIRO.Lens.Visible = False
         Cferror = 0
         YugenFlag = 0
-        Msurf = CObj(MIVIRO.Controls("Lens")).Rows - 2
+        Msurf = MIVIRO.Lens.RowCount - 1
         If Msurf < 2 Then
             If language = "ENG" Then
                 MsgBox("Invalid lens data. ", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Exclamation, "Check lens data.")

@@ -35,10 +35,9 @@ Friend Class EntryDialog
         ComAnalysis.SysObj = Thm
         ComAnalysis.SysBack = ThP
         DEFINI.Th(0) = Thm
-        ' The grid row is the surface index + 1. Row 1 shows Th(0) and row Msurf shows
+        ' The grid row is the surface index. Row 0 shows Th(0) and row Msurf-1 shows
         ' Th(Msurf-1).
-        CObj(MIVIRO.Controls("Lens")).Row = 1
-        CObj(MIVIRO.Controls("Lens")).Col = 2
+        MIVIRO.Lens.CurrentCell = MIVIRO.Lens.Item(2, 0)
         Dim WrkN As Double
         Dim Nprv As Object
 
@@ -60,10 +59,9 @@ Friend Class EntryDialog
         ' Each "@" fills from the right, so the text is right-aligned in a 16-character field with
         ' leading spaces.
         Nprv = VB6.Format(Nprv, "@@@@@@@@@@@@@@@@")
-        CObj(MIVIRO.Controls("Lens")).Text = Nprv
+        MIVIRO.Lens.CurrentCell.Value = Nprv
         DEFINI.Th(DEFINI.Msurf - 1) = ThP
-        CObj(MIVIRO.Controls("Lens")).Row = DEFINI.Msurf - 1 + 1
-        CObj(MIVIRO.Controls("Lens")).Col = 2
+        MIVIRO.Lens.CurrentCell = MIVIRO.Lens.Item(2, DEFINI.Msurf - 1)
 
         ' 設定用散文数値を Nprv にセットしてください．
         WrkN = ThP
@@ -79,7 +77,7 @@ Friend Class EntryDialog
         End If
 
         Nprv = VB6.Format(Nprv, "@@@@@@@@@@@@@@@@")
-        CObj(MIVIRO.Controls("Lens")).Text = Nprv
+        MIVIRO.Lens.CurrentCell.Value = Nprv
         Me.Close()
     End Sub
 
@@ -111,7 +109,7 @@ Friend Class EntryDialog
             ' Close fires FormClosed, which already enables MIVIRO for this mode.
             Me.Close()
             MIVIRO.Enabled = True
-            CObj(MIVIRO.Controls("Lens")).Text = DEFINI.SPCom(i)
+            MIVIRO.Lens.CurrentCell.Value = DEFINI.SPCom(i)
         ElseIf (ComAnalysis.iEntryDialog = 2) Then
             Exit Sub
 

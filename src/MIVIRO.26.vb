@@ -86,6 +86,8 @@ Partial Friend Class MIVIRO
             Dim save_column As Short
             save_row = e.RowIndex
             save_column = e.ColumnIndex
+            ' Mono's grid shows no cell's own menu on a right click, only the grid's: it is handed the cell's.
+            Lens.ContextMenuStrip = If(save_row < 0 Or save_column < 0, Nothing, Lens.Item(save_column, save_row).ContextMenuStrip)
             ' Row 0, column 0 and header clicks (index -1) get no popup handling.
             If save_row < 1 Or save_column < 1 Then Exit Sub
 
@@ -245,6 +247,9 @@ Partial Friend Class MIVIRO
 
         'SetCurrentCellAddress(Cbn, Rbn)実行後に処理を行う
         If EnterKeyFlag = 0 Then Exit Sub
+        ' Mono raises CellValidated before it stores the typed text and stores it after; the value left here
+        ' is kept in Tag for CellEndEdit.
+        If Lens.IsCurrentCellInEditMode Then Lens.Item(e.ColumnIndex, e.RowIndex).Value = Lens.Item(e.ColumnIndex, e.RowIndex).EditedFormattedValue
         If e.ColumnIndex = 0 Then   'Radius
             rrr = Val(Lens.Item(e.ColumnIndex, e.RowIndex).Value)
             Rd(e.RowIndex) = rrr
@@ -515,6 +520,7 @@ Partial Friend Class MIVIRO
                 End If
                 MsgBox(wstr, MsgBoxStyle.OkOnly, AppName)
                 Lens.Item(TempCol, TempRow).Value = TempText
+                If Lens.IsCurrentCellInEditMode Then Lens.Item(TempCol, TempRow).Tag = TempText
                 TempText = ""
                 Exit Sub
             ElseIf vvv = 0.0# Then
@@ -530,6 +536,7 @@ Partial Friend Class MIVIRO
             End If
 
         End If
+        If Lens.IsCurrentCellInEditMode Then Lens.Item(e.ColumnIndex, e.RowIndex).Tag = Lens.Item(e.ColumnIndex, e.RowIndex).Value
         ccc = 0
         bbb = 0
         ' ConfirmE runs after every committed edit other than a rejected aperture.

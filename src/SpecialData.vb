@@ -90,7 +90,7 @@ Friend Class SpecialData
 		End If
 		' The form is closed before the main table text is set. FormClosed also re-enables MIVIRO.
 		Me.Close()
-		MIVIRO.Controls("Lens").Text = SPCom(Isurf)
+		MIVIRO.Lens.CurrentCell.Value = SPCom(Isurf)
 		MIVIRO.Enabled = True
 	End Sub
 	Private Sub SpecialData_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
@@ -513,7 +513,7 @@ Friend Class SpecialData
 		Dim Nsw As Short
         Call SetSPcom(N)
         Me.Close()
-		MIVIRO.Controls("Lens").Text = SPCom(N)
+		MIVIRO.Lens.CurrentCell.Value = SPCom(N)
 		MIVIRO.Enabled = True
 		dummy = 0
         ' ConfirmE runs after the dialog has closed and the main form is re-enabled.
