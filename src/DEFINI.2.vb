@@ -352,7 +352,8 @@ Partial Module DEFINI
             EditOpen = 1
             NEditLines = 0
             ' The marker and comment columns cannot be typed into. They change only through the
-            ' context menus attached above.
+            ' context menus attached above. A lens with another Nwave had them at other columns.
+            For M = 0 To My.Forms.MIVIRO.Lens.ColumnCount - 1 : My.Forms.MIVIRO.Lens.Columns(M).ReadOnly = False : Next M
             My.Forms.MIVIRO.Lens.Columns(1).ReadOnly = True
             My.Forms.MIVIRO.Lens.Columns(3).ReadOnly = True
             My.Forms.MIVIRO.Lens.Columns(5).ReadOnly = True

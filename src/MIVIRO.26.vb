@@ -510,8 +510,8 @@ Partial Friend Class MIVIRO
             Lens.Item(TempCol, TempRow).Value = LenDot6format(vvv)
         ElseIf TempCol = 5 + Nwave + 1 Then   'Aperture radii
             vvv = Val(Lens.Item(TempCol, TempRow).Value)
-            ' A negative aperture restores TempText and leaves before ConfirmE and before the
-            ' controls below are re-enabled.
+            ' A negative aperture puts back the aperture shown before (Return has already cleared
+            ' TempText) and leaves before ConfirmE and before the controls below are re-enabled.
             If vvv < 0.0# Then
                 If Language = "ENG" Then
                     wstr = "Aperture radius must be positive. It is back to the original."
@@ -519,8 +519,8 @@ Partial Friend Class MIVIRO
                     wstr = "有効半径は正値でなければなりません。元に戻します。"
                 End If
                 MsgBox(wstr, MsgBoxStyle.OkOnly, AppName)
-                Lens.Item(TempCol, TempRow).Value = TempText
-                If Lens.IsCurrentCellInEditMode Then Lens.Item(TempCol, TempRow).Tag = TempText
+                Lens.Item(TempCol, TempRow).Value = LenDot6format(Clap(TempRow))
+                If Lens.IsCurrentCellInEditMode Then Lens.Item(TempCol, TempRow).Tag = Lens.Item(TempCol, TempRow).Value
                 TempText = ""
                 Exit Sub
             ElseIf vvv = 0.0# Then

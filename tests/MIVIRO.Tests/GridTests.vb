@@ -21,11 +21,21 @@ Public Class GridTests
 
     <Fact>
     Public Sub TypedRadiusThicknessAndCatalogueGlassAreTaken()
+        ' A one-wavelength lens first: the three-wavelength lens opened next has its own typeable columns.
+        OpenLens("Lenses/cooke.miviro")
         OpenLens("Lenses/grid-triplet3.miviro")
         TypeInto(0, 2, "-30.5{ENTER}")
         TypeInto(2, 4, "5.5{ENTER}")
         TypeInto(4, 3, "n-bk7{ENTER}")
         TypeInto(4, 5, "S-BSL7{ENTER}")
+        ' A typed clear aperture becomes the user's; a negative one is refused and the value put back.
+        TypeInto(9, 1, "5{ENTER}")
+        TypeInto(9, 1, "-3{ENTER}")
+        Assert.Contains("Aperture radius must be positive. It is back to the original.", Ui.Messages)
+        Ui.Run(Sub()
+                   Assert.Equal(5.0, Uclap(1)) : Assert.Equal(5.0, Clap(1))
+                   Assert.Equal("5.000000", Cell(9, 1)) : Assert.Equal("U   ", Cell(10, 1))
+               End Sub)
         Ui.Run(Sub()
                    Assert.Equal(-30.5, Rd(2)) : Assert.Equal(1 / -30.5, cv(2), 15)
                    Assert.Equal("-30.500000", Cell(0, 2))
