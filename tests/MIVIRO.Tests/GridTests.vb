@@ -22,8 +22,8 @@ Public Class GridTests
     <Fact>
     Public Sub TypedRadiusThicknessAndCatalogueGlassAreTaken()
         ' A one-wavelength lens first: the three-wavelength lens opened next has its own typeable columns.
-        OpenLens("Lenses/cooke.miviro")
-        OpenLens("Lenses/grid-triplet3.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/grid-triplet3.miviro")
         TypeInto(0, 2, "-30.5{ENTER}")
         TypeInto(2, 4, "5.5{ENTER}")
         TypeInto(4, 3, "n-bk7{ENTER}")
@@ -55,7 +55,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub GlassNamesOutsideTheCataloguesAreAnswered()
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         ' An unknown name is refused with a message and the previous glass is put back.
         TypeInto(4, 3, "XYZ99{ENTER}")
         Assert.Contains("The specified name is not found in glass catalog. It is back to the original.", Ui.Messages)
@@ -78,7 +78,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub SolvesSetTheCurvatureAndThicknessTheyPromise()
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         ' Right-click on the marker beside the radius of surface 6: curvature solve for the exit angle.
         RightClick(1, 6, main.MnuCvSolve)
         SetSolve("-0.12")
@@ -103,7 +103,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub RowsAreInsertedAndDeleted()
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         ' Two surfaces before surface 3 (the stop): the surfaces behind move down, the stop with them.
         SelectRows(3, 3)
         Ui.Run(Sub() main.EditIns.PerformClick())
@@ -136,7 +136,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub SurfacesAreCopiedCutAndPasted()
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         ' Copy the first element (surfaces 1-2) and paste it before the image surface.
         SelectRows(1, 2)
         Ui.Run(Sub() main.EditCopy.PerformClick())
@@ -167,7 +167,7 @@ Public Class GridTests
 
     <Fact>
     Public Sub TrialLimitOfTenSurfacesHolds()
-        OpenLens("Lenses/cooke.miviro")
+        Ui.OpenLens("Lenses/cooke.miviro")
         Const refusal As String = "Number of surfaces will be larger than Max number (10). Request canceled."
         ' Six lens surfaces: five more would make eleven.
         SelectRows(2, 2)
@@ -195,7 +195,7 @@ Public Class GridTests
     Public Sub SurfaceOptionsAreShownAndKeptInTheFile()
         Dim copy = Path.Combine(Path.GetTempPath(), "grid-options.miviro")
         File.Copy("Lenses/cooke.miviro", copy, True)
-        OpenLens(copy)
+        Ui.OpenLens(copy)
         Dim special = 5 + 1 + 3, aperture = 5 + 1 + 2
         ' Surface 6 picks up the shape of surface 1 with sign -1.
         RightClick(1, 6, main.PikShapeNegative)
@@ -228,30 +228,18 @@ Public Class GridTests
                     End Sub
         Ui.Run(shown)
         Ui.Run(Sub() main.Menu_Wsave(4).PerformClick())
-        OpenLens(copy)
+        Ui.OpenLens(copy)
         Ui.Run(shown)
     End Sub
 
-    ''' <summary>
-    ''' Leaves no lens open, as answering No to "save the current lens?" does: the fixture's message-box
-    ''' answerer can only press a box's first button under Mono (Yes, which opens the save dialog).
-    ''' </summary>
+    ''' <summary>Leaves no dialog of these jobs open for the next test.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         Ui.Dialogs.Clear()
         Ui.Run(Sub()
                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot main AndAlso x.Visible).ToArray()
                        f.Close()
                    Next
-                   EditOpen = 0
-                   NEditLines = 0
                End Sub)
-    End Sub
-
-    ''' <summary>File › Open, after the lens another test left open is put away.</summary>
-    Private Sub OpenLens(ByVal file As String)
-        Dispose()
-        Ui.ChooseFile(Path.GetFullPath(file))
-        Ui.Run(Sub() main.Menu_Open_Lens(32).PerformClick())
     End Sub
 
     Private Function Cell(ByVal col As Integer, ByVal row As Integer) As String
