@@ -160,14 +160,14 @@ Partial Friend Class GraphReport
             ComAnalysis.CutOffFrq = 0.0
             ' Only wavelength 1 sets the cutoff, even when all wavelengths are traced. CutOffFrq =
             ' 2·ImgNA/(WaveLen·0.001): ImgNA = 0.1 and WaveLen = 0.5 give 400, and with NfftGrid2
-            ' = 64 CutOffFrqDel is 400/63 ≈ 6.35.
+            ' = 64 CutOffFrqDel is 400/64 = 6.25.
             For SPDwaveNbrW1 = 1 To 1
                 CutOffFrq4 = 2.0 * ImgNA / (ComAnalysis.WaveLen(SPDwaveNbrW1) * 0.001)
                 ComAnalysis.CutOffFrqiW(SPDwaveNbrW1) = CutOffFrq4
                 If CutOffFrq4 > ComAnalysis.CutOffFrq Then
                     ComAnalysis.iWaveCutOff = SPDwaveNbrW1
                     ComAnalysis.CutOffFrq = CutOffFrq4
-                    ComAnalysis.CutOffFrqDel = ComAnalysis.CutOffFrq / (ComAnalysis.NfftGrid2 - 1)
+                    ComAnalysis.CutOffFrqDel = ComAnalysis.CutOffFrq / (ComAnalysis.NfftGrid2)
                 End If
             Next SPDwaveNbrW1
         Else
@@ -176,7 +176,7 @@ Partial Friend Class GraphReport
             ComAnalysis.iWaveCutOff = 1
             ComAnalysis.CutOffFrq = 2.0 * ImgNA / (ComAnalysis.WaveLen(ComAnalysis.iWaveCutOff) * 0.001)
             ComAnalysis.CutOffFrqiW(ComAnalysis.iWaveCutOff) = ComAnalysis.CutOffFrq
-            ComAnalysis.CutOffFrqDel = ComAnalysis.CutOffFrq / (ComAnalysis.NfftGrid2 - 1)
+            ComAnalysis.CutOffFrqDel = ComAnalysis.CutOffFrq / (ComAnalysis.NfftGrid2)
         End If
 
         ' Zero weights add nothing here, and those wavelengths are skipped in the trace loop.
@@ -237,11 +237,11 @@ Partial Friend Class GraphReport
 
             Ypupil0 = 0
             If ComAnalysis.RayAiming = 1 Then
-                ' The reference point for the grid and the radius test sits half a step off the
-                ' axis. With incident telecentricity it follows the object height instead.
+                ' The grid starts half a step off the axis, and the radius test is taken half a
+                ' step back from there. With incident telecentricity both follow the object height.
                 YCdMax = -PIYiDEL * 0.5
             ElseIf ComAnalysis.IncidentTelecen = 1 Then
-                YCdMax = RayObjYV + PIYiDEL * 0.5
+                YCdMax = RayObjYV - PIYiDEL * 0.5
             Else
                 YCdMax = -PIYiDEL * 0.5
             End If
@@ -255,19 +255,19 @@ Partial Friend Class GraphReport
             ii = 0 : IYY = 0
             For iy = 1 To Nhalf
                 If ComAnalysis.RayAiming = 1 Then
-                    YPL = YCdMax - iy * PIYiDEL
+                    YPL = YCdMax + PIYiDEL - iy * PIYiDEL
                 ElseIf ComAnalysis.AplanaticAiming = 0 Or ComAnalysis.ObjNA <= 0.1 Then
-                    YPL = YCdMax - iy * PIYiDEL
+                    YPL = YCdMax + PIYiDEL - iy * PIYiDEL
                 Else
-                    YcosPi = ComAnalysis.YcosCen - iy * YcosMin1
+                    YcosPi = ComAnalysis.YcosCen + 0.5 * YcosMin1 - iy * YcosMin1
                 End If
                 For ix = 1 To Nhalf
                     If ComAnalysis.RayAiming = 1 Then
-                        XPL = XCdmax - ix * PIYiDEL
+                        XPL = XCdmax + PIYiDEL - ix * PIYiDEL
                     ElseIf ComAnalysis.AplanaticAiming = 0 Or ComAnalysis.ObjNA <= 0.1 Then
-                        XPL = XCdmax - ix * PIYiDEL
+                        XPL = XCdmax + PIYiDEL - ix * PIYiDEL
                     Else
-                        XcosPi = ComAnalysis.XcosCen - ix * XcosMin1
+                        XcosPi = ComAnalysis.XcosCen + 0.5 * XcosMin1 - ix * XcosMin1
                         ' EXE is the axial direction cosine Sqrt(1 - L² - M²). A direction with L²
                         ' + M² > 1 has none and is skipped, leaving its cells as zeroed at the
                         ' start of the wavelength. Flipping the sign when Th(0) + EntPupil is
@@ -282,7 +282,7 @@ Partial Friend Class GraphReport
                         YPL = (DEFINI.Th(0) + ComAnalysis.EntPupil) * YcosPi / EXE + RayObjYV
                         XPL = (DEFINI.Th(0) + ComAnalysis.EntPupil) * XcosPi / EXE + RayObjXV
                     End If
-                    Px2y2 = Math.Sqrt((XPL - XCdmax) ^ 2 + (YPL - YCdMax) ^ 2)
+                    Px2y2 = Math.Sqrt((XPL - XCdmax - PIYiDEL / 2) ^ 2 + (YPL - YCdMax - PIYiDEL / 2) ^ 2)
 
                     '### for rectangular matrix ###
                     iy1 = ComAnalysis.NfftGrid2 + 1 - iy
@@ -294,9 +294,9 @@ Partial Friend Class GraphReport
                     WaveMap(iy2, ix2) = 0.0
                     AmpMap(iy2, ix2) = 0.0
 
-                    ' In the rectangular branches the distance from the reference point is
-                    ' PIYiDEL*Sqrt(iy² + ix²). With Nhalf = 32, cell (20, 25) gives Sqrt(1025) ≈
-                    ' 32.02 steps and falls outside RLcenter.
+                    ' In the rectangular branches the distance of the cell centre from the pupil centre is
+                    ' PIYiDEL*Sqrt((iy - 0.5)² + (ix - 0.5)²). With Nhalf = 32, cell (20, 26) gives
+                    ' Sqrt(1030.5) ≈ 32.10 steps and falls outside RLcenter.
                     If Px2y2 <= RLcenter Then
                         ' ii grows by 2 for every position inside the pupil, before tracing, so it
                         ' also counts rays that later fail; it also indexes SpdWV1. IYY counts
@@ -464,7 +464,7 @@ Partial Friend Class GraphReport
                             XPL = (DEFINI.Th(0) + ComAnalysis.EntPupil) * XcosPi / EXE + RayObjXV
                         End If
 
-                        Px2y2 = Math.Sqrt((XPL - XCdmax) ^ 2 + (YPL - YCdMax) ^ 2)
+                        Px2y2 = Math.Sqrt((XPL - XCdmax - PIYiDEL / 2) ^ 2 + (YPL - YCdMax - PIYiDEL / 2) ^ 2)
 
                         '### for rectangular matrix ###
                         iy3 = ComAnalysis.NfftGrid2 + iy

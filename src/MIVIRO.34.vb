@@ -179,6 +179,7 @@ Partial Class MIVIRO
         PlotSingleRayFlag = 0
         RayInterFace = 7
         EvalInterFace = 7
+        iCheckOPD = 2
         DefocusZ = 0.0#
 
         Call RayEval1Open()
@@ -309,7 +310,7 @@ Partial Class MIVIRO
         EvalInterFace = 7
         FFT2flag = 0
         FftDirectFlag = 1
-        ' Only the direct MTF command sets iCheckOPD, and it sets it to 2.
+        ' iCheckOPD = 2 starts each field with the diffraction MTF, as in the FFT MTF command.
         iCheckOPD = 2
 
         DefocusZ = 0.0#

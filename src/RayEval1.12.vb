@@ -185,14 +185,14 @@ Partial Friend Class RayEval1
             ComAnalysis.CutOffFrq = 0
             ' The cutoff is taken from wavelength 1 alone, so iWaveCutOff stays 1 even when all
             ' wavelengths are summed. dNA 0.1 with WaveLen 0.5 gives 2*0.1/0.0005 = 400, and with
-            ' NfftGrid2 at 64 the step CutOffFrqDel is 400/63 ≈ 6.35.
+            ' NfftGrid2 at 64 the step CutOffFrqDel is 400/64 = 6.25.
             For iw = 1 To 1
                 CutFrq = 2 * dNA / (ComAnalysis.WaveLen(iw) * 0.001)
                 ComAnalysis.CutOffFrqiW(iw) = CutFrq
                 If CutFrq > ComAnalysis.CutOffFrq Then
                     ComAnalysis.iWaveCutOff = iw
                     ComAnalysis.CutOffFrq = CutFrq
-                    ComAnalysis.CutOffFrqDel = ComAnalysis.CutOffFrq / (ComAnalysis.NfftGrid2 - 1)
+                    ComAnalysis.CutOffFrqDel = ComAnalysis.CutOffFrq / (ComAnalysis.NfftGrid2)
                 End If
             Next iw
         Else
@@ -203,7 +203,7 @@ Partial Friend Class RayEval1
             ComAnalysis.iWaveCutOff = 1
             ComAnalysis.CutOffFrq = 2 * dNA / (ComAnalysis.WaveLen(ComAnalysis.iWaveCutOff) * 0.001)
             ComAnalysis.CutOffFrqiW(ComAnalysis.iWaveCutOff) = ComAnalysis.CutOffFrq
-            ComAnalysis.CutOffFrqDel = ComAnalysis.CutOffFrq / (ComAnalysis.NfftGrid2 - 1)
+            ComAnalysis.CutOffFrqDel = ComAnalysis.CutOffFrq / (ComAnalysis.NfftGrid2)
         End If
 
         TotalWgt = 0
@@ -284,7 +284,7 @@ Partial Friend Class RayEval1
             If ComAnalysis.RayAiming = 1 Then
                 Ystart = 0 - Dgrid * 0.5
             ElseIf ComAnalysis.IncidentTelecen = 1 Then
-                Ystart = Yobj + Dgrid * 0.5
+                Ystart = Yobj - Dgrid * 0.5
             Else
                 Ystart = 0 - Dgrid * 0.5
             End If
@@ -300,19 +300,19 @@ Partial Friend Class RayEval1
             nRayOK = 0
             For ii = 1 To NpupHalf
                 If ComAnalysis.RayAiming = 1 Then
-                    yp = Ystart - ii * Dgrid
+                    yp = Ystart + Dgrid - ii * Dgrid
                 ElseIf ComAnalysis.AplanaticAiming = 0 Or ComAnalysis.ObjNA <= 0.1 Then
-                    yp = Ystart - ii * Dgrid
+                    yp = Ystart + Dgrid - ii * Dgrid
                 Else
-                    Ycos = ComAnalysis.YcosCen - ii * DyCos
+                    Ycos = ComAnalysis.YcosCen + 0.5 * DyCos - ii * DyCos
                 End If
                 For jj = 1 To NpupHalf
                     If ComAnalysis.RayAiming = 1 Then
-                        xp = Xstart - jj * Dgrid
+                        xp = Xstart + Dgrid - jj * Dgrid
                     ElseIf ComAnalysis.AplanaticAiming = 0 Or ComAnalysis.ObjNA <= 0.1 Then
-                        xp = Xstart - jj * Dgrid
+                        xp = Xstart + Dgrid - jj * Dgrid
                     Else
-                        Xcos = ComAnalysis.XcosCen - jj * DxCos
+                        Xcos = ComAnalysis.XcosCen + 0.5 * DxCos - jj * DxCos
                         ' Direction cosines whose squares sum past 1 have no real z component. The
                         ' cell is skipped and stays dark.
                         CosZ = 1 - (Ycos ^ 2 + Xcos ^ 2)
@@ -327,10 +327,10 @@ Partial Friend Class RayEval1
                         yp = (DEFINI.Th(0) + ComAnalysis.EntPupil) * Ycos / CosZ + Yobj
                         xp = (DEFINI.Th(0) + ComAnalysis.EntPupil) * Xcos / CosZ + Xobj
                     End If
-                    ' rho is the offset from (Xstart, Ystart), ii and jj cells along each axis.
-                    ' Only cells within Rp of that point are traced, which cuts the square grid to
-                    ' a disc.
-                    rho = Math.Sqrt((xp - Xstart) ^ 2 + (yp - Ystart) ^ 2)
+                    ' rho is the offset from the pupil centre, half a cell above (Xstart, Ystart).
+                    ' Only cells whose centres lie within Rp of it are traced, which cuts the square
+                    ' grid to a disc.
+                    rho = Math.Sqrt((xp - Xstart - Dgrid / 2) ^ 2 + (yp - Ystart - Dgrid / 2) ^ 2)
 
                     ' Each traced ray fills two cells mirrored about the y axis, ip1/jp1 on one
                     ' side of NfftGrid2 and ip2/jp2 on the other. Only one quadrant of directions
@@ -512,7 +512,7 @@ Partial Friend Class RayEval1
                             yp = (DEFINI.Th(0) + ComAnalysis.EntPupil) * Ycos / CosZ + Yobj
                             xp = (DEFINI.Th(0) + ComAnalysis.EntPupil) * Xcos / CosZ + Xobj
                         End If
-                        rho = Math.Sqrt((xp - Xstart) ^ 2 + (yp - Ystart) ^ 2)
+                        rho = Math.Sqrt((xp - Xstart - Dgrid / 2) ^ 2 + (yp - Ystart - Dgrid / 2) ^ 2)
 
                         ip3 = ComAnalysis.NfftGrid2 + ii
                         jp3 = ComAnalysis.NfftGrid2 + 1 - jj

@@ -129,13 +129,13 @@ Partial Friend Class RayEval1
             CutOffFrq = 0.0#
             For Ik = 1 To 1
                 ' Cutoff is 2 * NA / (WaveLen * 0.001). For example, NAimg = 0.25 and WaveLen =
-                ' 500 give 1.0, and CutOffFrqDel = 1.0 / 31 for NfftGrid2 = 32.
+                ' 500 give 1.0, and CutOffFrqDel = 1.0 / 32 for NfftGrid2 = 32.
                 CutOffFrq1 = 2 * NAimg / (WaveLen(Ik) * 0.001)
                 CutOffFrqiW(Ik) = CutOffFrq1
                 If CutOffFrq1 > CutOffFrq Then
                     iWaveCutOff = Ik
                     CutOffFrq = CutOffFrq1
-                    CutOffFrqDel = CutOffFrq / (NfftGrid2 - 1)
+                    CutOffFrqDel = CutOffFrq / (NfftGrid2)
                 End If
             Next
         Else                        ' Sellected One wavelength 単色
@@ -144,7 +144,7 @@ Partial Friend Class RayEval1
             iWaveCutOff = 1
             CutOffFrq = 2 * NAimg / (WaveLen(iWaveCutOff) * 0.001)
             CutOffFrqiW(iWaveCutOff) = CutOffFrq
-            CutOffFrqDel = CutOffFrq / (NfftGrid2 - 1)
+            CutOffFrqDel = CutOffFrq / (NfftGrid2)
         End If
 
         TotalWgt = 0.0#
