@@ -19,9 +19,12 @@ Public Class EvaluationTests
 
     <Fact>
     Public Sub WavefrontMapOfTheSlowSingletFollowsTheExactTrace()
-        OpenLens("eval-slow")
+        Ui.OpenLens("Lenses/eval-slow.miviro")
         Try
-            Evaluate(Ui.MainForm.OPDmap, Sub(d) d.OptionButton(2).Checked = True)      ' 64 x 64 pupil grid
+            Evaluate(Ui.MainForm.OPDmap, Sub(d)
+                                             d.RayObjY.Text = "0" : d.Parm1Box.Text = "0"   ' on axis, at focus
+                                             d.OptionButton(2).Checked = True               ' 64 x 64 pupil grid
+                                         End Sub)
             Ui.Settle()
             Dim w = Pupil(64, 2.5).Select(Function(p) Opd(p(0), p(1), 0)).ToArray()
             Assert.Equal(Math.Abs(Opd(2.5, 0, 0)), Ui.Run(Function() PVopd), 0.0001)  ' 0.018 waves of spherical aberration
@@ -39,7 +42,7 @@ Public Class EvaluationTests
 
     <Fact>
     Public Sub SpotRadiusOfTheFastSingletIsTheRmsOfTheTracedRays()
-        OpenLens("eval-fast")
+        Ui.OpenLens("Lenses/eval-fast.miviro")
         Try
             Evaluate(Ui.MainForm.SingleSpot, Sub(d)
                                                  d.RayObjY.Text = "1"                 ' the full field, 2 degrees
@@ -57,7 +60,7 @@ Public Class EvaluationTests
 
     <Fact>
     Public Sub PsfOfTheSlowSingletPeaksAtTheCentreAtItsStrehlRatio()
-        OpenLens("eval-slow")
+        Ui.OpenLens("Lenses/eval-slow.miviro")
         Try
             Evaluate(Ui.MainForm.PSF, Sub(d)
                                           d.RayObjY.Text = "0"
@@ -79,7 +82,7 @@ Public Class EvaluationTests
 
     <Fact>
     Public Sub MtfOfTheSlowSingletFollowsTheDiffractionLimit()
-        OpenLens("eval-slow")
+        Ui.OpenLens("Lenses/eval-slow.miviro")
         Try
             ' As after the program's start: no MTF run yet, no pupil grid taken.
             Ui.Run(Sub()
@@ -107,7 +110,7 @@ Public Class EvaluationTests
 
     <Fact>
     Public Sub EvaluationDialogRefusesWhatItCannotRun()
-        OpenLens("eval-slow")
+        Ui.OpenLens("Lenses/eval-slow.miviro")
         Dim main = Ui.MainForm
         Dim cutoff = (2 * (2.5 / 100) / Wave).ToString("F2")
         Dim refused = Sub(item As ToolStripMenuItem, fill As Action(Of Global.MIVIRO.RayEval1), message As String)
@@ -133,14 +136,6 @@ Public Class EvaluationTests
         End Try
     End Sub
 
-    ''' <summary>File › Open, answering No when the program asks to save the lens open before.</summary>
-    Private Shared Sub OpenLens(ByVal name As String)
-        ' Mono's message box gives its No button the DialogResult Cancel (here and in CloseAll).
-        If Ui.Run(Function() EditOpen) = 1 Then Ui.Answers.Enqueue(DialogResult.Cancel)
-        Ui.ChooseFile(Path.GetFullPath("Lenses/" & name & ".miviro"))
-        Ui.Run(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
-    End Sub
-
     ''' <summary>An Evaluate menu item, its dialog filled in, then Execute.</summary>
     Private Shared Sub Evaluate(ByVal item As ToolStripMenuItem, ByVal fill As Action(Of Global.MIVIRO.RayEval1))
         Ui.Run(Sub() item.PerformClick())
@@ -159,7 +154,7 @@ Public Class EvaluationTests
     Private Shared Sub CloseAll()
         CloseWindows()
         If Ui.Run(Function() EditOpen) = 0 Then Return
-        Ui.Answers.Enqueue(DialogResult.Cancel)
+        Ui.Answers.Enqueue(DialogResult.No)
         Ui.Run(Sub() Ui.MainForm.EditClose.PerformClick())
         Assert.Equal(0S, Ui.Run(Function() EditOpen))
     End Sub

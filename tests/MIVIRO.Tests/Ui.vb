@@ -54,14 +54,13 @@ Friend Module Ui
     Private ReadOnly answered As New List(Of Form)
 
     Private Sub Answer(sender As Object, e As EventArgs)
-        ' Mono leaves a closed modal form undisposed, and its finalizer fails at exit on a form that has an owner.
+        ' Mono leaves an answered message box undisposed, and its finalizer fails at exit on a box that has an owner.
         For Each closed As Form In answered.Where(Function(f) Not f.Visible).ToArray()
             closed.Dispose()
             answered.Remove(closed)
         Next
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             If Not f.Modal OrElse Not f.Visible Then Continue For
-            If Not answered.Contains(f) Then answered.Add(f)
             Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
             If text IsNot Nothing Then
                 Messages.Add(CStr(text.GetValue(f)))
@@ -69,6 +68,7 @@ Friend Module Ui
                 ' Mono's buttons do not all carry their DialogResult: they are found by their text.
                 Dim wanted As String = If(Answers.Count > 0, Answers.Dequeue().ToString(), buttons(0).Text)
                 buttons.First(Function(b) b.Text = wanted).PerformClick()
+                answered.Add(f)
             ElseIf Dialogs.Count > 0 Then
                 Dialogs.Dequeue()(f)
             End If
