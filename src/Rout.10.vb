@@ -76,9 +76,9 @@ Partial Friend Class Rout
         MojiReturn = MojiReturn + (mm * 2)
 
 
-        ' This box is 13 lines high, which matches the 13-line advance before the ray trace
-        ' heading.
-        Dim rct As New Rectangle(MojiLeft, MojiReturn, 1000, mm * 13)
+        ' The setup text has 14 lines, the last one the field values; the box leaves room for the
+        ' form's font, a little taller than AA, and the ray trace heading follows 14 lines down.
+        Dim rct As New Rectangle(MojiLeft, MojiReturn, 1000, mm * 15)
         Dim strFmt As New StringFormat
         Dim brs As New SolidBrush(Color.FromArgb(255, 0, 0, 255))
         Dim tabs() As Single = {10, 10, 10, 10, 10}
@@ -103,7 +103,7 @@ Partial Friend Class Rout
             Moji = Moji & RSet("----近軸軸上光線----", 30) & RSet("----近軸主光線-----", 30) & vbCrLf
         End If
         MojiLeft = 0
-        MojiReturn = MojiReturn + (mm * 13)
+        MojiReturn = MojiReturn + (mm * 14)
         G.DrawString(Moji, AA, Brushes.Black, MojiLeft, MojiReturn)
 
         ParaRayClip1(Moji)

@@ -41,6 +41,9 @@ Friend Class SagBox
 		Rout.MnuGraph.Visible = False
 		Rout.Copy.Visible = True
 		Rout.Show()
+		' Rout's text is drawn by its panel's Paint. Unlike the other listings, Load gives it no new
+		' size here, and under Mono a panel wholly covered by its picture box is not painted on show.
+		Rout.Refresh()
 	End Sub
 
 	' MenuSag_Click disabled the main window. Rout disables it again for its own time on screen.
