@@ -16,34 +16,11 @@ Public Class ListingsTests
         End Get
     End Property
 
-    ''' <summary>
-    ''' Takes a step that asks "save the current lens?" when a lens is open, and answers No. The answer is
-    ''' posted before the step, so the question's own loop meets it before the fixture's timer.
-    ''' </summary>
-    Private Shared Sub WithoutSaving(ByVal steps As Action)
-        Ui.Run(Sub()
-                   If EditOpen = 1 Then Ui.MainForm.BeginInvoke(Sub() AnswerNo(1000))
-                   steps()
-               End Sub)
-    End Sub
-
-    Private Shared Sub AnswerNo(ByVal tries As Integer)
-        Dim no = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).SelectMany(Function(f) f.Controls.OfType(Of Button)()).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
-        If no IsNot Nothing Then
-            no.PerformClick()
-        ElseIf tries > 0 Then
-            Ui.MainForm.BeginInvoke(Sub() AnswerNo(tries - 1))
-        End If
-    End Sub
-
-    Private Shared Sub Open(ByVal name As String)
-        Ui.ChooseFile(Path.GetFullPath("Lenses/" & name))
-        WithoutSaving(Sub() Ui.MainForm.Menu_Open_Lens(32).PerformClick())
-    End Sub
-
     ''' <summary>Each test ends as it began, with the lens editor closed; the lens is not saved.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Ui.Run(Function() EditOpen) = 1 Then WithoutSaving(Sub() Ui.MainForm.EditClose.PerformClick())
+        If Ui.Run(Function() EditOpen) = 0 Then Return
+        Ui.Answers.Enqueue(DialogResult.No)
+        Ui.Run(Sub() Ui.MainForm.EditClose.PerformClick())
     End Sub
 
     ''' <summary>The text the window draws, from the window's own builder (Copy is refused to a trial user).</summary>
@@ -89,7 +66,7 @@ Public Class ListingsTests
     <Fact>
     Public Sub ParaxialListingGivesTheThickLensFigures()
         Dim main = Ui.MainForm
-        Open("listings-singlet.miviro")
+        Ui.OpenLens("Lenses/listings-singlet.miviro")
         Dim c1 = 1 / 50.0, c2 = -1 / 80.0, t = 6.0
         Dim f = 1 / ((Glass - 1) * (c1 - c2) + (Glass - 1) ^ 2 * t * c1 * c2 / Glass)
         Dim back = f * (1 - (Glass - 1) * t * c1 / Glass)
@@ -109,7 +86,7 @@ Public Class ListingsTests
             Assert.True(Ui.Run(Function() main.Enabled))
         Next
 
-        Open("listings-triplet.miviro")
+        Ui.OpenLens("Lenses/listings-triplet.miviro")
         Dim s As Double
         Dim last = Paraxial(3, 0.01, {1 / 24, -1 / 300, -1 / 25, 1 / 22, 1 / 120, -1 / 20.0}, {1.6204, 1, 1.62, 1, 1.6204, 1}, {3, 4.5, 1.2, 4.5, 3, 50}, s)
         Ui.Run(Sub() main.ParaxialTrace.PerformClick())
@@ -129,7 +106,7 @@ Public Class ListingsTests
         Dim totals As New List(Of Double)
         Dim expected As New List(Of Double)
         For Each lens In {"listings-planoconvex.miviro", "listings-convexplano.miviro"}
-            Open(lens)
+            Ui.OpenLens("Lenses/" & lens)
             Ui.Run(Sub() Ui.MainForm.Seidel3abe.PerformClick())
             Ui.Settle()
             Assert.Equal("Seidel 3rd Order Aberration", Ui.Run(Function() Rout.Text))
@@ -154,7 +131,7 @@ Public Class ListingsTests
     <Fact>
     Public Sub RayTraceListsEachSurfaceAndReportsAMiss()
         Dim main = Ui.MainForm
-        Open("listings-singlet.miviro")
+        Ui.OpenLens("Lenses/listings-singlet.miviro")
         Ui.Run(Sub() main.RayTrace.PerformClick())
         Dim dialog = Ui.Run(Function() Global.MIVIRO.My.MyProject.Forms.RayTraceDialog)
         Dim text As String = Nothing, title As String = Nothing
@@ -208,7 +185,7 @@ Public Class ListingsTests
     ''' <summary>Tools › Surface sag lists z = c r² / (1 + √(1 − c² r²)) of a sphere, with r² = x² + y².</summary>
     <Fact>
     Public Sub SagListingOfASphere()
-        Open("listings-singlet.miviro")
+        Ui.OpenLens("Lenses/listings-singlet.miviro")
         Ui.Run(Sub() Ui.MainForm.MenuSag.PerformClick())
         Ui.Run(Sub()
                    Dim box = Global.MIVIRO.My.MyProject.Forms.SagBox
@@ -235,7 +212,7 @@ Public Class ListingsTests
     <Fact>
     Public Sub CopyOfTheListings()
         Dim main = Ui.MainForm
-        Open("listings-triplet.miviro")
+        Ui.OpenLens("Lenses/listings-triplet.miviro")
         Ui.Run(Sub() main.LensListButton.PerformClick())
         Ui.Settle()
         Assert.Equal("Lens Data", Ui.Run(Function() Rout.Text))
