@@ -95,8 +95,7 @@ Public Class CatalogAnalysisTests
         For g = 0 To glasses.Length - 1
             Dim f = glasses(g).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
             Dim k = f.Skip(8 + skipped).Take(6).Select(Function(x) Double.Parse(x, Globalization.CultureInfo.InvariantCulture)).ToArray()
-            ' Sellmeier: n² = 1 + Σ Bᵢλ²/(λ² − Cᵢ)
-            Dim idx = waves.Select(Function(w) Math.Sqrt(1 + k(0) * w * w / (w * w - k(3)) + k(1) * w * w / (w * w - k(4)) + k(2) * w * w / (w * w - k(5)))).ToArray()
+            Dim idx = waves.Select(Function(w) Sellmeier(w, k(0), k(1), k(2), k(3), k(4), k(5))).ToArray()
             Dim row = listed(g).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
             Assert.Equal(CStr(g + 1), row(0))
             Assert.Equal(f(0), row(1))

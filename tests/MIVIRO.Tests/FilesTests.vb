@@ -3,12 +3,6 @@ Imports MIVIRO.ComAnalysis
 
 ''' <summary>File menu: new lens, open, recent files, save, and the refusals a trial user meets.</summary>
 Public Class FilesTests
-    ''' <summary>N-BK7 from the Sellmeier coefficients of the SCHOTT catalog line.</summary>
-    Private Shared Function NBK7(ByVal um As Double) As Double
-        Dim w2 = um * um
-        Return Math.Sqrt(1 + 1.03961212 * w2 / (w2 - 0.00600069867) + 0.231792344 * w2 / (w2 - 0.0200179144) + 1.01046945 * w2 / (w2 - 103.560653))
-    End Function
-
     ''' <summary>Closes the lens editor without saving, so that the next test in the run finds no lens open.</summary>
     Private Shared Sub CloseEditor()
         If Ui.Run(Function() EditOpen) = 0 Then Return

@@ -32,12 +32,6 @@ Public Class SetupTests
         Return -1 / Trace(r, t, n, 1, r.Length - 1, 1, 0, 1)(1)
     End Function
 
-    ''' <summary>Schott N-BK7, Sellmeier formula with the maker's coefficients (wavelength in µm).</summary>
-    Private Shared Function NBK7(ByVal wl As Double) As Double
-        Dim l2 = wl * wl
-        Return Math.Sqrt(1 + 1.03961212 * l2 / (l2 - 0.00600069867) + 0.231792344 * l2 / (l2 - 0.0200179144) + 1.01046945 * l2 / (l2 - 103.560653))
-    End Function
-
     ''' <summary>Types into a box as a user does: it gets the focus, then each character reaches its KeyPress handler.</summary>
     Private Shared Sub Key(ByVal box As Control, ByVal text As String)
         Dim press = GetType(Control).GetMethod("OnKeyPress", BindingFlags.Instance Or BindingFlags.NonPublic)
