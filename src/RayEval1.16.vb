@@ -136,7 +136,9 @@ Partial Friend Class RayEval1
             YRayAim = 0.0 * SCY0
         End If
         ' RayInterFace is held at 1 while the chief ray is traced. Every exit after this point
-        ' puts back the analysis code, either from RayInterFacei or as a constant.
+        ' puts back the analysis code, either from RayInterFacei or as a constant. The trace
+        ' reads the analysis code from tempRayInterFace, where a ray fan leaves its own 11.
+        tempRayInterFace = RayInterFacei
         RayInterFace = 1
         Nstop = ASTOP
 

@@ -21,6 +21,17 @@ Public Class EvaluationTests
     Public Sub WavefrontMapOfTheSlowSingletFollowsTheExactTrace()
         Ui.OpenLens("Lenses/eval-slow.miviro")
         Try
+            ' Evaluate › Ray aberration numbers first, as after the program's start when no reference
+            ' sphere has been taken yet: the map after it must take its own.
+            Ui.Run(Sub() SphereEX = 0)
+            Ui.Dialogs.Enqueue(Sub(listing) listing.Close())
+            Ui.Run(Sub() Ui.MainForm.RayAbeForObj.PerformClick())
+            Ui.Run(Sub()
+                       Dim fan = Global.MIVIRO.My.MyProject.Forms.RayEval2
+                       fan.RayObjY(0).Text = "0"
+                       fan.ExeButton.PerformClick()
+                       fan.CloseButton.PerformClick()
+                   End Sub)
             Evaluate(Ui.MainForm.OPDmap, Sub(d)
                                              d.RayObjY.Text = "0" : d.Parm1Box.Text = "0"   ' on axis, at focus
                                              d.OptionButton(2).Checked = True               ' 64 x 64 pupil grid

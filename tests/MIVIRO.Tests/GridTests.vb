@@ -45,7 +45,7 @@ Public Class GridTests
                    Dim lambda As Double() = {0.58756, 0.48613, 0.65627}
                    For w = 1 To 3
                        ' Schott N-BK7 and Ohara S-BSL7, Sellmeier coefficients as the makers publish them.
-                       Dim bk7 = Sellmeier(lambda(w - 1), 1.03961212, 0.231792344, 1.01046945, 0.00600069867, 0.0200179144, 103.560653)
+                       Dim bk7 = NBK7(lambda(w - 1))
                        Dim bsl7 = Sellmeier(lambda(w - 1), 1.1515019, 0.118583612, 1.26301359, 0.010598413, -0.011822519, 129.617662)
                        Assert.Equal(bk7, Rn(3, w), 7) : Assert.Equal(bk7.ToString("0.000000"), Cell(5 + w, 3))
                        Assert.Equal(bsl7, Rn(5, w), 7) : Assert.Equal(bsl7.ToString("0.000000"), Cell(5 + w, 5))
@@ -248,28 +248,32 @@ Public Class GridTests
 
     ''' <summary>Clicks a cell and types into it.</summary>
     Private Sub TypeInto(ByVal col As Integer, ByVal row As Integer, ByVal keys As String)
-        Ui.Run(Sub()
-                   main.Lens.Focus()
-                   main.Lens.CurrentCell = main.Lens.Item(col, row)
-               End Sub)
+        Click(col, row, MouseButtons.Left)
         Type(keys)
     End Sub
 
     ''' <summary>
-    ''' A right click on a cell as the mouse sends it (button down and up at the cell's centre), then a
-    ''' click on the item of the menu that it opened.
+    ''' A click on a cell (column -1: the row's header) as the mouse sends it: button down and up at the
+    ''' cell's centre. A user clicks where he types, and so ends a menu that a window closed before left
+    ''' active: under Mono such a menu keeps every key (Application.KeyboardCapture) until a button is pressed.
     ''' </summary>
-    Private Sub RightClick(ByVal col As Integer, ByVal row As Integer, ByVal item As ToolStripMenuItem)
+    Private Sub Click(ByVal col As Integer, ByVal row As Integer, ByVal button As MouseButtons)
         Dim msg = GetType(Form).Assembly.GetType("System.Windows.Forms.Msg")
         Dim post = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage",
             BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        Dim down = If(button = MouseButtons.Left, &H201, &H204)
         Ui.Run(Sub()
                    Dim r = main.Lens.GetCellDisplayRectangle(col, row, False)
                    Dim at = New IntPtr((r.Y + r.Height \ 2) << 16 Or (r.X + r.Width \ 2))
-                   post.Invoke(Nothing, {main.Lens.Handle, [Enum].ToObject(msg, &H204), New IntPtr(2), at})
-                   post.Invoke(Nothing, {main.Lens.Handle, [Enum].ToObject(msg, &H205), IntPtr.Zero, at})
+                   post.Invoke(Nothing, {main.Lens.Handle, [Enum].ToObject(msg, down), New IntPtr(If(down = &H201, 1, 2)), at})
+                   post.Invoke(Nothing, {main.Lens.Handle, [Enum].ToObject(msg, down + 1), IntPtr.Zero, at})
                End Sub)
         Ui.Settle()
+    End Sub
+
+    ''' <summary>A right click on a cell, then a click on the item of the menu that it opened.</summary>
+    Private Sub RightClick(ByVal col As Integer, ByVal row As Integer, ByVal item As ToolStripMenuItem)
+        Click(col, row, MouseButtons.Right)
         Ui.Run(Sub()
                    Assert.True(item.Owner.Visible, item.Text & ": its menu did not open")
                    CType(item.Owner, ToolStripDropDown).Close()
@@ -277,11 +281,11 @@ Public Class GridTests
                End Sub)
     End Sub
 
-    ''' <summary>Clicks the row headers of the surfaces first to last.</summary>
+    ''' <summary>Clicks the row header of the first surface, then takes in the others to the last (as Shift+click does).</summary>
     Private Sub SelectRows(ByVal first As Integer, ByVal last As Integer)
+        Click(-1, first, MouseButtons.Left)
         Ui.Run(Sub()
-                   main.Lens.ClearSelection()
-                   For r = first To last
+                   For r = first + 1 To last
                        main.Lens.Rows(r).Selected = True
                    Next
                End Sub)
@@ -294,12 +298,6 @@ Public Class GridTests
         Type(value & "{ENTER}")
         Ui.Run(Sub() dlg.SetteiButton.PerformClick())
     End Sub
-
-    Private Shared Function Sellmeier(ByVal lambda As Double, ByVal b1 As Double, ByVal b2 As Double, ByVal b3 As Double,
-                                      ByVal c1 As Double, ByVal c2 As Double, ByVal c3 As Double) As Double
-        Dim l2 = lambda * lambda
-        Return Math.Sqrt(1 + b1 * l2 / (l2 - c1) + b2 * l2 / (l2 - c2) + b3 * l2 / (l2 - c3))
-    End Function
 
     ''' <summary>
     ''' Keys typed as a user does (SendKeys notation), one at a time, into the control that has the
