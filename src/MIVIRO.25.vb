@@ -551,7 +551,8 @@ Partial Friend Class MIVIRO
     Private Sub Lens_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles Lens.CellEndEdit
         ''
         ' Puts back the value Lens_CellValidated left, over the typed text that Mono stores after it.
-        If Lens.Item(e.ColumnIndex, e.RowIndex).Tag IsNot Nothing Then Lens.Item(e.ColumnIndex, e.RowIndex).Value = Lens.Item(e.ColumnIndex, e.RowIndex).Tag : Lens.Item(e.ColumnIndex, e.RowIndex).Tag = Nothing
+        Dim edited As DataGridViewCell = Lens.Item(e.ColumnIndex, e.RowIndex)
+        If edited.Tag IsNot Nothing Then edited.Value = edited.Tag : edited.Tag = Nothing
         If TempText <> "" Then
             ' Values 1 to 8 reset to 0. Zero and values outside 0 to 8 are left unchanged.
             If MessageForESC = 0 Then

@@ -26,11 +26,6 @@ Public Class CatalogAnalysisTests
                End Sub)
     End Sub
 
-    ''' <summary>What the message boxes said since message number from.</summary>
-    Private Shared Function Said(ByVal from As Integer) As String
-        Return String.Join("|", Ui.Messages.Skip(from))
-    End Function
-
     ''' <summary>Closes the result table and the dialog, as their Close and Cancel do, so the main window is enabled again.</summary>
     Private Shared Sub CloseDialogs()
         Ui.Run(Sub()

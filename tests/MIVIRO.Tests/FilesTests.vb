@@ -10,11 +10,6 @@ Public Class FilesTests
         Ui.Run(Sub() Ui.MainForm.EditClose.PerformClick())
     End Sub
 
-    ''' <summary>What the last step said in message boxes.</summary>
-    Private Shared Function Said(ByVal from As Integer) As String
-        Return String.Join("|", Ui.Messages.Skip(from))
-    End Function
-
     <Fact>
     Public Sub OpenReadsTheLensAndTheRecentListOpensItAgain()
         Dim main = Ui.MainForm

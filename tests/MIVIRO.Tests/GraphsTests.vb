@@ -208,7 +208,7 @@ Public Class GraphsTests
         Settle()
         Assert.Equal({"Not available for unregistered user.", "Not available for unregistered user.",
                       "Not available for unregistered user.", "Not available for Unregistered user.",
-                      "Not available for Unregistered user"}, Ui.Messages.Skip(seen).ToArray())
+                      "Not available for Unregistered user"}, Ui.MessagesSince(seen))
         Assert.False(File.Exists(saved))
         Ui.Run(Sub()
                    report.Close()

@@ -187,7 +187,7 @@ Public Class GridTests
         Dim before = Ui.Messages.Count
         SelectRows(1, 1)
         Ui.Run(Sub() main.EditPaste.PerformClick())
-        Assert.Equal({refusal}, Ui.Messages.Skip(before))
+        Assert.Equal({refusal}, Ui.MessagesSince(before))
         Assert.Equal(11S, Ui.Run(Function() Msurf))
     End Sub
 

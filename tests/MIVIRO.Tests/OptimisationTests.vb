@@ -38,10 +38,6 @@ Public Class OptimisationTests
         Return Ui.Run(Function() Application.OpenForms.OfType(Of F)().Single())
     End Function
 
-    Private Shared Function MessagesSince(ByVal count As Integer) As String()
-        Return Ui.Messages.Skip(count).ToArray()
-    End Function
-
     ''' <summary>Optimize › Variables and Merit function: entries are checked, listed with the merit value, saved and read back.</summary>
     <Fact>
     Public Sub SetupIsCheckedAndKeptInTheLensFile()

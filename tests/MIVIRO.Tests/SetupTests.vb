@@ -58,10 +58,6 @@ Public Class SetupTests
         Return Application.OpenForms.OfType(Of T)().First()
     End Function
 
-    Private Shared Function MessagesSince(ByVal count As Integer) As String()
-        Return Ui.Messages.Skip(count).ToArray()
-    End Function
-
     ''' <summary>Edit › Paraxial setup: F-number, stop surface, magnification and object height are taken; the boxes,
     ''' the main window and the lens follow.</summary>
     <Fact>

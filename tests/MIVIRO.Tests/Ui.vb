@@ -115,6 +115,16 @@ Friend Module Ui
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
+    ''' <summary>What the message boxes said since message number from, in order.</summary>
+    Public Function MessagesSince(ByVal from As Integer) As String()
+        Return Messages.Skip(from).ToArray()
+    End Function
+
+    ''' <summary>The same, joined by "|".</summary>
+    Public Function Said(ByVal from As Integer) As String
+        Return String.Join("|", MessagesSince(from))
+    End Function
+
     ''' <summary>Lets the program's thread handle what is waiting (paints, timers, dialogs).</summary>
     Public Sub Settle()
         Run(Sub() Application.DoEvents())
