@@ -17,4 +17,15 @@ Public Class Start
                    Assert.Equal(4.9, Th(2), 12)
                End Sub)
     End Sub
+
+    ''' <summary>File › Calculator and File › NotePad start their host programs and leave the program running.</summary>
+    <Fact>
+    Public Sub CalculatorAndNotepadLeaveTheProgramRunning()
+        Dim from = Ui.Messages.Count
+        Ui.Run(Sub()
+                   Ui.MainForm.Dentaku(7).PerformClick()
+                   Ui.MainForm.Memocho(8).PerformClick()
+               End Sub)
+        Assert.Equal("", Ui.Said(from))
+    End Sub
 End Class
