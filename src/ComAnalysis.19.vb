@@ -245,13 +245,13 @@ Partial Module ComAnalysis
                 ' AK1 is the product of the signs of both indices and of the incidence cosine. A
                 ' negative index marks a reflecting medium, so for 1 then -1.5 with DDD1 = 0.9,
                 ' AK1 = -1 and the refracted cosine turns back.
-                AK1 = DEFINI.Rn((I - 1), 1) / Math.Abs(DEFINI.Rn((I - 1), 1))
-                AK1 = AK1 * DEFINI.Rn(I, 1) / Math.Abs(DEFINI.Rn(I, 1))
+                AK1 = DEFINI.Rn((I - 1), IW) / Math.Abs(DEFINI.Rn((I - 1), IW))
+                AK1 = AK1 * DEFINI.Rn(I, IW) / Math.Abs(DEFINI.Rn(I, IW))
                 AK1 = AK1 * DDD1 / Math.Abs(DDD1)
                 ' Snell's law gives the squared cosine of the refracted angle as 1 - (n1/n2)^2 (1
                 ' - cos^2 i). For n1 = 1.5, n2 = 1 and cos i = 0.6, this is 1 - 2.25*0.64 = -0.44,
                 ' which is total internal reflection and is reported as IERR 4.
-                SIN2D1 = 1.0# - DEFINI.Rn((I - 1), 1) * DEFINI.Rn((I - 1), 1) / (DEFINI.Rn(I, 1) * DEFINI.Rn(I, 1)) * (1.0# - DDD1 * DDD1)
+                SIN2D1 = 1.0# - DEFINI.Rn((I - 1), IW) * DEFINI.Rn((I - 1), IW) / (DEFINI.Rn(I, IW) * DEFINI.Rn(I, IW)) * (1.0# - DDD1 * DDD1)
                 If SIN2D1 < 0.0# Then
                     IERR = 4
                     Exit For

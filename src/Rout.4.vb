@@ -184,13 +184,13 @@ ErrorHandler:
             Moji = Moji & keyword & vbCrLf
         Next i
 
-        'クリップボードにコピー
-        My.Computer.Clipboard.Clear()
-        My.Computer.Clipboard.SetText(Moji)
-
-        ' Flag 0 shows the copy notice and then redraws the window. Any other flag only builds the
-        ' text and copies it.
+        ' Flag 0 copies the text, shows the copy notice and then redraws the window. Any other
+        ' flag only builds the text.
         If WindowOutFlag = 0 Then
+
+            'クリップボードにコピー
+            My.Computer.Clipboard.Clear()
+            My.Computer.Clipboard.SetText(Moji)
 
             'カーソルを元に戻す
             System.Windows.Forms.Cursor.Current = Cursors.Default

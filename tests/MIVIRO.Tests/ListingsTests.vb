@@ -182,6 +182,33 @@ Public Class ListingsTests
         Assert.True(Ui.Run(Function() main.Enabled))
     End Sub
 
+    ''' <summary>
+    ''' A ray traced at the second wavelength (F) through the N-BK7 singlet: its refraction angles obey Snell's law
+    ''' with the indices of that wavelength.
+    ''' </summary>
+    <Fact>
+    Public Sub RayTraceRefractionAnglesAtTheTracedWavelength()
+        Ui.OpenLens("Lenses/files-singlet.miviro")
+        Ui.Run(Sub() Ui.MainForm.RayTrace.PerformClick())
+        Dim dialog = Ui.Run(Function() Global.MIVIRO.My.MyProject.Forms.RayTraceDialog)
+        Dim text As String = Nothing
+        Ui.Dialogs.Enqueue(Sub(w) w.BeginInvoke(Sub()
+                                                    text = Listing(w, "RayMemoClip", 1)
+                                                    w.Close()
+                                                End Sub))
+        Ui.Run(Sub()
+                   dialog.RayObjY.Text = "0" : dialog.RayRefY.Text = "0.7" : dialog.RayRefX.Text = "0" : dialog.WaveNbr.Text = "2"
+                   dialog.ExeButton.PerformClick()
+                   dialog.CloseButton.PerformClick()
+               End Sub)
+        Dim n = {1, NBK7(0.48613), 1}
+        For k = 1 To 2
+            Dim angles = Numbers(Row(text, CStr(k)))
+            Dim incident = angles(7) * Math.PI / 180
+            Assert.Equal(Math.Asin(n(k - 1) / n(k) * Math.Sin(incident)) * 180 / Math.PI, angles(8), 4)
+        Next
+    End Sub
+
     ''' <summary>Tools › Surface sag lists z = c r² / (1 + √(1 − c² r²)) of a sphere, with r² = x² + y².</summary>
     <Fact>
     Public Sub SagListingOfASphere()
@@ -203,6 +230,20 @@ Public Class ListingsTests
             Assert.Equal(2.0 * k, values(1), 6)
             Assert.Equal(c * r2 / (1 + Math.Sqrt(1 - c ^ 2 * r2)), values(3), 6)
         Next
+    End Sub
+
+    ''' <summary>Showing the sag listing leaves the clipboard as it was, and a trial user's Copy of it is refused.</summary>
+    <Fact>
+    Public Sub SagListingLeavesTheClipboardAlone()
+        Ui.OpenLens("Lenses/listings-singlet.miviro")
+        Ui.Run(Sub() My.Computer.Clipboard.SetText("kept"))
+        Ui.Run(Sub() Ui.MainForm.MenuSag.PerformClick())
+        Ui.Run(Sub() Global.MIVIRO.My.MyProject.Forms.SagBox.ExeButton.PerformClick())
+        Ui.Settle()
+        Ui.Run(Sub() Rout.Copy.PerformClick())
+        Ui.Run(Sub() Rout.Close())
+        Assert.Equal("'Copy' does not work for unregistered user.", Ui.Messages.Last())
+        Assert.Equal("kept", Ui.Run(Function() My.Computer.Clipboard.GetText()))
     End Sub
 
     ''' <summary>
