@@ -26,14 +26,20 @@ Partial Module ComAnalysis
         ' RayStopYtoX solves Y with X held at 0, then X with that Y. The result is exact on the
         ' two axes of the stop; elsewhere the X search moves the ray in Y, and its rim shortcuts
         ' accept points up to 0.001 away, so what is left is removed below by Newton steps on the
-        ' surface-1 point, the derivatives taken by finite differences.
+        ' surface-1 point, the derivatives taken by finite differences. Its rim checks refuse
+        ' points off axis that lie inside the stop (the sagittal rim ray falls short of its edge),
+        ' so a point it refuses inside Clap(ASTOP) is found by the Newton steps from the chief ray.
         RayStopYtoX(IW, FY, FX, FZ, Ystp, Xstp, IRTN, PrinFlag)
-        If IRTN <> 0 Then Exit Sub
+        If IRTN <> 0 And Sqrt(Ystp ^ 2 + Xstp ^ 2) > CLAPEND Then Exit Sub
+        KK = 0
+        If IRTN <> 0 Then
+            IRTN = 0
+            TSKEWstop(IW, KK, FY, FX, FZ, Chief1, 0.0#, ICENT, CLAPEND, PrinFlag)
+        End If
 
-        ' Ray still holds the ray RayStopYtoX traced last; row 1 is its surface-1 point.
+        ' Ray still holds the ray traced last; row 1 is its surface-1 point.
         Y1 = Ray(1, 1)
         X1 = Ray(1, 2)
-        KK = 0
         H = Clap(1) * 0.00001
         For K = 0 To NCENT
             ' Ray(ASTOP) is valid when the trace got past the stop.

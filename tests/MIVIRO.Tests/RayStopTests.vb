@@ -33,4 +33,26 @@ Public Class RayStopTests
                    Next
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub RayFanFindsTheSagittalRayAtTheStopEdgeOffAxis()
+        ' Lenses/raystop-triplet10.miviro: stop at surface 3, field 10 degrees. Evaluate › Ray Fan
+        ' Numeric Analysis at field 1.0, X fan from 1.0 down to 0 in 2 rays: the first is aimed at
+        ' the stop's edge (x = Clap(3), y = 0), which every surface passes.
+        Ui.OpenLens("Lenses/raystop-triplet10.miviro")
+        Ui.Dialogs.Enqueue(Sub(listing) listing.Close())
+        Ui.Run(Sub() Ui.MainForm.RayAbeForObj.PerformClick())
+        Ui.Run(Sub()
+                   Dim d = Global.MIVIRO.My.MyProject.Forms.RayEval2
+                   d.RayObjY(0).Text = "1"
+                   d.RayXloBox.Text = "0" : d.RayXupBox.Text = "1" : d.RayXNbrBox.Text = "2"
+                   d.ExeButton.PerformClick()
+                   d.CloseButton.PerformClick()
+               End Sub)
+        Ui.Run(Sub()
+                   Assert.Equal(0, CInt(FanXErCode(0, 1, 1)))
+                   Assert.Equal(Clap(ASTOP), XFanXref(1), 6)
+                   Assert.Equal(0.0, XFanYref(1), 6)
+               End Sub)
+    End Sub
 End Class
