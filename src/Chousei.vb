@@ -870,8 +870,9 @@ continue_CHOUSEI_keydown:
                 MsgBox("開始面番号、最終面番号が正しく指定されていません。", MsgBoxStyle.OkOnly, AppName)
             End If
         Else
-            ' This check uses BubunFocus from the previous BubunOld run, because BubunOld for the
-            ' current entries only runs at the end of this block.
+            ' BubunOld runs before the sign check so that BubunFocus matches the current surface
+            ' range.
+            BubunOld()
             temp = BubunFocus * BubunTargetV
             If scaletype = 1 Then
                 If BubunTargetV <= 0 Then
@@ -900,7 +901,6 @@ continue_CHOUSEI_keydown:
             End If
             ' BubunOld must come before BubunNew, since BubunNew reads BubunFocus when the target
             ' is a focal length.
-            BubunOld()
             BubunNew()
             Ctarget.Focus()
         End If
@@ -1225,6 +1225,7 @@ continue_CHOUSEI_keydown:
                 End If
                 MsgBox(messa, , AppName)
             Else
+                BubunOld()
                 temp = BubunFocus * BubunTargetV
                 If scaletype = 1 Then
                     If BubunTargetV <= 0 Then
@@ -1253,7 +1254,6 @@ continue_CHOUSEI_keydown:
                         Exit Sub
                     End If
                 End If
-                BubunOld()
                 BubunNew()
 
                 ' The grid is hidden while Rewrite fills its cells. It is shown again even when

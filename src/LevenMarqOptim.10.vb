@@ -9,27 +9,6 @@ Partial Friend Class LevenMarqOptim
 
     Private Sub LMexeButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles LMexeButton.Click
 
-        OptimHyouji.Enabled = False
-
-        Me.Enabled = False
-        EscButton.Enabled = True
-        DlsIterMax.Enabled = False
-        DampIniBox.Enabled = False
-        DampScaleBox.Enabled = False
-        MuValBox.Enabled = False
-        IterImproveBox.Enabled = False
-        EscIterMaxBox.Enabled = False
-        EscapeHsBox.Enabled = False
-        EscHscaleBox.Enabled = False
-        EscapeWsBox.Enabled = False
-        EscWscaleBox.Enabled = False
-        EscapeDtTBox.Enabled = False
-        Frame1.Enabled = False
-        _LDrawButton_0.Enabled = False
-        _LdrawButton_1.Enabled = False
-        MainMenu1.Enabled = False
-        ControlBox = False 'OFF
-
         ' DLSflag 1 selects Leven-Marquardt, IoptimFlag 0 forbids a restart, and IoptimState 3
         ' marks the state right after this optimisation.
         DLSflag = 1 'Leven_Machは1
@@ -273,6 +252,27 @@ Partial Friend Class LevenMarqOptim
                 Exit Sub
             End If
         End If 'グローバル最適化の場合の項目入力
+
+        OptimHyouji.Enabled = False
+
+        Me.Enabled = False
+        EscButton.Enabled = True
+        DlsIterMax.Enabled = False
+        DampIniBox.Enabled = False
+        DampScaleBox.Enabled = False
+        MuValBox.Enabled = False
+        IterImproveBox.Enabled = False
+        EscIterMaxBox.Enabled = False
+        EscapeHsBox.Enabled = False
+        EscHscaleBox.Enabled = False
+        EscapeWsBox.Enabled = False
+        EscWscaleBox.Enabled = False
+        EscapeDtTBox.Enabled = False
+        Frame1.Enabled = False
+        _LDrawButton_0.Enabled = False
+        _LdrawButton_1.Enabled = False
+        MainMenu1.Enabled = False
+        ControlBox = False 'OFF
 
         'Ncの代入
         If Nwave >= 3 Then

@@ -15,29 +15,6 @@ Partial Friend Class NelderMeadOptim
         Dim jV As Short
         Dim Ab As Double
 
-        ' Lock every input and the window's close box, so settings cannot change while the run is
-        ' set up. The counterpart block after the run unlocks them again.
-        MIVIRO.Enabled = False
-        OptimHyouji.Enabled = False
-        Me.Enabled = False
-        EscButton.Enabled = True
-        TextBox_Iters.Enabled = False
-        VariScopeBox.Enabled = False
-        CvScopeBox.Enabled = False
-        ThScopeBox.Enabled = False
-        ConicScopeBox.Enabled = False
-        CoefScopeBox.Enabled = False
-        N1ScopeBox.Enabled = False
-        NVScopeBox.Enabled = False
-        Frame1.Enabled = False
-
-        RanButton.Item(0).Enabled = False
-        RanButton.Item(1).Enabled = False
-        CloseButton.Enabled = False
-        MainMenu1.Enabled = False
-
-        ControlBox = False
-
         DLSflag = 0
         IoptimFlag = 0
         IoptimState = 3
@@ -189,6 +166,28 @@ Partial Friend Class NelderMeadOptim
                 EscapeDtTBox.Focus() : Exit Sub
             End If
         End If
+        ' Lock every input and the window's close box, so settings cannot change while the run is
+        ' set up. The counterpart block after the run unlocks them again.
+        MIVIRO.Enabled = False
+        OptimHyouji.Enabled = False
+        Me.Enabled = False
+        EscButton.Enabled = True
+        TextBox_Iters.Enabled = False
+        VariScopeBox.Enabled = False
+        CvScopeBox.Enabled = False
+        ThScopeBox.Enabled = False
+        ConicScopeBox.Enabled = False
+        CoefScopeBox.Enabled = False
+        N1ScopeBox.Enabled = False
+        NVScopeBox.Enabled = False
+        Frame1.Enabled = False
+
+        RanButton.Item(0).Enabled = False
+        RanButton.Item(1).Enabled = False
+        CloseButton.Enabled = False
+        MainMenu1.Enabled = False
+
+        ControlBox = False
         ' AbbeV is refreshed only with three or more wavelengths. The check at the top rejects any
         ' NV variable below that, so NV never reads a stale AbbeV.
         If Nwave >= 3 Then

@@ -154,6 +154,27 @@ Public Class OptimisationTests
         Assert.True(Ui.Run(Function() main.Enabled))
     End Sub
 
+    ''' <summary>A refused DLS entry gives the dialog back, so the corrected value can be run.</summary>
+    <Fact>
+    Public Sub DlsEntryRefusedGivesTheDialogBack()
+        OpenLens("optim-singlet-efl.miviro")
+        Ui.Run(Sub() Ui.MainForm.MenuDlsOptim.PerformClick())
+        Dim l = Dialog(Of Global.MIVIRO.LevenMarqOptim)()
+        Dim said = Ui.Messages.Count
+        Ui.Run(Sub()
+                   l.DlsIterMax.Text = "0"
+                   l.LMexeButton.PerformClick()
+               End Sub)
+        Assert.Equal({"Number of iterations must be larger than 0."}, MessagesSince(said))
+        Assert.Equal({True, True, True, True}, Ui.Run(Function() {l.Enabled, l.DlsIterMax.Enabled, l.MainMenu1.Enabled, l.ControlBox}))
+        Ui.Run(Sub()
+                   l.DlsIterMax.Text = "30"
+                   l.LMexeButton.PerformClick()
+               End Sub)
+        Assert.StartsWith("Exec Finished. Iterations:", Ui.Run(Function() l.Label_msg.Text))
+        Ui.Run(Sub() l.CloseButton.PerformClick())
+    End Sub
+
     ''' <summary>What a trial user and an empty setup are refused: ten variables and ten elements at most, no Simplex nor Global Explorer, no DLS run without elements.</summary>
     <Fact>
     Public Sub TrialLimitsAndAnEmptySetupAreRefused()

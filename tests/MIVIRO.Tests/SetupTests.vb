@@ -227,6 +227,29 @@ Public Class SetupTests
         Assert.Equal({"Lens data updated", "Lens data updated"}, MessagesSince(before))
     End Sub
 
+    ''' <summary>Both scaling buttons check the target against the focal length of the surfaces now named, not of
+    ''' those an earlier run left: surfaces 2-3 (negative) tried at -50, then the whole lens (positive) updated to 50.</summary>
+    <Fact>
+    Public Sub ScalingButtonsCheckTheNamedSurfaces()
+        Dim main = Ui.MainForm
+        Ui.OpenLens("Lenses/setup-doublet.miviro")
+        Dim before = Ui.Messages.Count
+        Ui.Run(Sub() main.EflScaling.PerformClick())
+        Ui.Run(Sub()
+                   Dim c = Opened(Of Global.MIVIRO.Chousei)()
+                   Key(c.StartNbr, "2")
+                   Key(c.Ctarget, "-50")
+                   c.ExecButton.Focus()
+                   c.ExecButton.PerformClick()
+                   Key(c.StartNbr, "1")
+                   Key(c.Ctarget, "50")
+                   c.ExeUpdButton.Focus()
+                   c.ExeUpdButton.PerformClick()
+               End Sub)
+        Assert.Equal({"Lens data updated"}, MessagesSince(before))
+        Assert.Equal(50.0, Ui.Run(Function() SysEFL), 8)
+    End Sub
+
     ''' <summary>Scaling refuses a focal length of the other sign, a factor of zero and a surface range that runs
     ''' backwards, and leaves the lens as it was.</summary>
     <Fact>
