@@ -31,8 +31,6 @@ Partial Friend Class LevenMarqOptim
             End If
             ' Each early exit closes this dialog and both result windows and re-enables the main
             ' form, because nothing has run yet.
-            ' Mono keeps a disabled form open on Close, so each early exit enables it first.
-            Me.Enabled = True
             Me.Close()
             OptimHyouji.Close()
             Mout.Close()
@@ -46,7 +44,6 @@ Partial Friend Class LevenMarqOptim
             Else
                 MsgBox("変数が設定されていません", MsgBoxStyle.Critical)
             End If
-            Me.Enabled = True
             Me.Close()
             OptimHyouji.Close()
             Mout.Close()
@@ -72,7 +69,6 @@ Partial Friend Class LevenMarqOptim
             End If
 
 
-            Me.Enabled = True
             Me.Close()
             OptimHyouji.Close()
             Mout.Close()
@@ -92,7 +88,6 @@ Partial Friend Class LevenMarqOptim
                     MsgBox("NVを変数とする場合は、波長数が 3以上 であることが必要です。")
                 End If
 
-                Me.Enabled = True
                 Me.Close()
                 OptimHyouji.Close()
                 Mout.Close()

@@ -26,8 +26,8 @@ Partial Friend Class NelderMeadOptim
             Else
                 MsgBox("評価関数が設定されていません、または評価関数はDSPモードの要素だけで構成されています。", MsgBoxStyle.Critical)
             End If
-            ' Every early exit closes the output windows and re-enables MIVIRO. MIVIRO was disabled
-            ' above, and without this the main window would stay locked.
+            ' Every early exit closes the output windows and re-enables MIVIRO. MIVIRO was disabled when
+            ' this dialog opened, and without this the main window would stay locked.
             Me.Close()
             OptimHyouji.Close()
             Mout.Close()
