@@ -9,27 +9,6 @@ Partial Friend Class LevenMarqOptim
 
     Private Sub LMexeButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles LMexeButton.Click
 
-        OptimHyouji.Enabled = False
-
-        Me.Enabled = False
-        EscButton.Enabled = True
-        DlsIterMax.Enabled = False
-        DampIniBox.Enabled = False
-        DampScaleBox.Enabled = False
-        MuValBox.Enabled = False
-        IterImproveBox.Enabled = False
-        EscIterMaxBox.Enabled = False
-        EscapeHsBox.Enabled = False
-        EscHscaleBox.Enabled = False
-        EscapeWsBox.Enabled = False
-        EscWscaleBox.Enabled = False
-        EscapeDtTBox.Enabled = False
-        Frame1.Enabled = False
-        _LDrawButton_0.Enabled = False
-        _LdrawButton_1.Enabled = False
-        MainMenu1.Enabled = False
-        ControlBox = False 'OFF
-
         ' DLSflag 1 selects Leven-Marquardt, IoptimFlag 0 forbids a restart, and IoptimState 3
         ' marks the state right after this optimisation.
         DLSflag = 1 'Leven_Machは1
@@ -52,8 +31,6 @@ Partial Friend Class LevenMarqOptim
             End If
             ' Each early exit closes this dialog and both result windows and re-enables the main
             ' form, because nothing has run yet.
-            ' Mono keeps a disabled form open on Close, so each early exit enables it first.
-            Me.Enabled = True
             Me.Close()
             OptimHyouji.Close()
             Mout.Close()
@@ -67,7 +44,6 @@ Partial Friend Class LevenMarqOptim
             Else
                 MsgBox("変数が設定されていません", MsgBoxStyle.Critical)
             End If
-            Me.Enabled = True
             Me.Close()
             OptimHyouji.Close()
             Mout.Close()
@@ -93,7 +69,6 @@ Partial Friend Class LevenMarqOptim
             End If
 
 
-            Me.Enabled = True
             Me.Close()
             OptimHyouji.Close()
             Mout.Close()
@@ -113,7 +88,6 @@ Partial Friend Class LevenMarqOptim
                     MsgBox("NVを変数とする場合は、波長数が 3以上 であることが必要です。")
                 End If
 
-                Me.Enabled = True
                 Me.Close()
                 OptimHyouji.Close()
                 Mout.Close()
@@ -273,6 +247,27 @@ Partial Friend Class LevenMarqOptim
                 Exit Sub
             End If
         End If 'グローバル最適化の場合の項目入力
+
+        OptimHyouji.Enabled = False
+
+        Me.Enabled = False
+        EscButton.Enabled = True
+        DlsIterMax.Enabled = False
+        DampIniBox.Enabled = False
+        DampScaleBox.Enabled = False
+        MuValBox.Enabled = False
+        IterImproveBox.Enabled = False
+        EscIterMaxBox.Enabled = False
+        EscapeHsBox.Enabled = False
+        EscHscaleBox.Enabled = False
+        EscapeWsBox.Enabled = False
+        EscWscaleBox.Enabled = False
+        EscapeDtTBox.Enabled = False
+        Frame1.Enabled = False
+        _LDrawButton_0.Enabled = False
+        _LdrawButton_1.Enabled = False
+        MainMenu1.Enabled = False
+        ControlBox = False 'OFF
 
         'Ncの代入
         If Nwave >= 3 Then
