@@ -167,7 +167,7 @@ Continue1:
                         ' A matching entry with fewer wavelengths than Nwave is updated; one with
                         ' as many or more is left alone. The first entry with fewer wavelengths
                         ' wins, even after an entry marked 0.
-                        If GLname(idx) = GLnameC(GlIndex) Then
+                        If Mid(GLname(idx), 2) = GLnameC(GlIndex) Then
                             If GLnbrWave(GlIndex) < Nwave Then
                                 addGL = GlIndex
                                 Exit For
@@ -198,7 +198,7 @@ Continue1:
                 If GLcount >= 200 Then GoTo Continue4
                 'Add glass which is not registered
                 GLcount = GLcount + 1
-                GLnameC(GLcount) = GLname(idx)
+                GLnameC(GLcount) = Mid(GLname(idx), 2)
                 GLnbrWave(GLcount) = Nwave
                 GLindx(GLcount, 1) = Rn(idx, 1)
                 GLindx(GLcount, 2) = Rn(idx, 2)

@@ -24,11 +24,11 @@ Partial Module DEFINI
 			ErFlg = 1
 			Exit Sub
 		End If
-		Fnode = (D - 1) / C / Rn(CInt(i - 1), 1)
-		Bnode = (1 - A) / C / Rn(CInt(j), 1)
+		Fnode = (D - 1) / C * Rn(CInt(i - 1), 1)
+		Bnode = (1 - A) / C * Rn(CInt(j), 1)
 		Focal = -Rn(CInt(j), 1) / C
-		Ffocus = D / C / Rn(CInt(i - 1), 1)
-		Bfocus = -A / C / Rn(CInt(j), 1)
+		Ffocus = D / C * Rn(CInt(i - 1), 1)
+		Bfocus = -A / C * Rn(CInt(j), 1)
 		If Flag = -2 Then
 			If C <> 0 Then
 				OpPar = -1.0E+15

@@ -77,7 +77,7 @@ Partial Module DEFINI
                 End If
                 FileClose(5)
                 InZdtError = 2
-                End
+                GoTo Exit_Sub1
             End If
             ' The Lite cap applies on top of the edition range above.
             If DemoFlag <> 0 And (Msurf - 1) > DemoLimLensNbr2 Then

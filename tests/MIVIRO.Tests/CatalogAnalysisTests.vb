@@ -10,6 +10,10 @@ Public Class CatalogAnalysisTests
     ' The two-group lens of Lenses/catmisc-twogroup.miviro: radii, thicknesses and indices (d line).
     Private Shared ReadOnly R As Double() = {50, -50, -40, 200}
     Private Shared ReadOnly N As Double() = {1.5168, 1, 1.62004, 1}
+    ' The cemented doublet of Lenses/catmisc-doublet.miviro (N-BAF10 / N-SF6, d line), from surface 0.
+    Private Shared ReadOnly DoubletR As Double() = {0, 63, -45, -180}
+    Private Shared ReadOnly DoubletT As Double() = {0, 5, 2.5}
+    Private Shared ReadOnly DoubletN As Double() = {1, 1.67003, 1.80518, 1}
 
     Private Shared ReadOnly Property Forms As Global.MIVIRO.My.MyProject.MyForms
         Get
@@ -56,6 +60,24 @@ Public Class CatalogAnalysisTests
     Private Shared Function Efl(ByVal first As Integer, ByVal last As Integer, ByVal gaps As Double()) As Double
         Dim p1 = (N(first - 1) - 1) / R(first - 1), p2 = (1 - N(first - 1)) / R(last - 1)
         Return 1 / (p1 + p2 - gaps(first) / N(first - 1) * p1 * p2)
+    End Function
+
+    ''' <summary>
+    ''' A y-nu trace through surfaces first..last of the doublet of a ray parallel to the axis at height 1, sent
+    ''' forward (dir 1) or back from the image side (dir -1): where it crosses the axis (the back or front focus)
+    ''' and the principal point, both from the last (or first) surface.
+    ''' </summary>
+    Private Shared Function Cardinal(ByVal first As Integer, ByVal last As Integer, ByVal dir As Integer) As Double()
+        Dim y = 1.0, nu = 0.0, s = If(dir > 0, first, last)
+        Do
+            nu -= dir * y * (DoubletN(s) - DoubletN(s - 1)) / DoubletR(s)
+            If s = If(dir > 0, last, first) Then Exit Do
+            Dim g = If(dir > 0, s, s - 1)
+            y += dir * DoubletT(g) * nu / DoubletN(g)
+            s += dir
+        Loop
+        Dim n = DoubletN(If(dir > 0, last, first - 1))
+        Return {-y * n / nu, (1 - y) * n / nu}
     End Function
 
     ''' <summary>Edit › Glass catalog › Schott / Ohara list every glass of the shipped catalog with the indices its own formula gives.</summary>
@@ -127,21 +149,71 @@ Public Class CatalogAnalysisTests
         Ui.Run(Sub() main.MyCtlgSave.PerformClick())
         Assert.Equal("Added " & glass & " to MyCatalog.", Said(from))
         Dim written = File.ReadAllLines(catalog).Last().Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
-        Assert.Equal({glass, "1", "1.6200400"}, written)
+        Assert.Equal({glass.Substring(1), "1", "1.6200400"}, written)
         ' The file was read back: the glass stands in the list the grid's glass lookup searches.
-        Ui.Run(Sub() Assert.Equal(glass, GLnameC(GLcount)))
+        Ui.Run(Sub() Assert.Equal(glass.Substring(1), GLnameC(GLcount)))
         Ui.Run(Sub() Assert.Equal(1.62004, GLindx(GLcount, 1), 7))
 
         Ui.Run(Sub() main.MyCatalog.PerformClick())
         Ui.Run(Sub()
                    Assert.True(Forms.ELSMSG.Visible)
                    Assert.Equal("MIVIRO_MyGlassCatalog", Forms.ELSMSG.Text)
-                   Assert.Contains(glass, FileText)
+                   Assert.Contains(glass.Substring(1), FileText)
                End Sub)
         ' A second Add finds the glass registered with as many wavelengths and changes nothing.
         from = Ui.Messages.Count
         Ui.Run(Sub() main.MyCtlgSave.PerformClick())
         Assert.Equal("No data updated.", Said(from))
+    End Sub
+
+    ''' <summary>A glass added to My catalog is found by its name typed without the "_" in a glass cell, and becomes that user glass.</summary>
+    <Fact>
+    Public Sub AGlassAddedToMyCatalogIsFoundByItsTypedName()
+        Dim main = Ui.MainForm
+        File.WriteAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sav", "MyGlassCtlg"), {"VER 330(Fixed line)", "$User Private Glass"})
+        Dim glass = "V" & DateTime.Now.Ticks.ToString().Substring(8)
+        Dim lens = Path.Combine(Path.GetTempPath(), "catmisc-mycatalog.miviro")
+        File.WriteAllText(lens, File.ReadAllText("Lenses/catmisc-twogroup.miviro").Replace(" F2 ", " _" & glass & " "))
+        Ui.OpenLens(lens)
+        Ui.Run(Sub() main.MyCtlgSave.PerformClick())
+        Dim from = Ui.Messages.Count
+        TypeGlass(1, glass)
+        Assert.Equal("", Said(from))
+        Ui.Run(Sub()
+                   Assert.Equal("_" & glass, GLname(1)) : Assert.Equal("_" & glass, main.Lens.Item(4, 1).Value)
+                   Assert.Equal(1.62004, Rn(1, 1)) : Assert.Equal("1.620040", main.Lens.Item(6, 1).Value)
+               End Sub)
+    End Sub
+
+    ''' <summary>Clicks the glass cell of a surface and types the name and Enter into it, as a user does.</summary>
+    Private Shared Sub TypeGlass(ByVal row As Integer, ByVal name As String)
+        Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        Dim xplat = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI"), msg = GetType(Form).Assembly.GetType("System.Windows.Forms.Msg")
+        Dim post = xplat.GetMethod("PostMessage", flags, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        Dim parse = GetType(SendKeys).GetMethod("Parse", flags)
+        Dim keys = CType(GetType(SendKeys).GetField("keys", flags).GetValue(Nothing), Collections.Queue)
+        Ui.Run(Sub()
+                   Dim grid = Ui.MainForm.Lens, r = grid.GetCellDisplayRectangle(4, row, False)
+                   Dim at = New IntPtr((r.Y + r.Height \ 2) << 16 Or (r.X + r.Width \ 2))
+                   grid.Focus()
+                   post.Invoke(Nothing, {grid.Handle, [Enum].ToObject(msg, &H201), New IntPtr(1), at})
+                   post.Invoke(Nothing, {grid.Handle, [Enum].ToObject(msg, &H202), IntPtr.Zero, at})
+               End Sub)
+        Ui.Settle()
+        For Each key In name.Select(Function(c) CStr(c)).Concat({"{ENTER}"})
+            Ui.Run(Sub()
+                       parse.Invoke(Nothing, {key})
+                       Dim target = Application.OpenForms.Cast(Of Form)().SelectMany(Function(f) Ui.AllControls(f)).First(Function(c) c.Focused)
+                       xplat.GetMethod("SendInput", flags).Invoke(Nothing, {target.Handle, keys})
+                       keys.Clear()
+                   End Sub)
+            Ui.Settle()
+        Next
+        ' A message the name brings is answered before the test reads the grid.
+        For i = 1 To 100
+            If Not Ui.Run(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso f.Visible)) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
     End Sub
 
     ''' <summary>Tools › Component › Every lens unit lists each group of a two-group lens with its own paraxial focal length.</summary>
@@ -162,6 +234,29 @@ Public Class CatalogAnalysisTests
                        Assert.Equal(Efl(first, last, gaps), DataMemory(g + 1, 7), 9)
                        ' back focus: behind the group's last surface, for an object at infinity
                        Assert.Equal(ImageDistance(first, last, gaps, Double.PositiveInfinity), DataMemory(g + 1, 6), 9)
+                   Next
+               End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Tools › Component › Every lens unit on a cemented doublet: each element, with glass on one side, and the
+    ''' doublet have the principal points and foci of a paraxial trace.
+    ''' </summary>
+    <Fact>
+    Public Sub ComponentAnalysisOfTheElementsOfACementedDoublet()
+        Dim main = Ui.MainForm
+        Ui.OpenLens("Lenses/catmisc-doublet.miviro")
+        Ui.Run(Sub() main.BubunAllUnit.PerformClick())
+        Ui.Run(Sub()
+                   Assert.Equal(3S, MaxDataMemory)
+                   For Each g In {1, 2, 3}
+                       Dim first = {1, 2, 1}(g - 1), last = {2, 3, 3}(g - 1)
+                       Assert.Equal({first, last}, {CInt(DataMemory(g, 1)), CInt(DataMemory(g, 2))})
+                       Dim front = Cardinal(first, last, -1), back = Cardinal(first, last, 1)
+                       Assert.Equal(front(1), DataMemory(g, 3), 6)
+                       Assert.Equal(back(1), DataMemory(g, 4), 6)
+                       Assert.Equal(front(0), DataMemory(g, 5), 6)
+                       Assert.Equal(back(0), DataMemory(g, 6), 6)
                    Next
                End Sub)
     End Sub

@@ -113,6 +113,22 @@ Public Class FilesTests
         CloseEditor()
     End Sub
 
+    ''' <summary>A lens of more surfaces than a trial user may open is refused, and the program goes on.</summary>
+    <Fact>
+    Public Sub OpenRefusesALensOverTheSurfaceLimitAndTheProgramGoesOn()
+        Ui.OpenLens("Lenses/cooke.miviro")
+        Dim from = Ui.Messages.Count
+        Ui.OpenLens("Lenses/files-eleven.miviro")
+        Assert.Equal("save the current lens to file?|Nbr of surfaces should be >= 1." & vbCrLf & "and <= 10.", Said(from))
+        Ui.Run(Sub()
+                   Assert.Equal(0S, EditOpen)
+                   Assert.Equal("", LensDataFile)
+               End Sub)
+        Ui.OpenLens("Lenses/cooke.miviro")
+        Assert.Equal(7S, Ui.Run(Function() Msurf))
+        CloseEditor()
+    End Sub
+
     ''' <summary>A file without a title line, and Save As for a trial user, are refused with the program's messages.</summary>
     <Fact>
     Public Sub RefusalsOfTheFileMenu()
