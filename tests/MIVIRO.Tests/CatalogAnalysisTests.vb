@@ -177,43 +177,13 @@ Public Class CatalogAnalysisTests
         Ui.OpenLens(lens)
         Ui.Run(Sub() main.MyCtlgSave.PerformClick())
         Dim from = Ui.Messages.Count
-        TypeGlass(1, glass)
+        Ui.Run(Sub() main.Lens.Focus())
+        Ui.TypeInto(4, 1, glass & "{ENTER}")
         Assert.Equal("", Said(from))
         Ui.Run(Sub()
                    Assert.Equal("_" & glass, GLname(1)) : Assert.Equal("_" & glass, main.Lens.Item(4, 1).Value)
                    Assert.Equal(1.62004, Rn(1, 1)) : Assert.Equal("1.620040", main.Lens.Item(6, 1).Value)
                End Sub)
-    End Sub
-
-    ''' <summary>Clicks the glass cell of a surface and types the name and Enter into it, as a user does.</summary>
-    Private Shared Sub TypeGlass(ByVal row As Integer, ByVal name As String)
-        Dim flags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
-        Dim xplat = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI"), msg = GetType(Form).Assembly.GetType("System.Windows.Forms.Msg")
-        Dim post = xplat.GetMethod("PostMessage", flags, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
-        Dim parse = GetType(SendKeys).GetMethod("Parse", flags)
-        Dim keys = CType(GetType(SendKeys).GetField("keys", flags).GetValue(Nothing), Collections.Queue)
-        Ui.Run(Sub()
-                   Dim grid = Ui.MainForm.Lens, r = grid.GetCellDisplayRectangle(4, row, False)
-                   Dim at = New IntPtr((r.Y + r.Height \ 2) << 16 Or (r.X + r.Width \ 2))
-                   grid.Focus()
-                   post.Invoke(Nothing, {grid.Handle, [Enum].ToObject(msg, &H201), New IntPtr(1), at})
-                   post.Invoke(Nothing, {grid.Handle, [Enum].ToObject(msg, &H202), IntPtr.Zero, at})
-               End Sub)
-        Ui.Settle()
-        For Each key In name.Select(Function(c) CStr(c)).Concat({"{ENTER}"})
-            Ui.Run(Sub()
-                       parse.Invoke(Nothing, {key})
-                       Dim target = Application.OpenForms.Cast(Of Form)().SelectMany(Function(f) Ui.AllControls(f)).First(Function(c) c.Focused)
-                       xplat.GetMethod("SendInput", flags).Invoke(Nothing, {target.Handle, keys})
-                       keys.Clear()
-                   End Sub)
-            Ui.Settle()
-        Next
-        ' A message the name brings is answered before the test reads the grid.
-        For i = 1 To 100
-            If Not Ui.Run(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso f.Visible)) Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
     End Sub
 
     ''' <summary>Tools › Component › Every lens unit lists each group of a two-group lens with its own paraxial focal length.</summary>

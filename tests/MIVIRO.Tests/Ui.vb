@@ -129,4 +129,52 @@ Friend Module Ui
     Public Sub Settle()
         Run(Sub() Application.DoEvents())
     End Sub
+
+    ''' <summary>Clicks a cell of the lens grid and types into it.</summary>
+    Public Sub TypeInto(ByVal col As Integer, ByVal row As Integer, ByVal keys As String)
+        Click(col, row, MouseButtons.Left)
+        Type(keys)
+    End Sub
+
+    ''' <summary>
+    ''' A click on a cell (column -1: the row's header) as the mouse sends it: button down and up at the
+    ''' cell's centre. A user clicks where he types, and so ends a menu that a window closed before left
+    ''' active: under Mono such a menu keeps every key (Application.KeyboardCapture) until a button is pressed.
+    ''' </summary>
+    Public Sub Click(ByVal col As Integer, ByVal row As Integer, ByVal button As MouseButtons)
+        Dim msg = GetType(Form).Assembly.GetType("System.Windows.Forms.Msg")
+        Dim post = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage",
+            BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        Dim down = If(button = MouseButtons.Left, &H201, &H204)
+        Run(Sub()
+                Dim r = MainForm.Lens.GetCellDisplayRectangle(col, row, False)
+                Dim at = New IntPtr((r.Y + r.Height \ 2) << 16 Or (r.X + r.Width \ 2))
+                post.Invoke(Nothing, {MainForm.Lens.Handle, [Enum].ToObject(msg, down), New IntPtr(If(down = &H201, 1, 2)), at})
+                post.Invoke(Nothing, {MainForm.Lens.Handle, [Enum].ToObject(msg, down + 1), IntPtr.Zero, at})
+            End Sub)
+        Settle()
+    End Sub
+
+    ''' <summary>
+    ''' Keys typed as a user does (SendKeys notation), one at a time, into the control that has the
+    ''' focus; message boxes they raise are answered before the next key.
+    ''' </summary>
+    Public Sub Type(ByVal keys As String)
+        Dim parse = GetType(SendKeys).GetMethod("Parse", BindingFlags.Static Or BindingFlags.NonPublic)
+        Dim queue = CType(GetType(SendKeys).GetField("keys", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Collections.Queue)
+        Dim send = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("SendInput", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic)
+        For Each key As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(keys, "[+^%]*(\{[^}]+\}|.)")
+            Run(Sub()
+                    Dim target = Application.OpenForms.Cast(Of Form)().SelectMany(Function(f) AllControls(f)).First(Function(c) c.Focused)
+                    parse.Invoke(Nothing, {key.Value})
+                    send.Invoke(Nothing, {target.Handle, queue})
+                    queue.Clear()
+                End Sub)
+            Settle()
+            For i = 1 To 100
+                If Not Run(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso f.Visible)) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+        Next
+    End Sub
 End Module
