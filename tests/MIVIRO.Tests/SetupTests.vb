@@ -43,16 +43,28 @@ Public Class SetupTests
 
     ''' <summary>Starts a menu item whose window is modal and gives back that window once shown; steps then go through Ui.Run.</summary>
     Private Shared Function OpenModal(ByVal item As ToolStripMenuItem) As Form
+        ' Under Mono a dialog closed by a step returns from ShowDialog only after later messages; shown again
+        ' before that, it says it is still modal. A user's next click comes after it has returned.
+        Assert.True(returned.WaitOne(30000), "the dialog opened before did not return")
+        returned.Reset()
         Dim shown As Form = Nothing
         Dim ready As New Threading.ManualResetEvent(False)
         Ui.Dialogs.Enqueue(Sub(f)
                                shown = f
                                ready.Set()
                            End Sub)
-        Ui.MainForm.BeginInvoke(New Action(Sub() item.PerformClick()))
+        Ui.MainForm.BeginInvoke(New Action(Sub()
+                                               Try
+                                                   item.PerformClick()
+                                               Finally
+                                                   returned.Set()
+                                               End Try
+                                           End Sub))
         Assert.True(ready.WaitOne(30000), "the dialog did not open")
         Return shown
     End Function
+
+    Private Shared ReadOnly returned As New Threading.ManualResetEvent(True)
 
     Private Shared Function Opened(Of T As Form)() As T
         Return Application.OpenForms.OfType(Of T)().First()

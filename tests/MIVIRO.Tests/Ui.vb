@@ -52,6 +52,7 @@ Friend Module Ui
     End Sub
 
     Private ReadOnly answered As New List(Of Form)
+    Private ReadOnly seen As New List(Of Form)
 
     Private Sub Answer(sender As Object, e As EventArgs)
         ' Mono leaves an answered message box undisposed, and its finalizer fails at exit on a box that has an owner.
@@ -63,6 +64,10 @@ Friend Module Ui
             If Not f.Modal OrElse Not f.Visible Then Continue For
             Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
             If text IsNot Nothing Then
+                ' A user reads the box before he clicks: it is answered on the tick after the one that saw it,
+                ' once the keys and focus changes that came with it have been handled.
+                If Not seen.Contains(f) Then seen.Add(f) : Continue For
+                seen.Remove(f)
                 Messages.Add(CStr(text.GetValue(f)))
                 Dim buttons As Button() = f.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).ToArray()
                 ' Mono's buttons do not all carry their DialogResult: they are found by their text.
@@ -75,19 +80,31 @@ Friend Module Ui
         Next
     End Sub
 
-    ''' <summary>Runs a step on the program's thread and gives back its exception, if any.</summary>
+    ''' <summary>
+    ''' Runs a step on the program's thread (at once when called from it) and gives back its exception, if any.
+    ''' A step held up for two minutes, by a window that nothing answers, fails its test and the ones after.
+    ''' </summary>
     Public Sub Run(ByVal steps As Action)
         Start()
+        If held IsNot Nothing Then Throw New TimeoutException("the program's thread is still held by an earlier step; open: " & held)
+        If Not main.InvokeRequired Then steps() : Return
         Dim failure As Exception = Nothing
-        main.Invoke(Sub()
-                        Try
-                            steps()
-                        Catch ex As Exception
-                            failure = ex
-                        End Try
-                    End Sub)
+        Dim done = main.BeginInvoke(New Action(Sub()
+                                                   Try
+                                                       steps()
+                                                   Catch ex As Exception
+                                                       failure = ex
+                                                   End Try
+                                               End Sub))
+        If Not done.AsyncWaitHandle.WaitOne(120000) Then
+            held = String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(Function(f) f.GetType().Name & If(f.Modal, " (modal)", "")))
+            Throw New TimeoutException("a step did not end in two minutes; open: " & held)
+        End If
         If failure IsNot Nothing Then Throw New TargetInvocationException(failure)
     End Sub
+
+    ''' <summary>The windows open when a step did not end in two minutes: later steps fail at once.</summary>
+    Private held As String
 
     Public Function Run(Of T)(ByVal steps As Func(Of T)) As T
         Dim result As T
