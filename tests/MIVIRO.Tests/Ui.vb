@@ -15,6 +15,7 @@ Friend Module Ui
     Public ReadOnly Dialogs As New Queue(Of Action(Of Form))
     Private main As Form
     Private ReadOnly ready As New ManualResetEvent(False)
+    Private uiThread As Thread
 
     Public ReadOnly Property MainForm As Global.MIVIRO.MIVIRO
         Get
@@ -25,11 +26,13 @@ Friend Module Ui
 
     Public Sub Start()
         If main IsNot Nothing Then Return
+        ' The program starts once: when its window did not open for the first test, the others fail at once.
+        If uiThread IsNot Nothing Then Throw New TimeoutException("the main window did not open")
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
-        Dim ui As New Thread(AddressOf RunProgram)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.IsBackground = True
-        ui.Start()
+        uiThread = New Thread(AddressOf RunProgram)
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.IsBackground = True
+        uiThread.Start()
         If Not ready.WaitOne(120000) Then Throw New TimeoutException("the main window did not open")
     End Sub
 
