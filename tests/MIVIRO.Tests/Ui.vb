@@ -85,7 +85,8 @@ Friend Module Ui
 
     ''' <summary>
     ''' Runs a step on the program's thread (at once when called from it) and gives back its exception, if any.
-    ''' A step held up for two minutes, by a window that nothing answers, fails its test and the ones after.
+    ''' A step held up for two minutes, by a window that nothing answers, fails its test and the ones after;
+    ''' the windows open then are named, a message box with its text.
     ''' </summary>
     Public Sub Run(ByVal steps As Action)
         Start()
@@ -100,7 +101,7 @@ Friend Module Ui
                                                    End Try
                                                End Sub))
         If Not done.AsyncWaitHandle.WaitOne(120000) Then
-            held = String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(Function(f) f.GetType().Name & If(f.Modal, " (modal)", "")))
+            held = String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(Function(f) f.GetType().Name & If(f.Modal, " (modal)", "") & If(f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(f), "")))
             Throw New TimeoutException("a step did not end in two minutes; open: " & held)
         End If
         If failure IsNot Nothing Then Throw New TargetInvocationException(failure)
