@@ -65,13 +65,13 @@ Friend Module Ui
         Next
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
             If Not f.Modal OrElse Not f.Visible Then Continue For
-            Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+            Dim text As String = BoxText(f)
             If text IsNot Nothing Then
                 ' A user reads the box before he clicks: it is answered on the tick after the one that saw it,
                 ' once the keys and focus changes that came with it have been handled.
                 If Not seen.Contains(f) Then seen.Add(f) : Continue For
                 seen.Remove(f)
-                Messages.Add(CStr(text.GetValue(f)))
+                Messages.Add(text)
                 Dim buttons As Button() = f.Controls.OfType(Of Button)().OrderBy(Function(b) b.Left).ToArray()
                 ' Mono's buttons do not all carry their DialogResult: they are found by their text.
                 Dim wanted As String = If(Answers.Count > 0, Answers.Dequeue().ToString(), buttons(0).Text)
@@ -82,6 +82,12 @@ Friend Module Ui
             End If
         Next
     End Sub
+
+    ''' <summary>The text of Mono's message box; Nothing for any other window.</summary>
+    Private Function BoxText(ByVal f As Form) As String
+        Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Return If(text Is Nothing, Nothing, If(CStr(text.GetValue(f)), ""))
+    End Function
 
     ''' <summary>
     ''' Runs a step on the program's thread (at once when called from it) and gives back its exception, if any.
@@ -101,7 +107,7 @@ Friend Module Ui
                                                    End Try
                                                End Sub))
         If Not done.AsyncWaitHandle.WaitOne(120000) Then
-            held = String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(Function(f) f.GetType().Name & If(f.Modal, " (modal)", "") & If(f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)?.GetValue(f), "")))
+            held = String.Join(", ", Application.OpenForms.Cast(Of Form)().ToArray().Select(Function(f) f.GetType().Name & If(f.Modal, " (modal)", "") & BoxText(f)))
             Throw New TimeoutException("a step did not end in two minutes; open: " & held)
         End If
         If failure IsNot Nothing Then Throw New TargetInvocationException(failure)
