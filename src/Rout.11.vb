@@ -421,18 +421,18 @@ OUTFANSCK:
 
                     If ComAnalysis.Language = "ENG" Then
 
-                        If m = 1 Then ttlin = " Ray does not intersect the surface " & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "."
+                        If m = 1 Then ttlin = " Ray does not intersect the surface " & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "."
                         If m = 2 Then
-                            ttlin = " Not found the intersection with asphric surface " & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "."
+                            ttlin = " Not found the intersection with asphric surface " & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "."
                         End If
                         If m = 4 Then
-                            ttlin = " Total Reflection ocurred at surface " & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "."
+                            ttlin = " Total Reflection ocurred at surface " & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "."
                         End If
                         If m = 6 Then
-                            ttlin = " Ray intersects out of the clear aperture at surface " & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "."
+                            ttlin = " Ray intersects out of the clear aperture at surface " & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "."
                         End If
                         If m = 7 Then
-                            ttlin = " Ray intersects into the obstruction area at surface " & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "."
+                            ttlin = " Ray intersects into the obstruction area at surface " & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "."
                         End If
                         If m = 10 Then
                             ttlin = " Chief ray not found for the telecentric incident ray. "
@@ -447,21 +447,21 @@ OUTFANSCK:
 
                     Else
 
-                        If m = 1 Then ttlin = " 第" & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "面で光線が面と交わりません"
+                        If m = 1 Then ttlin = " 第" & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "面で光線が面と交わりません"
                         If m = 2 Then
-                            ttlin = " 第" & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "面で非球面との交点が見つかりません"
+                            ttlin = " 第" & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "面で非球面との交点が見つかりません"
                         End If
                         If m = 4 Then
-                            ttlin = " 第" & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "面で屈折面で全反射しました"
+                            ttlin = " 第" & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "面で屈折面で全反射しました"
                         End If
                         If m = 6 Then
-                            ttlin = " 第" & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "面で有効径の外に入射しました"
+                            ttlin = " 第" & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "面で有効径の外に入射しました"
                         End If
                         If m = 7 Then
-                            ttlin = " 第" & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "面で遮蔽の中に入射しました"
+                            ttlin = " 第" & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "面で遮蔽の中に入射しました"
                         End If
                         If m = 10 Then
-                            ttlin = " 第" & ComAnalysis.FanYErSurf(iFanField, ttwave, j) & "面で入射光のテレセントリック指定時、有効径考慮した開口中心光線が見つかりません"
+                            ttlin = " 第" & ComAnalysis.FanXErSurf(iFanField, ttwave, j) & "面で入射光のテレセントリック指定時、有効径考慮した開口中心光線が見つかりません"
                         End If
                         If m = 11 Then ttlin = " 絞り面の有効径外に入射します"
                         If m = 12 Then ttlin = " 第1面で有効径の外に入射しました"

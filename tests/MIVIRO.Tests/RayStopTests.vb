@@ -55,4 +55,29 @@ Public Class RayStopTests
                    Assert.Equal(0.0, XFanYref(1), 6)
                End Sub)
     End Sub
+    <Fact>
+    Public Sub RayFanListingNamesTheSurfaceWhereAnXRayIsBlocked()
+        ' Lenses/raystop-obstructed.miviro: a singlet with an obstruction of radius 3 on surface 1.
+        ' Ray Fan Numeric Analysis on axis, Y fan from -1 to 1 in 11 rays, X fan from 0 to 1 in 2
+        ' rays: the X ray at 0 meets the obstruction, and its row names surface 1.
+        Ui.OpenLens("Lenses/raystop-obstructed.miviro")
+        Dim text As String = Nothing
+        Ui.Dialogs.Enqueue(Sub(listing)
+                               Dim args As Object() = {"", 1}
+                               GetType(Global.MIVIRO.Rout).GetMethod("FanClip", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(listing, args)
+                               text = CStr(args(0))
+                               listing.Close()
+                           End Sub)
+        Ui.Run(Sub() Ui.MainForm.RayAbeForObj.PerformClick())
+        Ui.Run(Sub()
+                   Dim d = Global.MIVIRO.My.MyProject.Forms.RayEval2
+                   d.RayObjY(0).Text = "0"
+                   d.RayYloBox.Text = "-1" : d.RayYupBox.Text = "1" : d.RayYNbrBox.Text = "11"
+                   d.RayXloBox.Text = "0" : d.RayXupBox.Text = "1" : d.RayXNbrBox.Text = "2"
+                   d.ExeButton.PerformClick()
+                   d.CloseButton.PerformClick()
+               End Sub)
+        Dim xFan = text.Substring(text.IndexOf("***** X-FAN *****")).Split({vbCrLf}, StringSplitOptions.None)
+        Assert.EndsWith("0.000000 Ray intersects into the obstruction area at surface 1.", xFan(3))
+    End Sub
 End Class
