@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.Reflection
 Imports MIVIRO.DEFINI
 
 ''' <summary>
@@ -22,13 +21,6 @@ Public Class ListingsTests
         Ui.Answers.Enqueue(DialogResult.No)
         Ui.Run(Sub() Ui.MainForm.EditClose.PerformClick())
     End Sub
-
-    ''' <summary>The text the window draws, from the window's own builder (Copy is refused to a trial user).</summary>
-    Private Shared Function Listing(ByVal window As Form, ByVal builder As String, ParamArray flag As Object()) As String
-        Dim args As Object() = New Object() {""}.Concat(flag).ToArray()
-        GetType(Global.MIVIRO.Rout).GetMethod(builder, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(window, args)
-        Return CStr(args(0))
-    End Function
 
     ''' <summary>The numbers of the line that follows the first line holding the heading.</summary>
     Private Shared Function Below(ByVal text As String, ByVal heading As String) As Double()

@@ -55,6 +55,7 @@ Public Class RayStopTests
                    Assert.Equal(0.0, XFanYref(1), 6)
                End Sub)
     End Sub
+
     <Fact>
     Public Sub RayFanListingNamesTheSurfaceWhereAnXRayIsBlocked()
         ' Lenses/raystop-obstructed.miviro: a singlet with an obstruction of radius 3 on surface 1.
@@ -63,9 +64,7 @@ Public Class RayStopTests
         Ui.OpenLens("Lenses/raystop-obstructed.miviro")
         Dim text As String = Nothing
         Ui.Dialogs.Enqueue(Sub(listing)
-                               Dim args As Object() = {"", 1}
-                               GetType(Global.MIVIRO.Rout).GetMethod("FanClip", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(listing, args)
-                               text = CStr(args(0))
+                               text = Ui.Listing(listing, "FanClip", 1)
                                listing.Close()
                            End Sub)
         Ui.Run(Sub() Ui.MainForm.RayAbeForObj.PerformClick())

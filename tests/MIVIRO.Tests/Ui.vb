@@ -157,6 +157,13 @@ Friend Module Ui
         Run(Sub() Application.DoEvents())
     End Sub
 
+    ''' <summary>The text a Rout window draws, from the window's own builder (Copy is refused to a trial user).</summary>
+    Public Function Listing(ByVal window As Form, ByVal builder As String, ParamArray flag As Object()) As String
+        Dim args As Object() = New Object() {""}.Concat(flag).ToArray()
+        GetType(Global.MIVIRO.Rout).GetMethod(builder, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(window, args)
+        Return CStr(args(0))
+    End Function
+
     ''' <summary>Clicks a cell of the lens grid and types into it.</summary>
     Public Sub TypeInto(ByVal col As Integer, ByVal row As Integer, ByVal keys As String)
         Click(col, row, MouseButtons.Left)
