@@ -343,6 +343,9 @@ Partial Friend Class AspG2
         ' Flag 0 only computes the range, scale and origin. Title and values are already drawn
         ' into the bitmap, but ASPP is not invalidated on this path.
         If DataLocalPlotFlag = 0 Then
+            G_Holder.Dispose()
+            sysFont.Dispose()
+            myBrush.Dispose()
             Exit Sub
         End If
 
@@ -557,10 +560,10 @@ Partial Friend Class AspG2
             ' The Z arrow rises 1.5 character heights above the axis end.
             ypos1 = ye - (ys1 * 1.5)
             G_Holder.DrawLine(System.Drawing.Pens.Black, CSng(xe), CSng(ye), CSng(xpos1), CSng(ypos1))
-            xpbef = xs - (xs1 * 0.25)
+            xpbef = xpos1 - (xs1 * 0.25)
             ypbef = ypos1 + (ys1 * 0.25)
             G_Holder.DrawLine(System.Drawing.Pens.Black, CSng(xpbef), CSng(ypbef), CSng(xpos1), CSng(ypos1))
-            xpbef = xs + (xs1 * 0.25)
+            xpbef = xpos1 + (xs1 * 0.25)
             ypbef = ypos1 + (ys1 * 0.25)
             G_Holder.DrawLine(System.Drawing.Pens.Black, CSng(xpbef), CSng(ypbef), CSng(xpos1), CSng(ypos1))
         End If
@@ -636,6 +639,9 @@ Partial Friend Class AspG2
         ' Flag 1 stops after the axes and labels, so the points are not drawn and ASPP is not
         ' invalidated.
         If DataLocalPlotFlag = 1 Then
+            G_Holder.Dispose()
+            sysFont.Dispose()
+            myBrush.Dispose()
             Exit Sub
         End If
 
@@ -658,6 +664,8 @@ Partial Friend Class AspG2
         ' The Graphics is released before Invalidate so ASPP repaints from the finished
         ' bitmap.
         G_Holder.Dispose()
+        sysFont.Dispose()
+        myBrush.Dispose()
         ASPP.Invalidate()
 
     End Sub
