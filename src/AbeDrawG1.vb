@@ -49,8 +49,8 @@ Friend Class AbeDrawG1
 		Dim i0, r, s, p, d, c, p0, yi0, yi1, yi, pre_p, pre_yi, sd As Double
 		Dim x As Double
 		Dim ppx, ppy, ppx1, ppy1 As Single
-		' The bitmap is made once, at the client size of the first call, and every drawing routine
-		' after that draws onto the same image.
+		' The bitmap is made at the client size of the first call; PlotDYbase and MultiSPDbase
+		' make it again when the client size has changed.
 		If DrawP.Image Is Nothing Then
 			DrawP.Image = New Bitmap(DrawP.ClientRectangle.Width, DrawP.ClientRectangle.Height)
 		End If
@@ -113,6 +113,8 @@ Friend Class AbeDrawG1
             ppx = ppx1
             ppy = ppy1
         Next i
+        DarkGreen.Dispose() : Blue.Dispose() : Red.Dispose() : Cyan.Dispose() : Magenta.Dispose()
+        textfont.Dispose() : forebrush.Dispose()
         g.Dispose()
         DrawP.Invalidate()
 	End Sub
@@ -124,8 +126,10 @@ Friend Class AbeDrawG1
 		Dim p, pp, y, os, os1, at1, ox, at As Double
 		Dim PosObj As String
 		Dim os0, os10 As Single
-		If DrawP.Image Is Nothing Then
+		If DrawP.Image Is Nothing OrElse DrawP.Image.Width <> DrawP.ClientRectangle.Width OrElse DrawP.Image.Height <> DrawP.ClientRectangle.Height Then
+			Dim oldImage As Image = DrawP.Image
 			DrawP.Image = New Bitmap(DrawP.ClientRectangle.Width, DrawP.ClientRectangle.Height)
+			If oldImage IsNot Nothing Then oldImage.Dispose()
 		End If
 		Dim g As Graphics
         g = Graphics.FromImage(DrawP.Image)
@@ -625,8 +629,10 @@ L0:
         Dim ox, oy As Single
         Dim d1, d2 As Single
         Dim g As Graphics
-		If DrawP.Image Is Nothing Then
+		If DrawP.Image Is Nothing OrElse DrawP.Image.Width <> DrawP.ClientRectangle.Width OrElse DrawP.Image.Height <> DrawP.ClientRectangle.Height Then
+			Dim oldImage As Image = DrawP.Image
 			DrawP.Image = New Bitmap(DrawP.ClientRectangle.Width, DrawP.ClientRectangle.Height)
+			If oldImage IsNot Nothing Then oldImage.Dispose()
 		End If
         g = Graphics.FromImage(DrawP.Image)
         Dim Textfont As New Font("ＭＳ 明朝", 9, FontStyle.Regular)
@@ -653,7 +659,8 @@ L0:
                         If FanYErCode(i, iw, ns) = 0 Then
                             If YFanDY(i, iw, ns) < as_ydmin Then
                                 as_ydmin = YFanDY(i, iw, ns)
-                            ElseIf YFanDY(i, iw, ns) > as_ydmax Then
+                            End If
+                            If YFanDY(i, iw, ns) > as_ydmax Then
                                 as_ydmax = YFanDY(i, iw, ns)
                             End If
                         End If
@@ -1004,6 +1011,7 @@ L0:
         Dim FileName As String
         Clipboard.Clear()
         MainMenu1.Visible = False
+        Me.Refresh()
         screenImg = CaptureControl(Me)
         Clipboard.SetImage(screenImg)
         MainMenu1.Visible = True
@@ -1013,7 +1021,7 @@ L0:
         ElseIf RayInterFace = 2 Then
             FileName = SavePath & "\MultiSpot.png"
         End If
-        screenImg.Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
+        If FileName IsNot Nothing Then screenImg.Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
         screenImg.Dispose()
         If Language = "ENG" Then
             MsgBox("Copied to clipboard.", , AppName)
