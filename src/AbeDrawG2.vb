@@ -215,6 +215,7 @@ Skip1:
             S2y = ytop - text_height * 0.3
             g.DrawLine(Pens.Black, S1x, S1y, S2x, S2y)
         Next ispacing
+        g.Dispose() : font1.Dispose() : cbbrush.Dispose()
     End Sub
     ''' <summary>
     ''' Plots lateral colour markers and curves for wavelengths 2 to Nwave using the mapping
@@ -289,11 +290,12 @@ Skip1:
             AkimaPlot2(iwave, Me, 1, icfail)
 SkipPlotCOL:
         Next iwave
+        g.Dispose() : font1.Dispose() : cbbrush.Dispose()
 
     End Sub
 
     ''' <summary>
-    ''' Draws the distortion axes in the third quarter; the automatic scale scans PLAxRayNbr entries
+    ''' Draws the distortion axes in the third quarter; the automatic scale scans PLObjNbr entries
     ''' of PLDist.
     ''' </summary>
     Private Sub PlotDISTbase()
@@ -333,7 +335,7 @@ SkipPlotCOL:
             DEFINI.as_xdmin = 0
             DEFINI.as_xdmax = 0
             'Make Y max
-            For istep = 1 To PLAxRayNbr
+            For istep = 1 To PLObjNbr
                 If PLChiefErCode(istep) = 0 Then
                     If PLDist(istep) < DEFINI.as_xdmin Then
                         DEFINI.as_xdmin = PLDist(istep)
@@ -439,6 +441,7 @@ SkipPlotCOL:
             S2y = ytop - text_height * 0.3
             g.DrawLine(Pens.Black, S1x, S1y, S2x, S2y)
         Next ispacing
+        g.Dispose() : font1.Dispose() : cbbrush.Dispose()
     End Sub
     ''' <summary>
     ''' Draws the field sag axes in the second quarter and refreshes Pic_width and Pic_height.
@@ -479,7 +482,7 @@ SkipPlotCOL:
             DEFINI.as_xdmin = 0
             DEFINI.as_xdmax = 0
             'Make Y max
-            For istep = 1 To PLAxRayNbr
+            For istep = 1 To PLObjNbr
                 If PLChiefErCode(istep) = 0 Then
                     If PLAstY(istep) < DEFINI.as_xdmin Then
                         DEFINI.as_xdmin = PLAstY(istep)
@@ -594,6 +597,7 @@ SkipPlotCOL:
             S2y = ytop - text_height * 0.3
             g.DrawLine(Pens.Black, S1x, S1y, S2x, S2y)
         Next ispacing
+        g.Dispose() : font1.Dispose() : cbbrush.Dispose()
     End Sub
     ''' <summary>
     ''' Plots distortion as "x" markers against PLObjY, with one curve through the kept points.
@@ -640,6 +644,7 @@ SkipPlotCOL:
         If icfail < 3 Then GoTo SkipPlotDIST
         AkimaPlot2(1, Me, 1, icfail)
 SkipPlotDIST:
+        g.Dispose() : font1.Dispose() : cbbrush.Dispose()
     End Sub
     ''' <summary>
     ''' Plots the T and S field sag curves one after the other, each with its own buffer fill and
@@ -719,6 +724,7 @@ SkipPlotASTX:
         If icfail < 3 Then GoTo SkipPlotASTS
         AkimaPlot2(5, Me, 1, icfail)
 SkipPlotASTS:
+        g.Dispose() : font1.Dispose() : cbbrush.Dispose()
     End Sub
 
     ''' <summary>
@@ -1042,6 +1048,7 @@ SkipPlotASTS:
             S2y = ytop - text_height * 0.3
             g.DrawLine(Pens.Black, S1x, S1y, S2x, S2y)
         Next ispacing
+        g.Dispose() : font1.Dispose() : cbbrush.Dispose()
     End Sub
     Private Sub PlotLAYdata()
 
@@ -1101,6 +1108,7 @@ SkipPlotASTS:
             AkimaPlot2(iwave, Me, 1, icfail)
 SkipPlotLAY:
         Next iwave
+        g.Dispose() : font1.Dispose() : cbbrush.Dispose()
     End Sub
 
     Public Sub CopyGraph_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CopyGraph.Click
@@ -1122,6 +1130,7 @@ SkipPlotLAY:
         ' The menu is hidden for the capture so it stays out of the image, and it is restored
         ' right after.
         MainMenu1.Visible = False
+        Me.Refresh()
         '上記で作成したメソッドを呼び出してイメージを作成する
         Dim myBmp As Bitmap = CaptureControl(Me)
         Clipboard.SetImage(myBmp)
