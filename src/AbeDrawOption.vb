@@ -542,12 +542,11 @@ Friend Class AbeDrawOption
             Else
                 ' MTFfrqNbr is a Short, so the Double quotient is rounded on assignment, and the
                 ' 0.05 pushes values near a half upward. Example: 100 / 8 = 12.5, plus 0.05 gives
-                ' 13; 100 / 30 = 3.33, plus 0.05 gives 3. A quotient beyond 32767 cannot fit a
-                ' Short and throws an overflow.
-                MTFfrqNbr = MTFfrqMax / MTFfrqInterval + 0.05
+                ' 13; 100 / 30 = 3.33, plus 0.05 gives 3. The count is capped at 21 so it always
+                ' fits a Short and still fails the 20-step test below.
+                MTFfrqNbr = Math.Min(MTFfrqMax / MTFfrqInterval + 0.05, 21)
             End If
-            ' More than 20 steps only warns and moves focus. There is no Exit Sub, so the display
-            ' branches below still run with these values.
+            ' More than 20 steps warns, moves focus and leaves without drawing.
             If MTFfrqNbr > 20 Then
                 If Language = "ENG" Then
                     MsgL = "Arrange the 'Max Frequency' or 'Frequency Interval'"
@@ -558,6 +557,7 @@ Friend Class AbeDrawOption
                 End If
                 MsgBox(MsgL, MsgBoxStyle.OkOnly, AppName)
                 MTFfrqIntervalBox.Focus()
+                Exit Sub
             End If
 
         End If
