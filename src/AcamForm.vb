@@ -279,19 +279,24 @@ Public Class AcamForm
         ' From here on, theta_before and theta_after hold radians, so after this method DEFINI no
         ' longer has the degree values shown on the chart.
         DEFINI.theta_before = Atan(deltat / Syunyo)                     '初期角度ﾌﾞﾗﾝｸ
-        StartAngle = 2 * DEFINI.pai - DEFINI.theta_before
-        Sweep = 0
+        StartAngle = 0
+        Sweep = DEFINI.theta_before * 180 / DEFINI.pai
         AcamGraph.ForeColor = Color.Green
         LinePen.DashStyle = Drawing2D.DashStyle.Dot
-        myGraph0.DrawArc(MyPen, xzero, yzero, wx * 2, wx * 2, StartAngle, Sweep)
+        myGraph0.DrawArc(MyPen, xzero - wx, yzero - wx, wx * 2, wx * 2, StartAngle, Sweep)
         LinePen.DashStyle = Drawing2D.DashStyle.Solid
         wx = XBar1 * 0.16
         DEFINI.theta_after = Atan(DEFINI.BtenYV / DEFINI.BtenXV)
-        StartAngle = 2 * DEFINI.pai - DEFINI.theta_after
-        Sweep = 0
+        StartAngle = 0
+        Sweep = DEFINI.theta_after * 180 / DEFINI.pai
         AcamGraph.ForeColor = Color.Red
-        myGraph0.DrawArc(MyPen, xzero, yzero, wx * 2, wx * 2, StartAngle, Sweep)
+        myGraph0.DrawArc(MyPen, xzero - wx, yzero - wx, wx * 2, wx * 2, StartAngle, Sweep)
+        Fnt.Dispose()
         Fnt = New Font("ＭＳ 明朝", 9, FontStyle.Italic)
+        Fnt.Dispose()
+        MyBrush.Dispose()
+        MyPen.Dispose()
+        LinePen.Dispose()
         myGraph0.Dispose()
 
     End Sub
@@ -396,6 +401,15 @@ Public Class AcamForm
         FileClose(5)
 
         ActivateHyouji(xzero, yzero, xsca, ysca, xdelta1as)
+        Dim Syunyo As Single = DEFINI.gaikei * DEFINI.pai * DEFINI.kaitenkaku / 360
+        xzero = 1500
+        yzero = 2000
+        ysca = 3500 / (DEFINI.DeltaThV * DEFINI.NstepV)
+        xsca = ysca
+        If Syunyo * xsca > 5000 Then
+            xsca = 5000 / Syunyo
+            ysca = xsca
+        End If
         PlotHozonStep(xzero, yzero, xsca, ysca, xdelta1as)
     End Sub
     Private Sub BariHosei_Return_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BariHosei_Return.Click
@@ -428,7 +442,7 @@ Public Class AcamForm
         ' Here deltat is the arc per step, not the total lift it means in ActivateHyouji. For
         ' example, 39.27 mm / 100 steps = 0.3927 mm.
         deltat = Syunyo / DEFINI.NstepV
-        PrintLine(6, SPC(1) & DEFINI.NstepV & SPC(1) & DEFINI.gaikei & SPC(1) & DEFINI.kaitenkaku)
+        PrintLine(6, SPC(1), DEFINI.NstepV, SPC(1), DEFINI.gaikei, SPC(1), DEFINI.kaitenkaku)
         Dim i As Single
         Dim H As Short
         ' Writes NstepV + 11 rows, so Astep must be valid from −5 to NstepV+5. The loader reads
