@@ -70,7 +70,7 @@ Friend Class AspFunc
         End If
     End Sub
     Private Sub FuncName_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles FuncName.KeyPress
-        Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
+        Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
         Dim Key As String = Chr(KeyAscii)
         ' Enter moves focus to the save button instead of being typed into the box.
         If Key = vbCr Then
@@ -117,9 +117,8 @@ Friend Class AspFunc
         AspStdIn = FuncDef.Text
         If (AspFuncTitle = "") Or (AspFuncVar = "") Or (AspStdIn = "") Then
             MsgBox("関数,関数名,あるいは説明変数が定義されていません", MsgBoxStyle.OkOnly, AppName)
-            If (AspD3func = 2) And (AspFuncVar2 = "") Then
-                MsgBox("第2説明変数が定義されていません", MsgBoxStyle.OkOnly, AppName)
-            End If
+        ElseIf (AspD3func = 2) And (AspFuncVar2 = "") Then
+            MsgBox("第2説明変数が定義されていません", MsgBoxStyle.OkOnly, AppName)
         Else
             ' The suggested file name is the function name plus ".FNC", so "Lens1" becomes
             ' "Lens1.FNC".
