@@ -455,7 +455,9 @@ Partial Friend Class AspG
         H = as1.Height
         XPsize = H * (1 / 10)
         YPsize = YPsize + H
+        g.DrawString(tx, myFont, Brushes.Black, XPsize, YPsize)
 
+        myFont.Dispose()
         g.Dispose()
         ' Drawing into Image does not repaint the PictureBox, so it is invalidated here.
         AspP.Invalidate()
