@@ -132,15 +132,21 @@ Partial Friend Class AspG
                     If (inisolflag = 1) And (Rpol_Error <> 0) Then
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                         MsgBox("初期値が不適切です. (Plot3DFP)", MsgBoxStyle.OkOnly, AppName)
+                        myGraphics.Dispose()
+                        myFont.Dispose()
+                        myBrush.Dispose()
                         Exit Sub
                     ElseIf (inisolflag = 2) And (Rpol_Error <> 0) Then
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                         MsgBox("不適切な解係数が生じました. (Plot3DFP)", MsgBoxStyle.OkOnly, AppName)
+                        myGraphics.Dispose()
+                        myFont.Dispose()
+                        myBrush.Dispose()
                         Exit Sub
                     End If
 
                     ' Minimum and maximum are seeded from the first point of this pass. The second
-                    ' pass never reseeds, so it keeps folding into the values found here.
+                    ' pass reseeds only when this pass is off; otherwise it keeps folding into these values.
                     If ((ibx1 = x_ss) And (idy1 = 1)) Then
                         B0 = f_xy(ibx1, idy1)
                         B1 = f_xy(ibx1, idy1)
@@ -277,14 +283,24 @@ Partial Friend Class AspG
                     If (inisolflag = 1) And (Rpol_Error <> 0) Then
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                         MsgBox("初期値が不適切です. (Plot3DFP)", MsgBoxStyle.OkOnly, AppName)
+                        myGraphics.Dispose()
+                        myFont.Dispose()
+                        myBrush.Dispose()
                         Exit Sub
                     ElseIf (inisolflag = 2) And (Rpol_Error <> 0) Then
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                         MsgBox("不適切な解係数が生じました. (Plot3DFP)", MsgBoxStyle.OkOnly, AppName)
+                        myGraphics.Dispose()
+                        myFont.Dispose()
+                        myBrush.Dispose()
                         Exit Sub
                     End If
 
                     If (idy1 = y_ss) And (ibx1 = 1) Then
+                        If (MwireVt < 0) Or (D3ColorThickMt = 0) Then
+                            B0 = f_xy(ibx1, idy1)
+                            B1 = f_xy(ibx1, idy1)
+                        End If
                     Else
                         If B0 > f_xy(ibx1, idy1) Then
                             B0 = f_xy(ibx1, idy1)
@@ -455,6 +471,8 @@ Partial Friend Class AspG
         End If
 
         myGraphics.Dispose()
+        myFont.Dispose()
+        myBrush.Dispose()
         AspP.Invalidate()
         Exit Sub
 
@@ -463,6 +481,9 @@ ErrorHandler:
         ' closed, with no message, and the drawing stays partial.
         If Err.Number <> 0 Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            myGraphics.Dispose()
+            myFont.Dispose()
+            myBrush.Dispose()
             FileClose(9)
             ' ---------------------------------------------------------
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
