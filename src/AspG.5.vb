@@ -196,6 +196,7 @@ Partial Friend Class AspG
 					' aborts. What was drawn up to here stays on the image.
 					If (Rpol_Error <> 0) Then
 						System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+						at.Dispose() : ah.Dispose() : ax.Dispose()
 						Exit Sub
 					End If
 
@@ -270,7 +271,7 @@ Partial Friend Class AspG
 						If (DEFINI.AspSplineMode = 1 And D3ColorFlagT = 0) Then
 							objPen.Color = System.Drawing.Color.Blue
 						End If
-						objPen.Width = D3ColorThickNt
+						objPen.Width = D3ColorThickMt
 						at.DrawLine(objPen, p_x, p_y, t_x, t_y)
 						objPen.Dispose()
 					End If
@@ -284,7 +285,7 @@ Partial Friend Class AspG
 						If (DEFINI.AspSplineMode = 1 And D3ColorFlagT = 0) Then
 							objPen.Color = System.Drawing.Color.Blue
 						End If
-						objPen.Width = D3ColorThickNt
+						objPen.Width = D3ColorThickMt
 						at.DrawLine(objPen, p_x, p_y, t_x, t_y)
 						objPen.Dispose()
 					End If
@@ -328,10 +329,7 @@ Partial Friend Class AspG
 			'************************************************************************
 			For px = pstart To pend Step pinc
 				'fill array chains
-				If (DEFINI.AspPlotFlag = 1 Or DEFINI.AspPlotFlag = 2) Then     'MWordⅣSplineMode指定をチェック
-					XYD(t0, 1) = DEFINI.as_xdmin + s2 * (t0 - 1)
-					j = XYD(t0, 1)
-				End If
+
 
 				p2 = 0
 				pn = 0
@@ -342,6 +340,8 @@ Partial Friend Class AspG
 					If (DEFINI.AspPlotFlag = 1 Or DEFINI.AspPlotFlag = 2) Then  'MWord or Spline をチェック
 						Xpd(t0, px) = DEFINI.as_xbmin + t2 * (px - 1)
 						s = Xpd(t0, px)
+						XYD(t0, px) = DEFINI.as_xdmin + s2 * (t0 - 1)
+						j = XYD(t0, px)
 					End If
 
 					' evauate Poland string for Z
@@ -357,11 +357,14 @@ Partial Friend Class AspG
 
 					' calculate Z from Poland string
 					If (Rpol_Error <> 0) Then
+						at.Dispose() : ah.Dispose() : ax.Dispose()
 						Exit Sub
 					End If
 
 					' find the extremes in Zpd for scaling height
-					If (px = pstart) And (t0 = 1) Then
+					If (px = pstart) And (t0 = 1) And ((MwireVt < 0) Or (D3ColorThickMt = 0)) Then
+						bo = Zpd(t0, px)
+						bp = Zpd(t0, px)
 					Else
 						If (bp > Zpd(t0, px)) Then
 							bp = Zpd(t0, px)
@@ -470,6 +473,7 @@ Partial Friend Class AspG
 			at.DrawString(o, ah, System.Drawing.Brushes.Blue, eb, fb)
 		End If
 
+		at.Dispose() : ah.Dispose() : ax.Dispose()
 		Exit Sub
 
 		' error handler
@@ -480,6 +484,7 @@ ErrorHandler1:
 			FileClose(9)
 			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		End If
+		at.Dispose() : ah.Dispose() : ax.Dispose()
 	End Sub
 
 	Private Sub PlotBase()
@@ -613,7 +618,7 @@ ErrorHandler1:
 			' example, with a maximum of 250 each value is divided by 250.
 			If (AspgControlOption = 4) Then
 				If (as_ydmax > 1) Then
-					For i = NDPstat + 1 To NDPend
+					For i = NDPstat To NDPend
 						Ydata(i) = Ydata(i) / as_ydmax
 					Next
 					as_ydmin = as_ydmin / as_ydmax
