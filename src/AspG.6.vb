@@ -134,6 +134,7 @@ PLOT20:
 		MOJIV = ss.Height
 		vhx = ttxx2 + MOJIV * 0.5
 		vhy = ttyy - MOJIV * 0.5
+		G.DrawString(Moji, ff, Brushes.Black, vhx, vhy)
 		Dim tfx As String
 
 		tfx = "F(x)"
@@ -250,11 +251,16 @@ PLOT20:
             G.FillEllipse(Brushes.Black, ix - 2, iy - 2, 4, 4)
 		Next im
 		G.Dispose()
+		ff.Dispose()
+		sb.Dispose()
 		' Drawing into Image does not repaint the control, so it is invalidated.
 		AspP.Invalidate()
 
 		Exit Sub
 ErrHandler: 
+		G.Dispose()
+		ff.Dispose()
+		sb.Dispose()
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		MsgBox("予期しないエラーが発生しました" & vbCrLf & "PlotInpData Err.Number=" & Err.Number, MsgBoxStyle.OkOnly, defini.AppName)
 	End Sub
