@@ -432,6 +432,9 @@ Title100:
         If (DataLocalPlotFlag = 0) Then
             ' The title and statistics are already drawn. Only the scale values are needed from
             ' here.
+            g.Dispose()
+            bf.Dispose()
+            AspP.Invalidate()
             Exit Sub
         End If
         ' When AspPlotFlag > 0 and D3Axis = 0, no axes or labels are drawn, but the points still
@@ -510,7 +513,7 @@ Title100:
                 w1 = fl.Width
                 h1 = fl.Height
                 sxp = sx
-                syp = sy + h2 * 1.1
+                syp = sy + h1 * 1.1
                 g.DrawString(xstr, bf, Brushes.Black, sxp, syp)      ' print Min Value
 
             End If
@@ -686,6 +689,9 @@ Title100:
 L100:
         ' Flag 1 keeps the axes and skips the points.
         If (DataLocalPlotFlag = 1) Then
+            g.Dispose()
+            bf.Dispose()
+            AspP.Invalidate()
             Exit Sub
         End If
         Krf = 1
@@ -707,6 +713,7 @@ L100:
 
         'Dispose off the memory Graphics object.
         g.Dispose()
+        bf.Dispose()
         ' The picture box repaints from the updated bitmap.
         AspP.Invalidate()
         Exit Sub
@@ -714,6 +721,8 @@ err_PlotInpData2:
         ' Any runtime error in this method ends here, resets the cursor and shows Err.Number in
         ' the current language.
         Cursor.Current = Cursors.Default            ' Cursor設定 (normal)
+        g.Dispose()
+        bf.Dispose()
         If (Language = "ENG") Then
             MsgBox("Unexpected Error" & vbCrLf & "Aspg--PlotInpData2 Err.Number=" & Err.Number, _
                                               MsgBoxStyle.OkOnly, AppName)
