@@ -209,6 +209,8 @@ jump005:
         End If
 
         If AspPlotFlag = 2 Then
+            G.Dispose()
+            Me.AspP.Invalidate()
             Exit Sub
         End If
 
@@ -319,6 +321,7 @@ overke:
         If Rpol_Error <> 0 Then
             System.Windows.Forms.Cursor.Current = Cursors.Default
             MsgBox("不適切な解係数が生じました. (PlotSolKei)", , AppName)
+            G.Dispose() : mypen.Dispose() : mypen1a.Dispose() : mypen3.Dispose() : mypen4.Dispose() : mypen5.Dispose() : mypen7.Dispose()
             Exit Sub
         End If
         YdataSol(1) = yi
@@ -333,6 +336,7 @@ overke:
                 If yi < 0 Then
                     MsgBox("初期値が不適切です" & vbCrLf & "(負値のSQRTを計算しようとしました)", , AppName)
                     CObj(AspFit.Controls("IniKei"))(1).Focus()
+                    G.Dispose() : mypen.Dispose() : mypen1a.Dispose() : mypen3.Dispose() : mypen4.Dispose() : mypen5.Dispose() : mypen7.Dispose()
                     Exit Sub
                 End If
                 yi = b * xk * xk / (1 + Math.Sqrt(yi))
@@ -343,6 +347,7 @@ overke:
                 If Rpol_Error <> 0 Then
                     System.Windows.Forms.Cursor.Current = Cursors.Default
                     MsgBox("不適切な解係数が生じました. (PlotSolKei)", , AppName)
+                    G.Dispose() : mypen.Dispose() : mypen1a.Dispose() : mypen3.Dispose() : mypen4.Dispose() : mypen5.Dispose() : mypen7.Dispose()
                     Exit Sub
                 End If
 
@@ -373,21 +378,23 @@ jump005:
             If Rpol_Error <> 0 Then
                 System.Windows.Forms.Cursor.Current = Cursors.Default
                 MsgBox("不適切な解係数が生じました. (PlotSolKei)", , AppName)
+                G.Dispose() : mypen.Dispose() : mypen1a.Dispose() : mypen3.Dispose() : mypen4.Dispose() : mypen5.Dispose() : mypen7.Dispose()
                 Exit Sub
             End If
 
 
 
             For j = 2 To 31
-                ' Steps are one 31st of the range for j-1 = 1..30. With Xdata(1) 0 and Xdata(NOBS)
-                ' 31 the points are 1 to 30.
-                xi = (Xdata(1) + ((Xdata(NOBS) - Xdata(1)) / 31) * (j - 1) - as_xdmin) * as_xsca + as_xzero
-                xk = Xdata(1) + ((Xdata(NOBS) - Xdata(1)) / 31) * (j - 1)
+                ' Steps are one 30th of the range for j-1 = 1..30. With Xdata(1) 0 and Xdata(NOBS)
+                ' 30 the points are 1 to 30.
+                xi = (Xdata(1) + ((Xdata(NOBS) - Xdata(1)) / 30) * (j - 1) - as_xdmin) * as_xsca + as_xzero
+                xk = Xdata(1) + ((Xdata(NOBS) - Xdata(1)) / 30) * (j - 1)
                 yk = 0
                 yi = rpn_calc(xk, yk, 2)
                 If Rpol_Error <> 0 Then
                     System.Windows.Forms.Cursor.Current = Cursors.Default
                     MsgBox("不適切な解係数が生じました. (PlotSolKei)", , AppName)
+                    G.Dispose() : mypen.Dispose() : mypen1a.Dispose() : mypen3.Dispose() : mypen4.Dispose() : mypen5.Dispose() : mypen7.Dispose()
                     Exit Sub
                 End If
                 yk = -(yi - as_ydmin) * as_ysca + as_yzero
@@ -511,7 +518,7 @@ overke:
         End If
 
         ' As an owned form, AspG2 stays in front of this window and closes and minimizes with it.
-        MIVIRO.AddOwnedForm(AspG2)
+        AddOwnedForm(AspG2)
         AspG2.Show()
 
     End Sub
