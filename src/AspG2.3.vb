@@ -245,8 +245,8 @@ Partial Friend Class AspG2
         hs = FontSize.Height
         wf = AspP.Width - ws - hs
         ' Labels are right-aligned with a margin of one line height. Rows step by one line height:
-        ' Peak sits 1.5 lines down, Valley 2.1, P-V 3.1 and RMS 4.1.
-        hf = hs * 0.5 + hs
+        ' Peak sits 1.1 lines down, Valley 2.1, P-V 3.1 and RMS 4.1.
+        hf = hs * 0.1 + hs
         g.DrawString(strText, fnt, sb, wf, hf)
 
         'Valley
@@ -924,6 +924,12 @@ Partial Friend Class AspG2
             If iSPcoef = 0 Then
                 x0 = xm
                 y0 = ym
+                If dblDataSet2(iSPcoef) < ymin1 Then
+                    ymin1 = dblDataSet2(iSPcoef)
+                End If
+                If ymax1 < dblDataSet2(iSPcoef) Then
+                    ymax1 = dblDataSet2(iSPcoef)
+                End If
             Else
                 ix = x0 : iy = y0 : xi = xm : yi = ym
                 If DEFINI.AspSplineMode = 0 And iPow = 1 Then
@@ -1007,6 +1013,9 @@ Partial Friend Class AspG2
 
         ' ソフトウェアFrameバッファにある画像を表示
         g.Dispose()
+        fnt.Dispose()
+        sb.Dispose()
+        myPen_black.Dispose()
 
         ' Invalidateは，"無効にする"という意味
         ' 呼ぶことで再描画が行われる
