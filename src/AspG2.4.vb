@@ -40,13 +40,13 @@ Partial Friend Class AspG2
         as_xzero = AspP.Width * 0.2
         as_yzero = AspP.Height * 0.8
         If ZahyoFlag = 0 Then
-            as_xdmin = Xdata(1)
-            as_xdmax = Xdata(1)
+            as_xdmin = Xdata(NDPstat)
+            as_xdmax = Xdata(NDPstat)
             as_ydmin = Ydata(NDPstat)
             as_ydmax = Ydata(NDPstat)
 
-            as_xbmin = Xdatb(1)
-            as_xbmax = Xdatb(1)
+            as_xbmin = Xdatb(NDPstat)
+            as_xbmax = Xdatb(NDPstat)
 
             Dim xbmin, xbmax As Double
             IPmax = NDPstat + 1
@@ -66,7 +66,7 @@ Partial Friend Class AspG2
             ' Only PSF data is rescaled, and only when its peak exceeds 1, so the peak becomes
             ' exactly 1.
             If AspgControlOption = 4 And as_ydmax > 1.0# Then
-                For i = NDPstat + 1 To NDPend
+                For i = NDPstat To NDPend
                     Ydata(i) = Ydata(i) / as_ydmax
                 Next i
                 ' This must run before the next line sets the peak to 1. For example, a min of 0.5
