@@ -214,6 +214,8 @@ Partial Friend Class AspG2
             GrTMP.DrawString(strPV, PIC_Font, System.Drawing.Brushes.Black, PX_T, PY_T)
         End If
         GrTMP.Dispose()
+        PIC_Font.Dispose()
+        PIC_ForeBrush.Dispose()
 
         ' Invalidate makes the PictureBox repaint from the updated image.
         AspP.Invalidate()
@@ -484,6 +486,8 @@ Partial Friend Class AspG2
             GrTMP.DrawString(strPV, PIC_Font, System.Drawing.Brushes.Black, PX_T, PY_T)
         End If
         GrTMP.Dispose()
+        PIC_Font.Dispose()
+        PIC_ForeBrush.Dispose()
 
         AspP.Invalidate()
 
