@@ -141,6 +141,9 @@ Partial Friend Class AspG2
 					'リバースポーランドのエラーだけをチェックする。
 					If RevPoland.Rpol_Error <> 0 Then
 						System.Windows.Forms.Cursor.Current = Cursors.Default
+						Cg.Dispose()
+						Cfont.Dispose()
+						SolidBrush1.Dispose()
 						Exit Sub
 					End If
 					
@@ -294,13 +297,19 @@ Partial Friend Class AspG2
 					
 					'リバースポーランドのエラーだけをチェックする。
 					If RevPoland.Rpol_Error <> 0 Then
+						Cg.Dispose()
+						Cfont.Dispose()
+						SolidBrush1.Dispose()
 						Exit Sub
 					End If
 					
-					' zmin and zmax are not reseeded here and carry over from the first pass. If
-					' that pass was skipped, both start at 0, so the reported range always
-					' includes 0.
+					' zmin and zmax carry over from the first pass. If that pass was skipped, the
+					' first point in walk order seeds them here.
 					If yk = xn1 And xk = 1 Then
+						If MwireVt < 0 Or D3ColorThickMt = 0 Then
+							zmax = z_ij(xk, yk)
+							zmin = z_ij(xk, yk)
+						End If
 					Else
 						If zmin > z_ij(xk, yk) Then
 							zmin = z_ij(xk, yk)
@@ -506,6 +515,10 @@ Partial Friend Class AspG2
 			Cg.DrawString(SD_Msg, Cfont, Brushes.Green, PointX, PointY)
 		End If
 		
+		Cg.Dispose()
+		Cfont.Dispose()
+		SolidBrush1.Dispose()
+		AspP.Invalidate()
 		Exit Sub
 		
 		'==============================================================================
