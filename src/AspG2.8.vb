@@ -194,6 +194,8 @@ Partial Friend Class AspG2
 					End If
 					If Rpol_Error <> 0 Then
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                        gg.Dispose()
+                        f_comment.Dispose()
                         Exit Sub
                     End If
 					' The range starts at the first point of the first pass. The second pass keeps
@@ -265,7 +267,7 @@ Partial Friend Class AspG2
 							ipsx2 = ipsx1BP
 							ipsy2 = ipsy1BP
 							Dim pens_1 As New System.Drawing.Pen(System.Drawing.Color.FromArgb(255, iB, iR, iG))
-                            pens_1.Width = D3ColorThickNt
+                            pens_1.Width = D3ColorThickMt
                             gg.DrawLine(pens_1, ipsx1, ipsy1, ipsx2, ipsy2)
                             pens_1.Dispose()
                         ElseIf Ix <> jmax And Jy <> 1 Then 
@@ -293,7 +295,7 @@ Partial Friend Class AspG2
 							ipsx2 = ipsx1BP
 							ipsy2 = ipsy1BP
 							Dim pens_2 As New System.Drawing.Pen(System.Drawing.Color.FromArgb(255, iB, iR, iG))
-                            pens_2.Width = D3ColorThickNt
+                            pens_2.Width = D3ColorThickMt
                             gg.DrawLine(pens_2, ipsx1, ipsy1, ipsx2, ipsy2)
                             pens_2.Dispose()
                         ElseIf Ix <> jmax And Jy <> 1 Then 
@@ -355,8 +357,14 @@ Partial Friend Class AspG2
 						DQ(Ix, Jy) = rpn_calc(Y, X, 2)
 					Else
 					End If
-					If Rpol_Error <> 0 Then Exit Sub
-					If Jy = imax And Ix = 1 Then
+					If Rpol_Error <> 0 Then
+						gg.Dispose()
+						f_comment.Dispose()
+						Exit Sub
+					End If
+					If Jy = imax And Ix = 1 And (MwireVt < 0 Or D3ColorThickMt = 0) Then
+						DqMax = DQ(Ix, Jy)
+						DqMin = DQ(Ix, Jy)
 					Else
 						If DqMin > DQ(Ix, Jy) Then DqMin = DQ(Ix, Jy)
 						If DqMax < DQ(Ix, Jy) Then DqMax = DQ(Ix, Jy)
@@ -428,8 +436,8 @@ Partial Friend Class AspG2
 							ipsy1 = Pny2BP(Ix - 1, Jy - istep)
 							If ipsx1BP < ipsx1 Then ipsx1 = ipsx1BP
 							If ipsy1BP < ipsy1 Then ipsy1 = ipsy1BP
-							ipsx2 = ipsx1BP - Pnx2BP(Ix - 1, Jy - istep)
-							ipsy2 = ipsy1BP - Pny2BP(Ix - 1, Jy - istep)
+							ipsx2 = Math.Abs(ipsx1BP - Pnx2BP(Ix - 1, Jy - istep))
+							ipsy2 = Math.Abs(ipsy1BP - Pny2BP(Ix - 1, Jy - istep))
 							Dim sbrush_4 As New SolidBrush(System.Drawing.Color.FromArgb(255, iB, iR, iG)) 'ブラシの色
                             gg.FillRectangle(sbrush_4, ipsx1, ipsy1, ipsx2, ipsy2)
                             sbrush_4.Dispose()
@@ -469,6 +477,8 @@ Partial Friend Class AspG2
 			yicon1 = cheight * 0.1 + cheight * 4
 			gg.DrawString(os, f_comment, System.Drawing.Brushes.Blue, xicon1, yicon1)
 		End If
+		gg.Dispose()
+		f_comment.Dispose()
 		Exit Sub
 
 L1: 
@@ -481,6 +491,8 @@ L1:
 		Else
 			MsgBox("予期しないエラーが発生しました--Plot3DFP2", MsgBoxStyle.OKOnly, DEFINI.AppName)
 		End If
+		gg.Dispose()
+		f_comment.Dispose()
 	End Sub
 	
 	Public Sub Copy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Copy.Click
