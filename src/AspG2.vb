@@ -399,6 +399,8 @@ Partial Friend Class AspG2
             ' This draws with the form's font from InitializeComponent, not typeface, so the tab
             ' columns follow that font.
             ms.DrawString(ns, Font, Brushes.Black, rect, stringFormat)
+            stringFormat.Dispose()
+            aBrush.Dispose()
         End If
 
         MnuDirect = 1
@@ -447,6 +449,8 @@ Partial Friend Class AspG2
         ' Drawing into the Image does not repaint the PictureBox, so Invalidate is needed after
         ' the Graphics is released.
         ms.Dispose()
+        typeface.Dispose()
+        b.Dispose()
         AspP.Invalidate()
     End Sub
 End Class
