@@ -44,37 +44,49 @@ Partial Friend Class AspG
             ' Each loop stops at k = 8 with steps of 16, which keeps every channel within 0 to
             ' 255. More bands or a bigger step would make Color.FromArgb throw. From bottom to top
             ' the ramp runs purple, blue, cyan, green, yellow, orange, then red to dark red.
-            grAOP.FillRectangle(New SolidBrush(Color.FromArgb(128 - 16 * k, 0, 127 + 16 * k)), CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            Using bandBrush As New SolidBrush(Color.FromArgb(128 - 16 * k, 0, 127 + 16 * k))
+                grAOP.FillRectangle(bandBrush, CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            End Using
             y1 = y2
         Next
 
         For k = 1 To 8
             y2 = y1 - y3
-            grAOP.FillRectangle(New SolidBrush(Color.FromArgb(0, 0 + 16 * k, 255)), CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            Using bandBrush As New SolidBrush(Color.FromArgb(0, 0 + 16 * k, 255))
+                grAOP.FillRectangle(bandBrush, CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            End Using
             y1 = y2
         Next
 
         For k = 1 To 8
             y2 = y1 - y3
-            grAOP.FillRectangle(New SolidBrush(Color.FromArgb(0, 127 + 16 * k, 255 - 16 * k)), CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            Using bandBrush As New SolidBrush(Color.FromArgb(0, 127 + 16 * k, 255 - 16 * k))
+                grAOP.FillRectangle(bandBrush, CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            End Using
             y1 = y2
         Next
 
         For k = 1 To 8
             y2 = y1 - y3
-            grAOP.FillRectangle(New SolidBrush(Color.FromArgb(127 + 16 * k, 255, 0)), CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            Using bandBrush As New SolidBrush(Color.FromArgb(127 + 16 * k, 255, 0))
+                grAOP.FillRectangle(bandBrush, CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            End Using
             y1 = y2
         Next
 
         For k = 1 To 8
             y2 = y1 - y3
-            grAOP.FillRectangle(New SolidBrush(Color.FromArgb(255, 255 - 16 * k, 0)), CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            Using bandBrush As New SolidBrush(Color.FromArgb(255, 255 - 16 * k, 0))
+                grAOP.FillRectangle(bandBrush, CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            End Using
             y1 = y2
         Next
 
         For k = 1 To 8
             y2 = y1 - y3
-            grAOP.FillRectangle(New SolidBrush(Color.FromArgb(255 - 16 * k, 0, 0)), CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            Using bandBrush As New SolidBrush(Color.FromArgb(255 - 16 * k, 0, 0))
+                grAOP.FillRectangle(bandBrush, CType(x1, Single), CType(y2, Single), CType(Length, Single), CType(y3, Single))
+            End Using
             y1 = y2
         Next
 
@@ -164,6 +176,8 @@ Partial Friend Class AspG
             grAOP.DrawString(Fs1, aofont, Brushes.Black, x, y)
         End If
 
+        aofont.Dispose()
+        Brush1.Dispose()
         grAOP.Dispose()
         ' Invalidate makes the picture box repaint with the new legend.
         AspP.Invalidate()
