@@ -219,6 +219,8 @@ Friend Class AspH
         X = H0 * 1 / 2 '文字の左上座標も文字の高さの半分ずらして指定。
         Y = H0 * 1 / 2 '文字の左上座標も文字の高さの半分ずらして指定。
         g1.DrawString(stt, p1, myBrush, X, Y)
+        p1.Dispose()
+        myBrush.Dispose()
 
     End Sub
     '----------------------------------  真値と近似折れ線表示
@@ -275,6 +277,11 @@ Friend Class AspH
             LINE1 = LINE1 & stX
         End If
 
+        If AspD3data = 1 Then
+            AspStepSV = Val(AspFit2.Controls("StepS").Text)
+            AspStepEV = Val(AspFit2.Controls("StepE").Text)
+        End If
+
         '   評価範囲
         stX = "評価区間 ステップ" & Str(AspStepSV) & "-" & Str(AspStepEV) & _
         "（全区間 " & Str(1) & "-" & Str(NOBS) & "）"
@@ -302,8 +309,8 @@ Friend Class AspH
             stX = "ステップ" & "    観測座標 " & LSet(AspVar, 4)
             stX = stX & "         観測変位"
             stX = stX & "      設計関数値F" & "    変位値+設計値" & " スプライン計算値"
-            ' The step range is read again from AspFit2's StepS and StepE boxes after the
-            ' evaluation-range line has already been built from the earlier values.
+            ' The step range is read from AspFit2's StepS and StepE boxes, the same values
+            ' used for the evaluation-range line above.
             AspStepSV = Val(AspFit2.Controls("StepS").Text)
             AspStepEV = Val(AspFit2.Controls("StepE").Text)
             RevPoland.NOBSt = AspStepEV - AspStepSV + 1
@@ -423,6 +430,8 @@ Friend Class AspH
         X = H0 * 1 / 2 '文字の左上座標も文字の高さの半分ずらして指定。
         Y = H0 * 1 / 2 '文字の左上座標も文字の高さの半分ずらして指定。
         g1.DrawString(LINE1, p1, myBrush, X, Y)
+        p1.Dispose()
+        myBrush.Dispose()
 
 
     End Sub
