@@ -281,6 +281,8 @@ Partial Friend Class AspG
             sf0.SetTabStops(0, tabStops)
             'タブ文字を含む文字を描画
             g1.DrawString(s1, Me.Font, Brushes.Black, rct2, sf0)
+            sf0.Dispose()
+            scb.Dispose()
 
             'PSF ｸﾞﾘｯﾄﾞ情報表示
             If (DiffNote <> 0 Or DevelopMode <> 0) And RayInterFace = 51 Then
@@ -322,6 +324,8 @@ Partial Friend Class AspG
 
 
         ' The Graphics is released before Invalidate so the finished bitmap is repainted.
+        f.Dispose()
+        br1.Dispose()
         g1.Dispose()
 
         AspP.Invalidate()
