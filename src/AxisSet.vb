@@ -36,10 +36,11 @@ Friend Class AxisSet
 	End Sub
 	
 	''' <summary>
-	''' Gives back the AspFit and AspG windows that AxisSet_Load disabled while this dialog is open.
+	''' Gives back the AspFit, Mout and AspG windows that AxisSet_Load disabled while this dialog is open.
 	''' </summary>
 	Private Sub AxisSet_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         AspFit.Enabled = True
+        Mout.Enabled = True
         AspG.Enabled = True
 	End Sub
 	
@@ -434,9 +435,9 @@ Friend Class AxisSet
                 If AspYminUv = 0 Then
                     YminUser.Text = VB6.Format(AspYminUv, "0.000000")
                 Else
-                    ' The small-value cutoff in this box is 0.000001, so 0.000005 stays
-                    ' fixed-point as "0.000005".
-                    If Math.Abs(AspYminUv) >= 9.99999999999E+06 Or Math.Abs(AspYminUv) < 0.000001 Then
+                    ' The small-value cutoff in this box is 0.00001, so 0.000005 takes the
+                    ' exponent form as "5.000000E-06".
+                    If Math.Abs(AspYminUv) >= 9.99999999999E+06 Or Math.Abs(AspYminUv) < 0.00001 Then
                         YminUser.Text = VB6.Format(AspYminUv, "0.000000E+00")
                     Else
                         YminUser.Text = VB6.Format(AspYminUv, "0.000000")
@@ -475,12 +476,15 @@ Friend Class AxisSet
         If TempText <> "" Then
             TempText = ""
             AspYminUv = Val(YminUser.Text)
-            ' This Leave uses the load-time formats and has no small-value branch, so 0.0000012
-            ' shows as "0.000001".
-            If Math.Abs(AspYminUv) >= 9.99999999999E+06 Then
-                YminUser.Text = VB6.Format(AspYminUv, "####0.000000E+00")
+            ' Formats as the other boxes do, so 0.0000012 shows as "1.200000E-06".
+            If AspYminUv = 0 Then
+                YminUser.Text = VB6.Format(AspYminUv, "0.000000")
             Else
-                YminUser.Text = VB6.Format(AspYminUv, "########0.000000")
+                If Math.Abs(AspYminUv) >= 9.99999999999E+06 Or Math.Abs(AspYminUv) < 0.00001 Then
+                    YminUser.Text = VB6.Format(AspYminUv, "0.000000E+00")
+                Else
+                    YminUser.Text = VB6.Format(AspYminUv, "0.000000")
+                End If
             End If
             YminUser.Text = VB6.Format(YminUser.Text, "@@@@@@@@@@@@@@@@")
         Else
