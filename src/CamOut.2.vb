@@ -67,7 +67,7 @@ Title:
             ' Mod 5 = 1, so it restarts at a step ending in 1 or 6.
             If i = SstepV Or (Lincnt > LinMax And sur3 = 1) Then
                 Lincnt = 1
-                OutStr = LensHeadder & vbCrLf
+                OutStr = OutStr & LensHeadder & vbCrLf
                 Tmp = Head(1) & Head(2) & Head(3) & Head(4)
                 If InnerFlag = 1 Then Tmp = Tmp & "IF_Th(i-1)IF_Th(j)IF移動量"
                 Tmp = Tmp & Head(5) & Head(6) & Head(7) & Head(4)
@@ -207,8 +207,8 @@ Title:
                 KSin = 1 / Tmag
             End If
 
-            If Gunsu = 2 Then Th(0) = SaveG
-            If Gunsu = 4 Then Th(G) = SaveG
+            If Gunsu = 2 And InnerFlag = 0 Then Th(0) = SaveG
+            If Gunsu = 4 Or InnerFlag = 1 Then Th(G) = SaveG
             Th(V) = SaveV
             Th(W) = SaveW
             If InnerFlag = 1 Then Th(InStartV - 1) = DelThS
@@ -243,8 +243,8 @@ Title:
             PrinOne(Ustr(8), 0, Finite)
             Tmp = Tmp & Ustr(6) & Ustr(7) & Ustr(8)
             If Finite = 1 Then Tmp = Tmp & Ustr(9) & Strr
+            OutStr = OutStr & Tmp & vbCrLf
         Next i
-        OutStr = OutStr & Tmp
         My.Computer.Clipboard.Clear()
         My.Computer.Clipboard.SetText(OutStr)
 
@@ -319,6 +319,9 @@ ErrHandle:
         PrinCamClip()                               '全レンズ群レンズデータ出力 2006.2.13
 
         G.DrawString(s, P2, Brushes.Black, X, Y)                                        '文字列描写
+        P2.Dispose()
+        B.Dispose()
+        G.Dispose()
         Cursor.Current = Cursors.Default        '砂時計からマウスポインタに戻す
     End Sub
     Private Sub BariHosei_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BariHosei.Click
@@ -329,6 +332,7 @@ ErrHandle:
             DrawP.Visible = False         '2006.2.15
         Else
         End If
+        G.Dispose()
         CamShusei.Show()
     End Sub
     '
@@ -339,6 +343,7 @@ ErrHandle:
             DrawP.Visible = False         '2006.2.15
         Else
         End If
+        G.Dispose()
         ' For CamTypeV = 0, reset the selection to the first item and mark it in magenta before
         ' both forms close.
         If CamTypeV = 0 Then
