@@ -14,6 +14,7 @@ Partial Public Class CamOut
             GoTo L0010
         End If
 L0010:
+        f.Dispose()
         LoadCPO4A.Visible = True
         '⇒２００８．１０．２１
         If (InnerFlag = 1) Then
@@ -48,6 +49,7 @@ L0010:
         End If
         InpFloat(CamHaba, 5, KeyR, 0)
         AscW = 0
+        e.Handled = True
         Exit Sub
 L0010:
     End Sub
@@ -114,7 +116,7 @@ L0010:
         End If
         If KikaiZahyo.Checked = False Then
             SugakuZahyo.Checked = True
-            SugakuMinus = 1
+            SugakuMinus = -1
         End If
 
     End Sub
@@ -415,6 +417,7 @@ L0010:
         End If
         InpFloat(UcamStart, 12, KeyR, 0)
         AscW = 0
+        e.Handled = True
         Exit Sub
 L0010:
     End Sub
