@@ -21,6 +21,7 @@ Partial Public Class CamOut
             UcamStartx.Text = UcamStartx.Text + ch
         End If
         KeyAscii = 0
+        e.Handled = True
     End Sub
 
     Private Sub UcamStartx_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles UcamStartx.LostFocus
@@ -54,6 +55,7 @@ Partial Public Class CamOut
         If ch = cr Then Exit Sub
         InpFloat(YsaidaiJissun, 12, ch, 0)
         KeyAscii = 0
+        e.Handled = True
 
     End Sub
 
