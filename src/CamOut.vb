@@ -191,6 +191,13 @@ Partial Public Class CamOut
             ' This is the segment's line as toxy*x + toyx*y + toys = 0; both end points satisfy
             ' it.
             toys = -xst1 * (ystlinex2 - ystlinex) + ystlinex * (xst2 - xst1)
+            If toxy = 0 Then
+                angfx = 0
+                Lbtx1 = xst2
+                Lbty1 = ystlinex2 - CamHabaV / 2 * ax
+                Lbtx2 = xst2
+                Lbty2 = ystlinex2 + CamHabaV / 2 * ax
+            Else
             angfx = toyx / toxy
             '最低位置が回転軸のとき
 			Lbtx1 = CamHabaV / 2 * ay * Math.Sqrt(toxy * toxy + toyx * toyx) - toys - toyx * (ystlinex2 - angfx * xst2)
@@ -201,6 +208,7 @@ Partial Public Class CamOut
 			Lbtx2 = -CamHabaV / 2 * ay * Math.Sqrt(toxy * toxy + toyx * toyx) - toys - toyx * (ystlinex2 - angfx * xst2)
 			Lbtx2 = Lbtx2 / (toxy + toyx * angfx)
 			Lbty2 = angfx * Lbtx2 + ystlinex2 - angfx * xst2
+            End If
 			' On the first segment the start-side wall points are computed at (xst1, ystlinex).
 			' Later segments reuse the end points copied at the bottom of the loop, so the wall
 			' lines join up.
@@ -209,6 +217,13 @@ Partial Public Class CamOut
                 toyx = xst1 - xst2
 
                 toys = -xst1 * (ystlinex2 - ystlinex) + ystlinex * (xst2 - xst1)
+                If toxy = 0 Then
+                    angfx = 0
+                    hox1 = xst1
+                    hoy1 = ystlinex - CamHabaV / 2 * ax
+                    hox2 = xst1
+                    hoy2 = ystlinex + CamHabaV / 2 * ax
+                Else
                 angfx = toyx / toxy
                 hox1 = CamHabaV / 2 * ay * Math.Sqrt(toxy * toxy + toyx * toyx) - toys - toyx * (ystlinex - angfx * xst1)
                 hox1 = hox1 / (toxy + toyx * angfx)
@@ -217,6 +232,7 @@ Partial Public Class CamOut
                 hox2 = -CamHabaV / 2 * ay * Math.Sqrt(toxy * toxy + toyx * toyx) - toys - toyx * (ystlinex - angfx * xst1)
                 hox2 = hox2 / (toxy + toyx * angfx)
                 hoy2 = angfx * hox2 + ystlinex - angfx * xst1
+                End If
             End If
 			syuG.DrawLine(Pens.Black, hox1, hoy1, Lbtx1, Lbty1)
 
@@ -227,21 +243,27 @@ Partial Public Class CamOut
 			If i = SstepV + 1 Then
                 radx = CamHabaV / 2 * ay
                 rady = -Math.Atan(angfx) + pai
+                If angfx = 0 Then
+                    rady = -pai / 2 + pai
+                End If
                 If angfx < 0 Then
                     rady = -Math.Atan(angfx)
                 End If
                 radr = rady + pai
-				syuG.DrawArc(Pens.Black, xst1, ystlinex, radx * 2, radx * 2, -rady, radx)
+				syuG.DrawArc(Pens.Black, xst1 - radx, ystlinex - radx, radx * 2, radx * 2, CSng(-rady * 180 / pai), CSng((rady - radr) * 180 / pai))
 			End If
 
             If i = EstepV Then    'カム山描画
                 radx = CamHabaV / 2 * ay
                 rady = -Math.Atan(angfx) + 2 * pai
+                If angfx = 0 Then
+                    rady = -pai / 2 + 2 * pai
+                End If
                 If angfx < 0 Then
                     rady = -Math.Atan(angfx) + pai
                 End If
                 radr = rady - pai
-				syuG.DrawArc(Pens.Black, xst2, ystlinex2, radx * 2, radx * 2, -rady, -radr)
+				syuG.DrawArc(Pens.Black, xst2 - radx, ystlinex2 - radx, radx * 2, radx * 2, CSng(-rady * 180 / pai), CSng((radr - rady) * 180 / pai))
 			End If
 			hox1 = Lbtx1
 			hox2 = Lbtx2
@@ -370,7 +392,7 @@ Partial Public Class CamOut
                     rady = -Math.Atan(angfx)
                 End If
                 radr = rady + pai
-				syuG.DrawArc(Pens.Black, xst1, ystlinex, radx * 2, radx * 2, -rady, -radr)
+				syuG.DrawArc(Pens.Black, xst1 - radx, ystlinex - radx, radx * 2, radx * 2, CSng(-rady * 180 / pai), CSng((rady - radr) * 180 / pai))
 			End If
 			If i = EstepV Then
                 radx = CamHabaV / 2 * ay
@@ -382,7 +404,7 @@ Partial Public Class CamOut
                     rady = -Math.Atan(angfx) + pai
                 End If
                 radr = rady - pai
-				syuG.DrawArc(Pens.Black, xst2, ystlinex2, radx * 2, radx * 2, -rady, -radr)
+				syuG.DrawArc(Pens.Black, xst2 - radx, ystlinex2 - radx, radx * 2, radx * 2, CSng(-rady * 180 / pai), CSng((radr - rady) * 180 / pai))
 			End If
 			hox1 = Lbtx1
 			hox2 = Lbtx2
@@ -649,11 +671,11 @@ Partial Public Class CamOut
                 Mcompey = Math.Atan(BtenYV / BtenXV)
             End If
 
-            sx = 2 * pai - Mcompey
-            ex = 0
+            sx = 0
+            ex = Mcompey * 180 / pai
 
             syuPn.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
-            syuG.DrawArc(syuPn, xyaxe, yyaxe, r * 2, r * 2, sx, ex)                   '最低点と最高点角度描画
+            syuG.DrawArc(syuPn, xyaxe - r, yyaxe - r, r * 2, r * 2, sx, ex)                   '最低点と最高点角度描画
 
         End If
         ' This restores the caller's step range; every use of the widened range must stay above
@@ -663,6 +685,10 @@ Partial Public Class CamOut
 
         DrawP.Font = New System.Drawing.Font("ＭＳ 明朝", 10, System.Drawing.FontStyle.Regular)
 
+        syuF.Dispose()
+        syuP.Dispose()
+        syuPn.Dispose()
+        syuPnDash.Dispose()
         syuG.Dispose()
         DrawP.Invalidate()
     End Sub
