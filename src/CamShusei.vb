@@ -113,6 +113,7 @@ Partial Public Class CamShusei
         End If
         InpInt(NstepB, 4, ch)
         KeyAscii = 0
+        e.Handled = True
 
     End Sub
     Private Sub NstepB_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles NstepB.LostFocus
@@ -141,6 +142,7 @@ Partial Public Class CamShusei
         End If
         InpInt(MstepB, 4, ch)
         KeyAscii = 0
+        e.Handled = True
 
     End Sub
     Private Sub MstepB_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MstepB.LostFocus
