@@ -56,6 +56,11 @@ Partial Public Class CamOut
             DrawP.Visible = True
             SuHyou.Enabled = True
             SuFile.Enabled = False
+            ki.Dispose()
+            moji.Dispose()
+            black.Dispose()
+            pen.Dispose()
+            dotpen.Dispose()
             Exit Sub
         End If
         ' The step range is widened by five steps on each side so the track, its width and the end
@@ -231,17 +236,25 @@ Partial Public Class CamOut
             '切上げ高さ
             takadou = -(tx0 * (ty2 - tY0)) + tY0 * (tx1 - tx0)
             'カム幅の描画
-            cosa = tatedou / yokodou
-            ' The segment line is yokodou*X + tatedou*Y + takadou = 0, and cosa is the slope of
-            ' its normal. The two points computed here lie on that normal through the segment end,
-            ' half a cam width (scaled by passV) to either side. They become the ends of the two
-            ' groove edges.
-            tx3 = CamHabaV / 2 * passV * Math.Sqrt(yokodou * yokodou + tatedou * tatedou) - takadou - tatedou * (ty2 - cosa * tx1)
-            tx3 = tx3 / (yokodou + tatedou * cosa)
-            y3 = cosa * tx3 + ty2 - (cosa * tx1)
-            tx5 = -(CamHabaV / 2 * passV * Math.Sqrt(yokodou * yokodou + tatedou * tatedou)) - takadou - tatedou * (ty2 - cosa * tx1)
-            tx5 = tx5 / (yokodou + tatedou * cosa)
-            y5 = cosa * tx5 + ty2 - (cosa * tx1)
+            If yokodou = 0 Then
+                cosa = 0
+                tx3 = tx1
+                y3 = ty2 - (CamHabaV / 2 * ypassV)
+                tx5 = tx1
+                y5 = ty2 + (CamHabaV / 2 * ypassV)
+            Else
+                cosa = tatedou / yokodou
+                ' The segment line is yokodou*X + tatedou*Y + takadou = 0, and cosa is the slope of
+                ' its normal. The two points computed here lie on that normal through the segment end,
+                ' half a cam width (scaled by passV) to either side. They become the ends of the two
+                ' groove edges.
+                tx3 = CamHabaV / 2 * passV * Math.Sqrt(yokodou * yokodou + tatedou * tatedou) - takadou - tatedou * (ty2 - cosa * tx1)
+                tx3 = tx3 / (yokodou + tatedou * cosa)
+                y3 = cosa * tx3 + ty2 - (cosa * tx1)
+                tx5 = -(CamHabaV / 2 * passV * Math.Sqrt(yokodou * yokodou + tatedou * tatedou)) - takadou - tatedou * (ty2 - cosa * tx1)
+                tx5 = tx5 / (yokodou + tatedou * cosa)
+                y5 = cosa * tx5 + ty2 - (cosa * tx1)
+            End If
             ' Only the first segment also computes edge points at its start. Later segments start
             ' from the previous end points copied below, so the edges form one joined polyline.
             If xyBstepV = SstepV + 1 Then
@@ -249,29 +262,39 @@ Partial Public Class CamOut
                 tatedou = tx0 - tx1
                 takadou = -(tx0 * (ty2 - tY0)) + tY0 * (tx1 - tx0)
                 'カム幅の描画
-                cosa = tatedou / yokodou
-                tx2 = CamHabaV / 2 * passV * Math.Sqrt(yokodou * yokodou + tatedou * tatedou) - takadou - tatedou * (tY0 - cosa * tx0)
-                tx2 = tx2 / (yokodou + tatedou * cosa)
-                y2ten = cosa * tx2 + tY0 - (cosa * tx0)
-                tx4 = -(CamHabaV / 2 * passV * Math.Sqrt(yokodou * yokodou + tatedou * tatedou)) - takadou - tatedou * (tY0 - cosa * tx0)
-                tx4 = tx4 / (yokodou + tatedou * cosa)
-                y4 = cosa * tx4 + tY0 - (cosa * tx0)
+                If yokodou = 0 Then
+                    cosa = 0
+                    tx2 = tx0
+                    y2ten = tY0 - (CamHabaV / 2 * ypassV)
+                    tx4 = tx0
+                    y4 = tY0 + (CamHabaV / 2 * ypassV)
+                Else
+                    cosa = tatedou / yokodou
+                    tx2 = CamHabaV / 2 * passV * Math.Sqrt(yokodou * yokodou + tatedou * tatedou) - takadou - tatedou * (tY0 - cosa * tx0)
+                    tx2 = tx2 / (yokodou + tatedou * cosa)
+                    y2ten = cosa * tx2 + tY0 - (cosa * tx0)
+                    tx4 = -(CamHabaV / 2 * passV * Math.Sqrt(yokodou * yokodou + tatedou * tatedou)) - takadou - tatedou * (tY0 - cosa * tx0)
+                    tx4 = tx4 / (yokodou + tatedou * cosa)
+                    y4 = cosa * tx4 + tY0 - (cosa * tx0)
+                End If
             End If
             ki.DrawLine(pen, tx2, y2ten, tx3, y3)
             ki.DrawLine(pen, tx4, y4, tx5, y5)
             If xyBstepV = SstepV + 1 Then
                 l = CamHabaV / 2 * passV
                 kaku = -Math.Atan(cosa) + pai
+                If cosa = 0 Then kaku = -pai / 2 + pai
                 If cosa < 0 Then kaku = -Math.Atan(cosa)
                 l2 = kaku + pai
-                ki.DrawArc(pen, tx0, tY0, l * 2, l * 2, -kaku, -l2)
+                ki.DrawArc(pen, tx0 - l, tY0 - l, l * 2, l * 2, CSng(-kaku * 180 / pai), CSng((kaku - l2) * 180 / pai))
             End If
             If xyBstepV = EstepV Then
                 l = CamHabaV / 2 * passV
                 kaku = -Math.Atan(cosa) + pai * 2
+                If cosa = 0 Then kaku = -pai / 2 + pai * 2
                 If cosa < 0 Then kaku = -Math.Atan(cosa) + pai
                 l2 = kaku - pai
-                ki.DrawArc(pen, tx1, ty2, l * 2, l * 2, -kaku, -l2)
+                ki.DrawArc(pen, tx1 - l, ty2 - l, l * 2, l * 2, CSng(-kaku * 180 / pai), CSng((l2 - kaku) * 180 / pai))
             End If
             tx2 = tx3
             tx4 = tx5
@@ -405,7 +428,7 @@ Partial Public Class CamOut
                 If cosa = 0 Then kaku = -pai / 2 + pai
                 If cosa < 0 Then kaku = -Math.Atan(cosa)
                 l2 = kaku + pai
-                ki.DrawArc(pen, tx0, tY0, l * 2, l * 2, -kaku, -l2)
+                ki.DrawArc(pen, tx0 - l, tY0 - l, l * 2, l * 2, CSng(-kaku * 180 / pai), CSng((kaku - l2) * 180 / pai))
             End If
             If xyBstepV = EstepV Then
                 l = CamHabaV / 2 * passV
@@ -414,7 +437,7 @@ Partial Public Class CamOut
                 If cosa = 0 Then kaku = -pai / 2 + pai * 2
                 If cosa < 0 Then kaku = -Math.Atan(cosa) + pai
                 l2 = kaku - pai
-                ki.DrawArc(pen, tx1, ty2, l * 2, l * 2, -kaku, -l2)
+                ki.DrawArc(pen, tx1 - l, ty2 - l, l * 2, l * 2, CSng(-kaku * 180 / pai), CSng((l2 - kaku) * 180 / pai))
             End If
             tx2 = tx3
             tx4 = tx5
@@ -443,7 +466,7 @@ Partial Public Class CamOut
         momo = VB6.Format(gaikei, "#####0.00")
         ' Only the height of one text line is used from this measurement, to stack the diameter
         ' and rotation labels.
-        Size = ki.MeasureString(moji2, moji)
+        Size = ki.MeasureString("カム外径＝" & momo, moji)
         mojisizeHendV = Size.Height
         yokodou = Size.Width
         xxx = 500
@@ -673,13 +696,19 @@ Partial Public Class CamOut
             kaku = pai * 2 - a
             l2 = 0
             DrawP.ForeColor = Color.Black
-            ki.DrawArc(pen, x, y, l * 2, l * 2, kaku, l2)
+            ki.DrawArc(pen, x - l, y - l, l * 2, l * 2, CSng(-kaku * 180 / pai), CSng(-a * 180 / pai))
         End If
         ' This puts back the user's step range saved before drawing. The early exit above leaves
         ' before the range is widened, so it needs no restore.
         SstepV = Csstep
         EstepV = Csstep1
+        moji.Dispose()
         moji = New Font("ＭＳ 明朝", 9, FontStyle.Regular)
+        moji.Dispose()
+        black.Dispose()
+        pen.Dispose()
+        dotpen.Dispose()
+        ki.Dispose()
     End Sub
 
 End Class
