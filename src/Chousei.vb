@@ -140,7 +140,12 @@ Friend Class Chousei
         y += JJY
         x = 8
         cg.DrawString(hou, f, Brushes.Black, x, y)
+        cg.Dispose()
+        f.Dispose()
+        s.Dispose()
+        Dim oldImage As System.Drawing.Image = BeforeOut.Image
         BeforeOut.Image = cimage
+        If oldImage IsNot Nothing Then oldImage.Dispose()
 
     End Sub
 
@@ -426,6 +431,10 @@ Friend Class Chousei
         Gauss(js2, js3, js5, jf, bim, jjs)
         If bim = 0 Then
             jam = 1
+            For js = 0 To Msurf
+                cv(js) = CvTemp(js)
+                Th(js) = ThTemp(js)
+            Next
 
             If Language = "ENG" Then
                 MsgBox("Invalid entry.", MsgBoxStyle.Exclamation, "Scaling")
@@ -731,6 +740,7 @@ eKeyPressHandler:
         If temp = hen Then
             TempText = ""
             EndNbr.Text = VB6.Format(EndNbr.Text, "@@@@")
+            KeyAscii = 0
             BubunEndV = Val(EndNbr.Text)
             BubunStartV = Val(StartNbr.Text)
             ' A valid range resets the target to zero, because any earlier target referred to
@@ -776,8 +786,8 @@ eKeyPressHandler:
             Call InpInt(EndNbr, 4, temp)
             eventArgs.Handled = True
             KeyAscii = 0
-            StartNbr.SelectionStart = StartNbr.TextLength
-            StartNbr.SelectAll()
+            EndNbr.SelectionStart = EndNbr.TextLength
+            EndNbr.SelectAll()
             Exit Sub
         End If
 continue_CHOUSEI_keydown:
@@ -1094,6 +1104,10 @@ continue_CHOUSEI_keydown:
             eventArgs.Handled = True
             KeyAscii = 0
 
+            odr1.Dispose()
+            odr2.Dispose()
+            f.Dispose()
+            s.Dispose()
             Exit Sub
         Else
             Call InpInt(StartNbr, 4, temp)
@@ -1101,6 +1115,10 @@ continue_CHOUSEI_keydown:
             KeyAscii = 0
             StartNbr.SelectionStart = StartNbr.TextLength
             StartNbr.SelectAll()
+            odr1.Dispose()
+            odr2.Dispose()
+            f.Dispose()
+            s.Dispose()
             Exit Sub
         End If
 continue_CHOUSEI_keydown:
@@ -1114,6 +1132,10 @@ continue_CHOUSEI_keydown:
             StartNbr.SelectionStart = StartNbr.TextLength
             StartNbr.SelectAll()
         End If
+        odr1.Dispose()
+        odr2.Dispose()
+        f.Dispose()
+        s.Dispose()
     End Sub
 
     Private Sub StartNbr_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles StartNbr.KeyUp
