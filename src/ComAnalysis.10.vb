@@ -109,11 +109,11 @@ Partial Module ComAnalysis
 
             KK1 = IERRAY(1)
             KK2 = IERRAY(2)
-            ' An error is only reported when KKC is nonzero. ChiefRayError is still set when the
+            ' The message is only shown when KKC is nonzero. ChiefRayError is still set when the
             ' message is suppressed.
-            If KKC <> 0 And KK1 <> 0 Then
+            If KK1 <> 0 Then
                 ChiefRayError = 20
-                If ChiefErrMessageDispFlag = 1 Then
+                If ChiefErrMessageDispFlag = 1 Or KKC = 0 Then
                 ElseIf IoptimState = 3 Or MsgEraceState = 1 Then
                 Else
                     If Language = "ENG" Then
