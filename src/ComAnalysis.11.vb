@@ -182,10 +182,10 @@ NextSurface:
         EN = ENP
         EM = EMP
         EL = ELP
-        EFA = ArcCos((Th(0) + RRN - ZO) / K) * 180.0 / PAI
-        ' ArcCos gives 0 to 180. When Th(0)+RRN is negative, EFA is moved by 180: for example, 150
+        EFA = ArcCos((Th(0) + SAG - ZO) / K) * 180.0 / PAI
+        ' ArcCos gives 0 to 180. When Th(0)+SAG is negative, EFA is moved by 180: for example, 150
         ' becomes -30 and 0 becomes 180.
-        If ((Th(0) + RRN) >= 0) Then
+        If ((Th(0) + SAG) >= 0) Then
         Else
             ATILT = EFA
             If (ATILT > 0) Then
