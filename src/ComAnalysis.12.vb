@@ -71,7 +71,7 @@ Partial Module ComAnalysis
 line100: 
 			' Bisection: CENLY(1) holds the failing side and CENLY(2) the passing side. It stops
 			' when a passing height moves less than CENEPS.
-			ISTART = IRAY + 1
+			ISTART = 1
 			For IRAY = ISTART To NCENT
 				If IERRAY(1) = 0 Then
 					If Math.Abs(CENY - CENLY(2)) < CENEPS Then
@@ -220,8 +220,8 @@ line997:
 			CoefYb = - FY1U - CoefYa * FZ1
 			PlaneYeUp = (CoefYa * (EntPupil - FZ1)) + FY1U
 			CoefXa = (RayObjXtemp * Math.Tan((DEFINI.pai * FANG) / 180))
-			CoefXb = - CoefXa * FZ1
-			PlaneXeUp = CoefXa * (EntPupil - FZ1)
+			CoefXb = - FX1 - CoefXa * FZ1
+			PlaneXeUp = (CoefXa * (EntPupil - FZ1)) + FX1
 			PlaneZeUp = 0#
 		End If
 		' SAYwide is taken only from the on-axis upper rim ray.
@@ -241,8 +241,8 @@ line997:
 			CoefYb = - FY1L - CoefYa * FZ1
 			PlaneYeLo = (CoefYa * (EntPupil - FZ1)) + FY1L
 			CoefXa = (RayObjXtemp * Math.Tan((DEFINI.pai * FANG) / 180))
-			CoefXb = - CoefXa * FZ1
-			PlaneXeLo = CoefXa * (EntPupil - FZ1)
+			CoefXb = - FX1 - CoefXa * FZ1
+			PlaneXeLo = (CoefXa * (EntPupil - FZ1)) + FX1
 			PlaneZeLo = 0#
 		End If
 		PlaneYeCt = (PlaneYeUp + PlaneYeLo) / 2#
@@ -261,8 +261,8 @@ line997:
 			CoefYb = - FY1 - CoefYa * FZ1
 			PlaneYeCt = (CoefYa * (EntPupil - FZ1)) + FY1
 			CoefXa = (RayObjXtemp * Math.Tan((DEFINI.pai * FANG) / 180))
-			CoefXb = - CoefXa * FZ1
-			PlaneXeCt = CoefXa * (EntPupil - FZ1)
+			CoefXb = - FX1 - CoefXa * FZ1
+			PlaneXeCt = (CoefXa * (EntPupil - FZ1)) + FX1
 			PlaneZeCt = 0#
 		End If
 		

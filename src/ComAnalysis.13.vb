@@ -73,9 +73,8 @@ Partial Module ComAnalysis
             Exit Sub
 
 L_11115:
-            ' The bisection continues the same K1 count, so the scan and the bisection share one
-            ' budget of NCENT traces.
-            For K1 = K1 + 1 To NCENT
+            ' The bisection has its own budget of NCENT traces, whatever the scan used.
+            For K1 = 1 To NCENT
                 '---'
                 'Find the y value of the marginal rays
                 '---'
