@@ -116,7 +116,7 @@ Partial Module ComAnalysis
             If Xstp >= 0 Then
                 RaX = (RimXU1 - 0) * Xstp / CLAREND
             Else
-                RaX = -(RimXU1 - 0) * Xstp / CLAREND
+                RaX = -(-RimXU1 - 0) * Xstp / CLAREND
             End If
         End If
 
