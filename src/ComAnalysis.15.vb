@@ -256,6 +256,7 @@ Partial Module ComAnalysis
                     ErrMsg += vbCrLf & "上限を超えた硝材は無視されます。"
                 End If
                 MsgBox(ErrMsg, , AppName)
+                count -= 1
                 Exit Do
             End If
 
