@@ -37,6 +37,7 @@ Partial Module ComAnalysis
                     "上限を超えた硝材は無視されます。"
                 End If
                 MsgBox(pathString1, , AppName)
+                GLcount = GLcount - 1
                 Exit Do
             End If
             '///////////////////////////////
@@ -337,7 +338,7 @@ Continue4:
             n = Math.Sqrt((Xs - Nx) ^ 2 + (Ys - Ny) ^ 2 + (Th(0) + Zs) ^ 2)
             ' A negative n flips all three direction cosines so the ray points back along the
             ' axis.
-            If Th(0) + Zs - Nz < 0.0# Then n = -n
+            If Th(0) + Zs < 0.0# Then n = -n
             Vx = (Xs - Nx) / n
             Vy = (Ys - Ny) / n
             L = (Th(0) + Zs) / n
