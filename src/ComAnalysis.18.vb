@@ -42,6 +42,7 @@ Partial Module ComAnalysis
         ' IERRAY(1) is the stop code and IERRAY(2) the surface. Both at 0 mean the ray passed.
         IERRAY(1) = 0
         IERRAY(2) = 0
+        EPDAD = DEFINI.Th(DEFINI.Msurf - 1)
 
         I = FY
         J = FX
@@ -84,8 +85,10 @@ Partial Module ComAnalysis
                         MsgBox("光線が第1面の『サグ値が定義できない座標』に入射しようとしています。", MsgBoxStyle.OkOnly)
                     End If
                 End If
-                ' This returns before the thickness change, so nothing needs restoring. IERRAY
-                ' stays 0.
+                ' This returns before the thickness change, so nothing needs restoring. The stop
+                ' is reported on surface 1.
+                IERRAY(1) = ISTOP
+                IERRAY(2) = 1
                 Exit Sub
             Else
                 SAG1 = RV
@@ -224,7 +227,7 @@ Partial Module ComAnalysis
             End If
             '2050:
             AOI_Global = ArcCos(RJSP) * 180.0# / PI
-            LNG = (-RXp * SBP - RYp * SA) * DEFINI.cv(K + 1) + (1.0# - SAG1 * DEFINI.cv(K + 1)) * SAP
+            LNG = (-RXp * SBP - RYp * SA) * DEFINI.cv(K) + (1.0# - SAG1 * DEFINI.cv(K)) * SAP
             DLO = RXp * RXp + RYp * RYp
             ' Near the axis (r^2 < bb) the spherical cosine is kept, since the surface normal
             ' there is along z.
@@ -449,7 +452,7 @@ Partial Module ComAnalysis
             End If
             OPLttl = OPLttl + Ray(K_PLUS, 6)
         Next
-        If ISTOP >= 1 And ISTOP <= 2 Then Ray(KEnd, 6) = 0
+        If IERRAY(1) >= 1 And IERRAY(1) <= 2 Then Ray(KEnd, 6) = 0
         Ray(DEFINI.Msurf, 6) = 0.0#
         ' The last surface's column 7 is replaced by the global angle from the final RJSP.
         Ray(DEFINI.Msurf, 7) = ArcCos(RJSP) * 180.0# / PI
