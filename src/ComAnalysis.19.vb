@@ -19,6 +19,7 @@ Partial Module ComAnalysis
         Dim XF, YF, ZF, RayX, RayY, RayZ, RayXa, RayYa, RayZa, RayXb, RayYb, RayZb, A112, B112 As Double
         Dim YJ1, XJ1, SS2, YP2, XP2, SAG2, ZP2, BP1 As Double
         Dim IOLD_Renamed As Double
+        Dim ThSaved As Boolean = False
         Dim PRINTFLAG, IERR, I, J, ISURF, I9, I8 As Short
         Dim EMSG As String
         PRINTFLAG = PrinFlag
@@ -63,6 +64,8 @@ Partial Module ComAnalysis
                         Call MsgBox("光線が第1面の『サグ値が定義できない座標』に入射しようとしています。", MsgBoxStyle.OkOnly)
                     End If
                 End If
+                IERRAY(1) = IERR
+                IERRAY(2) = 1
                 Exit Sub
             Else
                 ZOBJ = SAGT
@@ -142,6 +145,7 @@ Partial Module ComAnalysis
         Ray(0, 11) = SaxX
         Ray(0, 12) = SazZ
         IOLD_Renamed = DEFINI.Th((DEFINI.Msurf - 1))
+        ThSaved = True
         ' The thickness before the last surface is temporarily raised by the last thickness and
         ' DefocusZ, so the trace lands on the defocused image plane. Every exit after this line
         ' restores it from IOLD_Renamed, and any new exit must do the same.
@@ -192,7 +196,7 @@ Partial Module ComAnalysis
             End If
 2050:
             AA1 = ArcCos(SzL) * 180.0# / PAIU
-            F2_0 = (-XOBJ * SaxX - YOBJ * SayY) * DEFINI.cv(I + 1) + (1.0# - ZOBJ * DEFINI.cv(I + 1)) * SazZ
+            F2_0 = (-XOBJ * SaxX - YOBJ * SayY) * DEFINI.cv(I) + (1.0# - ZOBJ * DEFINI.cv(I)) * SazZ
             AA2 = XOBJ * XOBJ + YOBJ * YOBJ
             ' Near the axis (r^2 < 1e-8) the spherical formula is kept.
             If AA2 < 0.00000001 Then
@@ -409,9 +413,9 @@ Partial Module ComAnalysis
             End If
             OPLttl = OPLttl + Ray(J, 6)
         Next I
-        ' With IERR 1 or 2, the last summed segment is zeroed in the table, though it remains in
-        ' OPLttl.
-        If IERR >= 1 And IERR <= 2 Then
+        ' With error code 1 or 2, the last summed segment is zeroed in the table, though it
+        ' remains in OPLttl.
+        If IERRAY(1) >= 1 And IERRAY(1) <= 2 Then
             Ray(IS1, 6) = 0
         End If
         Ray(DEFINI.Msurf, 6) = 0.0#
@@ -593,7 +597,9 @@ Partial Module ComAnalysis
         DEFINI.Th((DEFINI.Msurf - 1)) = IOLD_Renamed
         Exit Sub
 PathError:
-        DEFINI.Th((DEFINI.Msurf - 1)) = IOLD_Renamed
+        If ThSaved Then
+            DEFINI.Th((DEFINI.Msurf - 1)) = IOLD_Renamed
+        End If
         FileClose(9)
         If Language = "ENG" Then
             If Err.Number = 76 Then
