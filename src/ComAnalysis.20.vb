@@ -25,6 +25,7 @@ Partial Module ComAnalysis
         Dim ThSave As Double
         Dim ErrMsg As String
         On Error GoTo ErrorHandler
+        ThSave = DEFINI.Th(DEFINI.Msurf - 1)
 
         ' This reset makes ImageOpdError report only this call's failure.
         ImageOpdError = 0 'Reset
@@ -74,6 +75,8 @@ Partial Module ComAnalysis
                         MsgBox("光線が第1面の『サグ値が定義できない座標』に入射しようとしています。")
                     End If
                 End If
+                IERRAY(1) = IERR
+                IERRAY(2) = 1
                 Exit Sub
             End If
             R3Abs = R3
@@ -205,7 +208,7 @@ Partial Module ComAnalysis
             ' Input1 starts as the spherical cosine. An off-axis conic or aspheric point uses the
             ' normal (CXX, CYY, CZZ) from SKEW instead, and a zero normal stops the trace with
             ' IERR = 4.
-            Input1 = (-XX * L - YY * M) * DEFINI.cv(II + 1) + (1 - R3Abs * DEFINI.cv(II + 1)) * N
+            Input1 = (-XX * L - YY * M) * DEFINI.cv(II) + (1 - R3Abs * DEFINI.cv(II)) * N
             lr = XX * XX + YY * YY
             If lr < 0.00000001 Then
             Else
@@ -395,8 +398,8 @@ Partial Module ComAnalysis
             End If
             OPLttl += Ray(AY, 6)
         Next
-        ' With IERR 1 or 2, the last segment is zeroed in Ray but remains in OPLttl.
-        If IERR >= 1 And IERR <= 2 Then
+        ' With error code 1 or 2, the last segment is zeroed in Ray but remains in OPLttl.
+        If IERRAY(1) >= 1 And IERRAY(1) <= 2 Then
             Ray(ICNT, 6) = 0
         End If
 
