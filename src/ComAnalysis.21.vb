@@ -117,6 +117,8 @@ Partial Module ComAnalysis
                     End If
 
                 End If
+                IERRAY(1) = ISSINT
+                IERRAY(2) = 1
                 Exit Sub
             Else
                 ZC1 = ZC
@@ -213,7 +215,9 @@ Partial Module ComAnalysis
         Ray(0, 12) = ZA
 
         Dim hTh As Double
+        Dim ThSaved As Boolean
         hTh = DEFINI.Th(DEFINI.Msurf - 1)
+        ThSaved = True
         ' Th(Msurf - 1) temporarily holds the last two gaps plus DefocusZ, so tracing goes
         ' straight from surface Msurf - 1 to the defocused image. hTh keeps the stored value.
         ' Every exit after this line must put it back, as the TADexist return, the SKEWXP failure
@@ -285,7 +289,7 @@ P_2000:
             End If
 P_2050:
             Sine = ArcCos(Z4) * 180.0# / Pi
-            CosA = (-XC * ABR - YC * YLink) * DEFINI.CV(I + 1) + (1.0# - ZC1 * DEFINI.CV(I + 1)) * ZA
+            CosA = (-XC * ABR - YC * YLink) * DEFINI.CV(I) + (1.0# - ZC1 * DEFINI.CV(I)) * ZA
             RN1 = XC * XC + YC * YC
             If RN1 < 0.00000001 Then GoTo P_2055
 
@@ -537,7 +541,7 @@ P_9000:
             OPLttl += Ray(ID, 6)
         Next
 
-        If ISSINT >= 1 And ISSINT <= 2 Then Ray(ISURF, 6) = 0
+        If IERRAY(1) >= 1 And IERRAY(1) <= 2 Then Ray(ISURF, 6) = 0
 
         Ray(DEFINI.Msurf, 6) = 0.0#
         Ray(DEFINI.Msurf, 7) = ArcCos(Z4) * 180.0# / Pi
@@ -723,9 +727,9 @@ P_9000:
 
 
 ErrHandler:
-        ' hTh is restored before the message so that the data stays usable after a failure. Error
+        ' Once saved, hTh is restored before the message so that the data stays usable after a failure. Error
         ' 76 is reported as a missing path.
-        DEFINI.Th(DEFINI.Msurf - 1) = hTh
+        If ThSaved Then DEFINI.Th(DEFINI.Msurf - 1) = hTh
         FileClose(9)
 
         If Language = "ENG" Then
