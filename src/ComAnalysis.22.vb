@@ -109,6 +109,7 @@ Partial Module ComAnalysis
 		'
 		On Error GoTo L2
 		ImageOpdError = 0
+		ThSave = DEFINI.Th(DEFINI.Msurf - 1)
 		
 		'
 		EPS = PAIU
@@ -148,12 +149,14 @@ Partial Module ComAnalysis
 		'       ------<Sub Sag の呼び出し>------
 		If ASTOP = 0 Then
 			Call SAGZ(1, Yd, Xd, Zd, IER)
-			' When the sag fails, the message shows only if PrinFlag is nonzero, and IERRAY stays
-			' 0.
+			' When the sag fails, the message shows only if PrinFlag is nonzero, and the stop is
+			' reported on surface 1.
 			If IER <> 0 Then
 				If J <> 0 Then
 					MsgBox("光線が第1面の『サグ値が定義できない座標』に入射しようとしています。", MsgBoxStyle.OkOnly)
 				End If
+				IERRAY(1) = IER
+				IERRAY(2) = 1
 				Exit Sub
 			End If
 		Else
@@ -300,7 +303,7 @@ Partial Module ComAnalysis
 			'-----<<Coslin値等を求める>>-----
 			'-----<<反射第i面の法線の向きは第i-1の光線に関与する法線ベクトル)と反対方向である>>-----
 			'-----<<RC(I)の符号を加味して>>-----------
-			ZP = (-Xd * EB - Yd * CC) * DEFINI.cv(I + 1) + (1 - Zd * DEFINI.cv(I + 1)) * SIP
+			ZP = (-Xd * EB - Yd * CC) * DEFINI.cv(I) + (1 - Zd * DEFINI.cv(I)) * SIP
 			
 			RI1 = Xd * Xd + Yd * Yd
 			' Within 1e-8 of the axis the spherical cosine is kept, since the aspheric normal adds
@@ -538,7 +541,7 @@ Partial Module ComAnalysis
 		Next I
 		' The segment that ends a ray stopped with IER 1 or 2, and the last surface, add no path
 		' length.
-		If IER >= 1 And IER <= 2 Then Ray(IAW, 6) = 0
+		If IERRAY(1) >= 1 And IERRAY(1) <= 2 Then Ray(IAW, 6) = 0
 		Ray(DEFINI.Msurf, 6) = 0.0#
 		Ray(DEFINI.Msurf, 7) = ArcCos(SAEZ) * 180.0# / EPS
 		
