@@ -157,10 +157,14 @@ Partial Module ComAnalysis
             If AplanaticAiming = 0 Or ObjNA <= 0.1 Then
 
                 ' Start For Y-Z Plane
-                YTOPS = (EYE - YEDGE) / (RayYNbrV - 1)
                 ' Fans run from the upper edge down. With the graph defaults (-1..1, 21 rays) the
                 ' step is 0.1, so j = 1 is +1 and j = 21 is -1.
-                YDIFF = (RayYupV - RayYloV) / (RayYNbrV - 1)
+                If RayYNbrV > 1 Then
+                    YTOPS = (EYE - YEDGE) / (RayYNbrV - 1)
+                    YDIFF = (RayYupV - RayYloV) / (RayYNbrV - 1)
+                Else
+                    YTOPS = 0 : YDIFF = 0
+                End If
                 For j = 1 To RayYNbrV
                     YFanYreL(j) = RayYupV - (j - 1) * YDIFF
                     YCREF = EYE - (j - 1) * YTOPS
@@ -195,8 +199,12 @@ Partial Module ComAnalysis
                 Next j
 
                 ' Start For X-Z Plane
-                T4P = (EXE - XEDGE) / (RayXNbrV - 1)
-                YCDIF = (RayXupV - RayXloV) / (RayXNbrV - 1) 'spacing for X-Z
+                If RayXNbrV > 1 Then
+                    T4P = (EXE - XEDGE) / (RayXNbrV - 1)
+                    YCDIF = (RayXupV - RayXloV) / (RayXNbrV - 1) 'spacing for X-Z
+                Else
+                    T4P = 0 : YCDIF = 0
+                End If
                 For jX = 1 To RayXNbrV
                     YCREF = 0.0#
                     XFanXreL(jX) = RayXupV - (jX - 1) * YCDIF
@@ -224,8 +232,12 @@ Partial Module ComAnalysis
             End If
             If AplanaticAiming = 1 And ObjNA > 0.1 Then
                 ' Start For Y-Z Plane
-                YTOPS = (EYE - YEDGE) / (RayYNbrV - 1)
-                YDIFF = (RayYupV - RayYloV) / (RayYNbrV - 1)
+                If RayYNbrV > 1 Then
+                    YTOPS = (EYE - YEDGE) / (RayYNbrV - 1)
+                    YDIFF = (RayYupV - RayYloV) / (RayYNbrV - 1)
+                Else
+                    YTOPS = 0 : YDIFF = 0
+                End If
                 For j = 1 To RayYNbrV
                     YFanYreL(j) = RayYupV - (j - 1) * YDIFF
                     YCSTEP = EYE - (j - 1) * YTOPS
@@ -268,8 +280,12 @@ Partial Module ComAnalysis
                 Next j
 
                 ' Start For X-Z Plane
-                T4P = (EXE - XEDGE) / (RayXNbrV - 1)
-                YCDIF = (RayXupV - RayXloV) / (RayXNbrV - 1) 'spacing for X-Z
+                If RayXNbrV > 1 Then
+                    T4P = (EXE - XEDGE) / (RayXNbrV - 1)
+                    YCDIF = (RayXupV - RayXloV) / (RayXNbrV - 1) 'spacing for X-Z
+                Else
+                    T4P = 0 : YCDIF = 0
+                End If
                 For jX = 1 To RayXNbrV
                     XFanXreL(jX) = RayXupV - (jX - 1) * YCDIF
                     ' Every ray in the X fan shares the same Y cosine, Ycos0X. Only the X height
