@@ -159,8 +159,12 @@ Partial Module ComAnalysis
                 Call ChiefTraceWV(YZero, XZero, ZZero, I, Ixs, Iys, Ms)
             End If
 
-            temp1 = (YtmpHi - YtmpLow) / (RayYNbrV - 1)
-            tempYrel = (RayYupV - RayYloV) / (RayYNbrV - 1)
+            If RayYNbrV > 1 Then
+                temp1 = (YtmpHi - YtmpLow) / (RayYNbrV - 1)
+                tempYrel = (RayYupV - RayYloV) / (RayYNbrV - 1)
+            Else
+                temp1 = 0 : tempYrel = 0
+            End If
 
             '	  First trace fan of rays in Yimage direction
 
@@ -227,8 +231,12 @@ Partial Module ComAnalysis
             Next J
 
             '       Next the fan of rays in the Ximage direction
-            temp2 = (XtmpHi - XtmpLow) / (RayXNbrV - 1)
-            tempXrel = (RayXupV - RayXloV) / (RayXNbrV - 1)
+            If RayXNbrV > 1 Then
+                temp2 = (XtmpHi - XtmpLow) / (RayXNbrV - 1)
+                tempXrel = (RayXupV - RayXloV) / (RayXNbrV - 1)
+            Else
+                temp2 = 0 : tempXrel = 0
+            End If
 
             For J = 1 To RayXNbrV
                 Ytmp = 0

@@ -131,8 +131,12 @@ Partial Module ComAnalysis
         For I = 1 To Nwave
             ' Rays run from the upper limit down to the lower one. For example, limits of -1 and 1
             ' with 21 rays give a step DYF of 0.1.
-            dY = (RayYpe - RayYps) / (RayYNbrV - 1)
-            DYF = (RayYupV - RayYloV) / (RayYNbrV - 1)
+            If RayYNbrV > 1 Then
+                dY = (RayYpe - RayYps) / (RayYNbrV - 1)
+                DYF = (RayYupV - RayYloV) / (RayYNbrV - 1)
+            Else
+                dY = 0 : DYF = 0
+            End If
             For indx = 1 To RayYNbrV
                 YFanYreL(indx) = RayYupV - (indx - 1) * DYF
                 Y1 = RayYpe - (indx - 1) * dY
@@ -162,8 +166,12 @@ Partial Module ComAnalysis
                     YFanLAY(iFanField, I, indx) = -(yIMG - Y0) / (T1 - T0)
                 End If
             Next indx
-            dX = (RayXpe - RayXps) / (RayXNbrV - 1)
-            DXF = (RayXupV - RayXloV) / (RayXNbrV - 1)
+            If RayXNbrV > 1 Then
+                dX = (RayXpe - RayXps) / (RayXNbrV - 1)
+                DXF = (RayXupV - RayXloV) / (RayXNbrV - 1)
+            Else
+                dX = 0 : DXF = 0
+            End If
             For indx = 1 To RayXNbrV
                 Y1 = 0
                 XFanXreL(indx) = RayXupV - (indx - 1) * DXF
