@@ -209,10 +209,10 @@ Partial Module ComAnalysis
 
         '         Decenter followed by tilt after
         If ITILT(ISS) = -1 Then
-            X2 = X1 * BDA * CDA + Y1 * (ADA * SGD - SAD * SBD * CDA) + Z1 * (SAD * SGD - ADA * SBD * CDA) + DEC(ISS, 2)
+            X2 = X1 * BDA * CDA + Y1 * (ADA * SGD + SAD * SBD * CDA) + Z1 * (SAD * SGD - ADA * SBD * CDA) + DEC(ISS, 2)
             Y2 = -X1 * BDA * SGD + Y1 * (ADA * CDA - SAD * SBD * SGD) + Z1 * (SAD * CDA + ADA * SBD * SGD) + DEC(ISS, 1)
             Z2 = X1 * SBD - Y1 * SAD * BDA + Z1 * ADA * BDA
-            A2 = A1 * BDA * CDA + b1 * (ADA * SGD - SAD * SBD * CDA) + C1 * (SAD * SGD - ADA * SBD * CDA)
+            A2 = A1 * BDA * CDA + b1 * (ADA * SGD + SAD * SBD * CDA) + C1 * (SAD * SGD - ADA * SBD * CDA)
             b2 = -A1 * BDA * SGD + b1 * (ADA * CDA - SAD * SBD * SGD) + C1 * (SAD * CDA + ADA * SBD * SGD)
             C2 = A1 * SBD - b1 * SAD * BDA + C1 * ADA * BDA
         End If
