@@ -569,7 +569,7 @@ Partial Module ComAnalysis
         D1X2F = as_xzero + (as_xdmax - as_xdmin) * as_xsca
         DMDYF = (D1Y1F + D1Y2F) * 0.5
         ' If the error surface is at or before the start surface, no ray data is drawn.
-        If IERRAY(1) <> 0 And IERRAY(2) <= LenStaSurf Then Exit Sub
+        If IERRAY(1) <> 0 And IERRAY(2) <= LenStaSurf Then GoTo PlotEnd
 
         If LenStaSurf = 1 Then
             '物体面から像面方向
@@ -622,7 +622,7 @@ Partial Module ComAnalysis
             For START = surf To LenEndSurf - 1
                 ' Drawing stops before the segment that reaches the error surface.
                 If IERRAY(1) <> 0 And START + 1 >= IERRAY(2) Then
-                    Exit Sub
+                    GoTo PlotEnd
                 End If
 
                 Call CalcTTL(AS1, LenStaSurf, START)
@@ -652,8 +652,8 @@ Partial Module ComAnalysis
         End If
 
         ' The outgoing extension is drawn only when the error surface lies beyond LenEndSurf+1.
-        If IERRAY(1) <> 0 And LenEndSurf + 1 <= IERRAY(2) Then
-            Exit Sub
+        If IERRAY(1) <> 0 And IERRAY(2) <= LenEndSurf + 1 Then
+            GoTo PlotEnd
         End If
 
         '最終面から像面方向への延長線
@@ -678,7 +678,10 @@ Partial Module ComAnalysis
         D1X2 = iX2
         D1Y2 = iY2
         gr.DrawLine(System.Drawing.Pens.Black, D1X1, D1Y1, D1X2, D1Y2)
+PlotEnd:
         gr.Dispose()
+        MyFont.Dispose()
+        MyBrush.Dispose()
         Exit Sub
 
     msgSysError:
@@ -697,6 +700,9 @@ Partial Module ComAnalysis
                 MsgBox("エラーコード=" & Err.Number & "(PlotSingleRay)", MsgBoxStyle.OkOnly, AppName)
             End If
         End If
+        gr.Dispose()
+        MyFont.Dispose()
+        MyBrush.Dispose()
 
     End Sub
 
