@@ -33,7 +33,7 @@ Partial Module ComAnalysis
             i = i + 1
         End While
 		
-		OutString = Instring.Substring(JJ + 1, i)
+		OutString = Instring.Substring(Math.Max(JJ, 0))
 		
 	End Sub
 	
@@ -217,6 +217,7 @@ End Sub
         If Mfg = "Hoya" Then
             ' The font must be chosen before the measurements below, because row height and width
             ' follow it.
+            F.Dispose()
             F = New System.Drawing.Font("ＭＳ 明朝", 8, FontStyle.Regular)
         End If
 
@@ -239,12 +240,12 @@ End Sub
         Dataa = HP   '  Y┒のピクセル数(単位－pix)
         ' The height is one text line per glass. A name not listed leaves MfgNumber at 0.
         DataH = Dataa * (MfgNumber)
-        If DataH >= OptimHyouji.DrawP.Height Then OptimHyouji.DrawP.Height = DataH
+        If DataH >= Catalog.DrawP.Height Then Catalog.DrawP.Height = DataH
 
         ' The 30-character sample is widened to 150 characters plus 20%, which covers the
         ' 108-character rows from GlassClip.
         DataW = WP * 5 * 1.2
-        If DataW >= OptimHyouji.DrawP.Width Then OptimHyouji.DrawP.Width = DataW
+        If DataW >= Catalog.DrawP.Width Then Catalog.DrawP.Width = DataW
 
         Select Case Mfg
             Case "Schott"
@@ -263,9 +264,13 @@ End Sub
         YSTART = HP * 0.5  '　XSTART, YSTARTはDrawString関数が原点 
         d.DrawString(Moji, F, Brushes.Black, XSTART, YSTART)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        F.Dispose()
+        BR.Dispose()
         Exit Sub
 
 L10:    System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        F.Dispose()
+        BR.Dispose()
 		If Language = "ENG" Then
             MsgBox("Unexepected Error -- GlassOut", MsgBoxStyle.OkOnly, AppName)
 		Else
