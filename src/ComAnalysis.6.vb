@@ -80,8 +80,8 @@ Partial Module ComAnalysis
             End If
         Else
             'NOT COMPUTE ENTRANCE,Y1 SHOULD BE THE STREAM HEIGHT
-            Y1 = ChiefY
-            X1 = ChiefX
+            ChiefY = ChiefY1
+            ChiefX = ChiefX1
             TSKEW(NWin, PosNo, ChiefY0, ChiefX0, ChiefZ0, ChiefY, ChiefX, OK, OPDCalc)
 
             DIST = 0
@@ -150,6 +150,7 @@ Partial Module ComAnalysis
                                 ' Flip the sign when the last thickness is negative.
                                 If Th(Msurf - 1) < 0 Then SphereLX = -SphereLX
                             Else
+                                SphereY = ChiefYImg
                                 SphereLX = DataMemory(Msurf - 1, 6)
                                 If Th(Msurf - 1) - DataMemory(Msurf - 1, 3) < 0 Then SphereLX = -SphereLX
                                 If SphereLX > 0.0# Then
@@ -197,7 +198,7 @@ Partial Module ComAnalysis
                     xIMG = Ray(Msurf, 2)
                     TanXImg = Tan(Ray(Msurf, 5) * m / 180.0#)
                     SFS = 0
-                    If TanYImg <> ChiefTanY Then
+                    If TanXImg <> ChiefTanX Then
                         SFS = -(xIMG - ChiefXImg) / (TanXImg - ChiefTanX)
                     End If
                     ' The perturbed traces overwrote the image coordinates, so restore the chief
