@@ -80,8 +80,8 @@ Line100:
         ks = IERRAY(1)
         ksq = IERRAY(2)
 
-        ' A failed trace is reported only when display is enabled.
-        If KDISP1 <> 0 And ks <> 0 Then GoTo Line1020
+        ' A failed trace sets ChiefRayError; the message is shown only when display is enabled.
+        If ks <> 0 Then GoTo Line1020
 Line130:
         ' Y1 and X1 are ByRef, so the caller gets the chief ray angles back.
         Y1 = THY
@@ -148,7 +148,7 @@ Line130:
                             SphereEX = Sqrt(Pow(SphereEX, 2) + Pow(TY3, 2))
 
                         Else
-                            SphereEX = Sqrt(Pow(SphereEX, 2) + Pow(TY3, 2))
+                            SphereEX = -Sqrt(Pow(SphereEX, 2) + Pow(TY3, 2))
                         End If
                     End If
                 End If
@@ -223,7 +223,7 @@ Line20:
         TX4 = Tan(Ray(Msurf, 5) * PAIU / 180.0#)
         SFS = 0.0#
 
-        If TY4 = TTX1 Then
+        If TX4 = ThetaX1 Then
         Else
             SFS = -(xIMG - YP2) / (TX4 - ThetaX1)
         End If
@@ -290,7 +290,7 @@ Line1010:
 Line1020:
         ' Same handling as Line1010, but with code 20.
         ChiefRayError = 20
-        If ChiefErrMessageDispFlag = 1 Then Exit Sub
+        If ChiefErrMessageDispFlag = 1 Or KDISP1 = 0 Then Exit Sub
         If IoptimState = 3 Then Exit Sub
         If MsgEraceState = 1 Then Exit Sub
         If Language = "ENG" Then
