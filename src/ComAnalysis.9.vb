@@ -182,6 +182,7 @@ Partial Module ComAnalysis
             End If
 
             Y0Table(JNdef) = Y0
+            Y1 = Y1d
             Y1Table(JNdef) = Y1d
             X1Table(JNdef) = X1d
             NWtable(JNdef) = NW2
