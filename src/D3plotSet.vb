@@ -70,13 +70,18 @@ Friend Class D3plotSet
 		End If
 	End Sub
 	
+    Private ActivatedFilled As Boolean
+
     ''' <summary>
-    ''' This runs each time the dialog becomes active, not only on first show. Each time, every box
-    ''' and option is refilled from the globals.
+    ''' This runs each time the dialog becomes active, not only on first show. Only the first time
+    ''' is every box and option filled from the globals.
     ''' </summary>
     Private Sub D3plotSet_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
         Dim FxVar As String = ""
         Dim FxVar2 As String = ""
+
+        If ActivatedFilled Then Exit Sub
+        ActivatedFilled = True
 
         xAlphaBox.Focus()
         xAlphaBox.SelectAll()
@@ -460,29 +465,29 @@ Friend Class D3plotSet
 	''' </summary>
 	Private Sub OKbutton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OKbutton.Click
 	
-		' The angles and wire counts go into the globals before any check, so they keep the typed
-		' values even when OK is rejected below.
+		' The angles go into the globals before any check, so they keep the typed values even
+		' when OK is rejected below. The wire counts are stored only once every check passes.
 		xAlpha = Val(xAlphaBox.Text)
 		yBeta = Val(yBetaBox.Text)
-		NwireV = Val(Nwire.Text)
-		MwireV = Val(Mwire.Text)
+		Dim NwireIn As Short = Val(Nwire.Text)
+		Dim MwireIn As Short = Val(Mwire.Text)
 	
-		If NwireV < 5 Then
+		If NwireIn < 5 Then
 			MsgBox("格子線数≧5でなければなりません", , AppName)
 			Nwire.Focus()
-		ElseIf MwireV < 5 Then 
+		ElseIf MwireIn < 5 Then 
 			MsgBox("格子線数≧5でなければなりません", , AppName)
 			Mwire.Focus()
 		Else
 			' In control options 2 and 4 each count must be odd; Mwire is checked before Nwire.
 			' For example, 6 is rejected and 7 is accepted.
 			If AspgControlOption = 2 Or AspgControlOption = 4 Then
-				If MwireV Mod 2 = 0 Then
+				If MwireIn Mod 2 = 0 Then
 					MsgBox("格子線数は奇数値を指定してください", , AppName)
 					Mwire.Focus()
 					Exit Sub
 				End If
-				If NwireV Mod 2 = 0 Then
+				If NwireIn Mod 2 = 0 Then
 					MsgBox("格子線数は奇数値を指定してください", , AppName)
 					Nwire.Focus()
 					Exit Sub
@@ -500,6 +505,8 @@ Friend Class D3plotSet
                 MsgBox("格子線幅≧0が必要です", , AppName)
                 MwireThick.Focus()
             Else
+                NwireV = NwireIn
+                MwireV = MwireIn
                 If DataDispOption1.Checked Then
                     DatALPotFlag = 1
                 ElseIf DataDispOption2.Checked Then
