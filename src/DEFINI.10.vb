@@ -345,6 +345,8 @@ ExitKuridasi:
         Th(Msurf - 1) = MemoThix
         My.Forms.Tansaku.Kekka.Image = bmp
 ExitKuridasi2:
+        gr.Dispose() : fontTitl.Dispose() : brushb.Dispose()
+        If Ercheck <> 0 Then bmp.Dispose()
 	End Sub
 	
     Public Sub LensDisp()
