@@ -159,10 +159,10 @@ Partial Module DEFINI
             Moji = Moji & be
         End If
         be = "       E.F.L."
-        If Mokuteki = 1 And Gunsu = 2 And YugenFlag = 0 Then
+        If Mokuteki = 1 And (Gunsu = 2 Or Gunsu = 3 Or Gunsu = 4) And YugenFlag = 0 Then
             Moji = Moji & be & vbCrLf
         ElseIf Mokuteki = 1 Then
-            Moji = Moji & be & vbCrLf
+            Moji = Moji & be
         ElseIf Mokuteki = 11 Then
             Moji = Moji & be & vbCrLf
         End If
