@@ -455,11 +455,15 @@ NokoriWakaranNaiErr:
         R = Pt1
         T = 50
         gr.DrawString(Moji, Point1, Brushes.Black, R, T)
+        Point1.Dispose()
+        SB.Dispose()
 
         Cursor.Current = System.Windows.Forms.Cursors.Default    'マウスポインタは砂時計ではなくデフォルトになる
         Exit Sub
 
 NokoriWakaranNaiErr:
+        If Not Point1 Is Nothing Then Point1.Dispose()
+        If Not SB Is Nothing Then SB.Dispose()
         Cursor.Current = System.Windows.Forms.Cursors.Default    'マウスポインタは砂時計ではなくデフォルトになる
         FileClose(9)
         ' Error 76 is Visual Basic's path-not-found error. Every other error gets a generic
