@@ -14,8 +14,8 @@ Partial Module DEFINI
         Dim ii As Short, Xm, Ym As Short
 
         With MIVIRO.Lens
-            ' The table is hidden while it is rebuilt. Visible is restored only at the very end,
-            ' so an Nerror1 from ConfirmE leaves it hidden.
+            ' The table is hidden while it is rebuilt. Visible is restored at the very end,
+            ' or before the early return when ConfirmE reports an Nerror1.
             .Visible = False
             ' Column layout: 0 radius, 1 mark, 2 thickness, 3 mark, 4 glass, 5 mark, 6 to 5+Nwave
             ' indices, then aperture, aperture note and special data.
@@ -221,6 +221,7 @@ Partial Module DEFINI
             ConfirmE(Nerror2, Nerror1)
 
             If Nerror1 <> 0 Then
+                .Visible = True
                 Return
             End If
 
@@ -282,7 +283,7 @@ Partial Module DEFINI
 
         HH = xcos ^ 2 - Cp * (Cp * aa - 2 * GG)
         ' A negative value means the ray misses the next surface, so ErrFlag = 8 and the outputs
-        ' are left untouched. ErrFlag is only ever set here and never cleared, so the caller must
+        ' are left untouched. ErrFlag is only ever set in this routine and never cleared, so the caller must
         ' clear it.
         If HH < 0 Then
             ErrFlag = 8
@@ -299,9 +300,14 @@ Partial Module DEFINI
         Y1 = Y + GM * ycos
         Z1 = Z + GM * zcos
 
-        ' ErrFlag is not set when the argument here is negative (total internal reflection);
-        ' Math.Sqrt then returns NaN, and that NaN reaches every output direction cosine.
-        ff = Math.Sqrt(1 - (Ni / Np) ^ 2 * (1 - MM ^ 2))
+        ' A negative argument here means total internal reflection; ErrFlag = 8 as for a miss,
+        ' and the output direction cosines are left untouched.
+        ff = 1 - (Ni / Np) ^ 2 * (1 - MM ^ 2)
+        If ff < 0 Then
+            ErrFlag = 8
+            Return
+        End If
+        ff = Math.Sqrt(ff)
         Ci = ff - (Ni / Np) * MM
         ' The refracted direction is (Ni/Np) * incident + Ci * normal, where the normal is (1 -
         ' Cp*X1, -Cp*Y1, -Cp*Z1), the unit normal of the sphere at the new point. For j = 0 both
