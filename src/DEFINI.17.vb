@@ -82,6 +82,7 @@ Partial Module DEFINI
                 ' and shown in the Original column.
                 thSave1 = Th(nFront)
                 thSave2 = Th(Msurf - 1)
+                orgObjDist = Th(0)
                 ' The gap after the front group grows by the front group's back focus plus the
                 ' SetMag offset. The last spacing is replaced outright by thRear.
                 Th(nFront) = Th(nFront) + backFocus + thAdd
@@ -212,6 +213,8 @@ Partial Module DEFINI
                 My.Forms.Tansaku.Kekka.Image = bmp
             End If
         End If
+        fnt.Dispose()
+        g.Dispose()
     End Sub
 
 End Module
