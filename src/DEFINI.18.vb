@@ -123,7 +123,9 @@ Partial Module DEFINI
                     hyouji = hyouji & vbCrLf & "3群ズーム探索の対象外です。"
                 End If
                 MsgBox(hyouji, MsgBoxStyle.OkOnly, AppName)
+                Th(0) = Pobject1
                 Tansaku.Controls("FcsNbr").Focus()
+                Call ReleaseTan3(grTan3, fntdraw9, brushTan3, bmpTan3)
                 Exit Sub
             End If
         Else                      '第3面-第4群間隔がゼロのとき、
@@ -138,7 +140,9 @@ Partial Module DEFINI
                 hyouji = hyouji & vbCrLf & "3群ズーム探索の対象外です。"
             End If
             MsgBox(hyouji, MsgBoxStyle.OkOnly, AppName)
+            Th(0) = Pobject1
             Tansaku.Controls("FcsNbr").Focus()
+            Call ReleaseTan3(grTan3, fntdraw9, brushTan3, bmpTan3)
             Exit Sub
         End If
         ' The given spacing must be in place before the matrix over surfaces 1 to tbari, so that
@@ -162,7 +166,9 @@ Partial Module DEFINI
             End If
             MsgBox(hyouji, MsgBoxStyle.OkOnly, AppName)
             Th(BAFcs) = Pimage1
+            Th(0) = Pobject1
             Tansaku.Controls("FcsNbr").Focus()
+            Call ReleaseTan3(grTan3, fntdraw9, brushTan3, bmpTan3)
             Exit Sub
         End If
         '第1,第3面のそれぞれの可動条件を求める．
@@ -182,7 +188,10 @@ Partial Module DEFINI
                 Else
                     MsgBox("第3群のデータが不適切です（パワーが0）", MsgBoxStyle.OkOnly, AppName)
                 End If
+                Th(BAFcs) = Pimage1
+                Th(0) = Pobject1
                 Tansaku.Controls("FcsNbr").Focus()
+                Call ReleaseTan3(grTan3, fntdraw9, brushTan3, bmpTan3)
                 Exit Sub
             End If
         Else
@@ -390,7 +399,15 @@ Partial Module DEFINI
         Th(tbari) = Pbf1
         Th(Msurf - 1) = ThPower
         Tansaku.Kekka.Image = bmpTan3
+        Call ReleaseTan3(grTan3, fntdraw9, brushTan3, Nothing)
 
+    End Sub
+
+    Private Sub ReleaseTan3(ByVal gr As Graphics, ByVal fnt As Font, ByVal br As SolidBrush, ByVal bmp As Bitmap)
+        gr.Dispose()
+        fnt.Dispose()
+        br.Dispose()
+        If bmp IsNot Nothing Then bmp.Dispose()
     End Sub
 
 
