@@ -201,6 +201,8 @@ Partial Module DEFINI
             End If
             G.DrawString(Wstr, F, Brushes.Black, X1, Y1)
             Tansaku.Kekka.Image = BMP
+            Th(0) = OrgTh0
+            G.Dispose() : F.Dispose() : B.Dispose()
             Exit Sub
 
         End If
@@ -676,6 +678,7 @@ Partial Module DEFINI
         Th(Msurf - 1) = OrgThL
 
         Tansaku.Kekka.Image = BMP
+        G.Dispose() : F.Dispose() : B.Dispose()
 
     End Sub
 
