@@ -102,6 +102,8 @@ Partial Module DEFINI
             ' of it. ColWidth takes the rounded pixel width.
             wd = ImgC.MeasureString("N012345:-0.000000", ih)  'ヘッダー文字のサイズ
             ColWidth = wd.Width
+            ih.Dispose()
+            ImgC.Dispose()
 
             ' The index columns are filled whether or not DispRN hides them, so hiding them only
             ' affects the display.
