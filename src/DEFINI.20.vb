@@ -133,6 +133,7 @@ Partial Module DEFINI
 			MsgBox(msg, , AppName)
 			' Only Th(0) and Th(Ed1) have changed at this point.
 			Th(0) = OrgTh0 : Th(Ed1) = OrgThK
+			Gr.Dispose() : fnt.Dispose() : b.Dispose()
 			Tansaku.Controls("FcsNbr").Focus() : Exit Sub
 		End If
 		
@@ -161,7 +162,7 @@ Partial Module DEFINI
 				msg = msg & vbCrLf & "（パワーが0）"
 			End If
 			MsgBox(msg, , AppName)
-			Th(Ed1) = OrgThK
+			Th(0) = OrgTh0 : Th(Ed1) = OrgThK
 			Tansaku.Controls("FcsNbr").Focus()
 		Else
 			' PwrNeg equals 1/Foc3, since Foc3 = -1/PA2.
@@ -571,5 +572,6 @@ Partial Module DEFINI
 				Tansaku.Kekka.Image = CType(BMP, System.Drawing.Image)
 			End If
 		End If
+		Gr.Dispose() : fnt.Dispose() : b.Dispose()
 	End Sub
 End Module
