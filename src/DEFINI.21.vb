@@ -169,6 +169,7 @@ Partial Module DEFINI
 			' Only Th(0) and Th(I1) have changed so far, so these two are restored.
 			Th(0) = ObjTempB
 			Th(I1) = ObjTempS
+			KekkaBImageFcs.Dispose() : MyFont.Dispose() : MyBrush.Dispose()
 			Tansaku.Controls("FcsNbr").Focus() '' 14.09.03
 			Exit Sub
 		End If
@@ -196,7 +197,9 @@ Partial Module DEFINI
 				MsgOrg = MsgOrg & vbCrLf & "（パワーが0）"
 			End If
 			MsgBox(MsgOrg, , AppName)
+			Th(0) = ObjTempB
 			Th(I1) = ObjTempS
+			KekkaBImageFcs.Dispose() : MyFont.Dispose() : MyBrush.Dispose()
 			Tansaku.Controls("FcsNbr").Focus()
 			Exit Sub
 		Else
@@ -225,6 +228,7 @@ Partial Module DEFINI
 				Th(I1) = ObjTempS
 				CalcError = -999
 				Tansaku.Kekka.Image = KekkaBImage
+				KekkaBImageFcs.Dispose() : MyFont.Dispose() : MyBrush.Dispose()
 				Exit Sub
 			End If
 			' Each root gives Th(J1) = EfcC + z, and the remaining length JB plus Dist1 becomes
@@ -578,6 +582,7 @@ SetPara:
 		Th(K1) = BpT : Th(Msurf - 1) = BpB
 
 		Tansaku.Kekka.Image = KekkaBImage ''22.02.27
+		KekkaBImageFcs.Dispose() : MyFont.Dispose() : MyBrush.Dispose()
 
 		Exit Sub ''22.02.27
 	End Sub
