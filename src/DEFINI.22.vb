@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
 Partial Module DEFINI
-	Sub ZoomTest(ByVal iA As Short, ByVal iB As Short, ByVal iC As Short, ByVal iD As Short, ByVal jA As Short, ByVal jB As Short, ByVal jC As Short, ByVal jD As Short, ByVal ZtestType As Short)
+	Sub ZoomTest(ByVal iA As Short, ByVal iB As Short, ByVal iC As Short, ByVal iD As Short, ByVal jA As Short, ByVal jB As Short, ByVal jC As Short, ByVal jD As Short, ByRef ZtestType As Short)
 		Dim sP1, sP2, h1, h2, g1, g2, Pw, P1, P2, Wpw2, A3, B3, TtBefor, Wpw, H, BtAfter, BtBefor, A4, Rrr, Rirr, Wpw4, P1p, q1, g2p, q1p, q2p As Double
 		' A two-group layout with a zero Th(0) leaves the sub before any Gauss call.
 		If (Gunsu = 2) And (Th(0) = 0) Then
