@@ -503,6 +503,7 @@ Partial Module DEFINI
                         s2 = LSet(s2, 7)
                     End If
                     If s2 = "ROBUST " Then
+                        IRobust = 1
                         Continue For
                     Else
                         p = p + 1
