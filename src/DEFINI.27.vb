@@ -54,18 +54,6 @@ Partial Module DEFINI
                     Exit Sub
                 End If
 
-                ' A stop at or after the insertion point moves down with the surfaces behind it. A
-                ' stop before it keeps its number.
-                If ASTOP >= InsDelStartV Then
-                    ASTOP = ASTOP + II
-                    IASTOP(1) = IASTOP(1)
-                    IASTOP(2) = ASTOP
-                End If
-
-                ' The grid must grow before the copy loop below, because that loop writes rows up
-                ' to the new Msurf.
-                My.Forms.MIVIRO.Lens.RowCount = My.Forms.MIVIRO.Lens.RowCount + II
-
                 ' M is the number of surfaces from InsDelStartV to Msurf that must move down. Both
                 ' branches give Msurf - InsDelStartV + 1. Surface 0 never moves.
                 If (InsDelStartV - 1) = 0 Then
@@ -92,6 +80,18 @@ Partial Module DEFINI
                     InDeError = 999
                     Exit Sub
                 End If
+
+                ' A stop at or after the insertion point moves down with the surfaces behind it. A
+                ' stop before it keeps its number.
+                If ASTOP >= InsDelStartV Then
+                    ASTOP = ASTOP + II
+                    IASTOP(1) = IASTOP(1)
+                    IASTOP(2) = ASTOP
+                End If
+
+                ' The grid must grow before the copy loop below, because that loop writes rows up
+                ' to the new Msurf.
+                My.Forms.MIVIRO.Lens.RowCount = My.Forms.MIVIRO.Lens.RowCount + II
 
                 Msurf = Msurf + II
 
@@ -120,7 +120,7 @@ Partial Module DEFINI
                             Rn(L, J) = Rn(LL, J)
                         Next J
                         Clap(L) = Clap(LL) : COBS(L) = COBS(LL) : IClap(L) = IClap(LL) : Uclap(L) = Uclap(LL)
-                        IobsV(L) = IobsV(LL) : ObsYV(L) = ObsXV(LL)
+                        IobsV(L) = IobsV(LL) : ObsXV(L) = ObsXV(LL) : ObsYV(L) = ObsYV(LL)
                         CAcom(L) = CAcom(LL) : SPCom(L) = SPCom(LL) : IASPV(L) = IASPV(LL)
                         For J = 0 To 4
                             ASPV(L, J) = ASPV(LL, J)
@@ -211,7 +211,7 @@ Partial Module DEFINI
                         Rn(L, J) = 1.0#
                     Next J
                     Clap(L) = 0.0# : COBS(L) = 0.0# : IClap(L) = 0 : Uclap(L) = 0.0#
-                    IobsV(L) = 0 : ObsYV(L) = 0.0#
+                    IobsV(L) = 0 : ObsXV(L) = 0.0# : ObsYV(L) = 0.0#
                     CAcom(L) = "     " : SPCom(L) = "     " : IASPV(L) = 0
                     For J = 0 To 4
                         ASPV(L, J) = 0.0#
@@ -252,9 +252,8 @@ Partial Module DEFINI
                     If Nwave >= 2 Then My.Forms.MIVIRO.Lens.Item(7, L).Value = "1.000000"
                     If Nwave >= 3 Then My.Forms.MIVIRO.Lens.Item(8, L).Value = "1.000000"
                     If Nwave >= 4 Then My.Forms.MIVIRO.Lens.Item(9, L).Value = "1.000000"
-                    ' With five wavelengths, column 10 is copied from the row above instead of
-                    ' being set to the 1.000000 default.
-                    If Nwave = 5 Then My.Forms.MIVIRO.Lens.Item(Nwave + 5, L).Value = My.Forms.MIVIRO.Lens.Item(Nwave + 5, L - 1).Value
+                    ' With five wavelengths, column 10 is also set to the 1.000000 default.
+                    If Nwave = 5 Then My.Forms.MIVIRO.Lens.Item(Nwave + 5, L).Value = "1.000000"
                     My.Forms.MIVIRO.Lens.Item(5 + Nwave + 1, L).Value = "0.000000"
                     My.Forms.MIVIRO.Lens.Item(5 + Nwave + 2, L).Value = ""
                     My.Forms.MIVIRO.Lens.Item(5 + Nwave + 3, L).Value = ""
@@ -328,7 +327,7 @@ Partial Module DEFINI
                         Rn(N, J) = Rn(N + II, J)
                     Next J
                     Clap(N) = Clap(N + II) : COBS(N) = COBS(N + II) : IClap(N) = IClap(N + II) : Uclap(N) = Uclap(N + II)
-                    IobsV(N) = IobsV(N + II) : ObsYV(N) = ObsXV(N + II)
+                    IobsV(N) = IobsV(N + II) : ObsXV(N) = ObsXV(N + II) : ObsYV(N) = ObsYV(N + II)
                     CAcom(N) = CAcom(N + II) : SPCom(N) = SPCom(N + II) : IASPV(N) = IASPV(N + II)
                     For J = 0 To 4
                         ASPV(N, J) = ASPV(N + II, J)
@@ -370,7 +369,7 @@ Partial Module DEFINI
                     s5 = My.Forms.MIVIRO.Lens.Item(5 + Nwave + 2, N - 1 + II + 1).Value
                     s6 = My.Forms.MIVIRO.Lens.Item(5 + Nwave + 3, N - 1 + II + 1).Value
 
-                    My.Forms.MIVIRO.Lens.Rows.Item(L).HeaderCell.Style.Alignment = DataGridViewContentAlignment.BottomRight
+                    My.Forms.MIVIRO.Lens.Rows.Item(N).HeaderCell.Style.Alignment = DataGridViewContentAlignment.BottomRight
                     My.Forms.MIVIRO.Lens.Rows.Item(N).HeaderCell.Value = N.ToString("00")
 
                     My.Forms.MIVIRO.Lens.Item(0, N).Value = CurCeOPE
