@@ -162,7 +162,7 @@ Err_Renamed:
 
         On Error GoTo ERR_Renamed
 
-        attr = File.GetAttributes(LensDataFile) '属性を数値化
+        If File.Exists(LensDataFile) Then attr = File.GetAttributes(LensDataFile) '属性を数値化
         If (attr And FileAttributes.ReadOnly) = FileAttributes.ReadOnly Then
             'すでに読み取り専用がセットされている場合
             check = MsgBox("読み取り専用属性があります。" & vbLf & "読み取り専用属性を削除していいですか", MsgBoxStyle.Exclamation + MsgBoxStyle.OkCancel, Nothing)
@@ -188,7 +188,7 @@ Err_Renamed:
         Exit Sub
 ERR_Renamed:
         FileClose(6)
-        If Err.Number = 52 Then
+        If Err.Number = 53 Then
             MsgBox("ファイルが見つかりません。(WriteLensFile)", , AppName)
         ElseIf Err.Number = 75 Then
             MsgBox("パス名が無効です。(WriteLensFile)", , AppName)
