@@ -307,6 +307,7 @@ Partial Module DEFINI
 
 ' Closes file number 9 in case the failure left it open.
 L0:     FileClose(9)
+        Cferror = 1
         System.Windows.Forms.Cursor.Current = Cursors.Default
         MIVIRO.Lens.Enabled = True
         MIVIRO.Lens.Visible = True
