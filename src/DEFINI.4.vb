@@ -162,6 +162,7 @@ Partial Module DEFINI
 ' after a failure.
 ERROR_Renamed:
         FileClose(9)
+        Cferror = 1
         Cursor.Current = Cursors.Default
         MIVIRO.Controls("Lens").Enabled = True
         MIVIRO.Controls("Lens").Visible = True
