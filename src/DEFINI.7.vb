@@ -17,6 +17,7 @@ Partial Module DEFINI
         Dim bm As New System.Drawing.Bitmap(635, 245)
         gr = System.Drawing.Graphics.FromImage(bm)
         Dim col As New System.Drawing.SolidBrush(System.Drawing.Color.Black)
+        Try
         gr.Clear(System.Drawing.Color.White)
         Dim szf As System.Drawing.SizeF
         szf = New System.Drawing.SizeF()
@@ -577,6 +578,8 @@ Partial Module DEFINI
             End If
         End If
 
-
+        Finally
+            col.Dispose() : gr.Dispose() : bm.Dispose() : cp.Dispose()
+        End Try
     End Sub
 End Module
