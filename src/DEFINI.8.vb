@@ -82,7 +82,7 @@ Module DEFINI
 
         Bet = BBe + NowTHB0
         TAft = NowThf0 + BpAs
-        TTh = Math.Abs(Aft - Th(Szoom - 1))
+        TTh = Math.Abs(Aft - Th(S1))
         TBet = Math.Abs(TAft - Th(S1))
 		Thf = Bef
 		THB = Aft
