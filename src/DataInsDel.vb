@@ -383,8 +383,8 @@ Friend Class DataInsDel
                 End If
             ElseIf DataInsDelFlag = -1 Then
                 ' In delete mode InsDelNbrV holds the end surface from the disabled second box,
-                ' not a count, and this check subtracts it as it stands.
-                If MIVIRO.Lens.RowCount - 2 - InsDelNbrV < LensLoLimNbr Then
+                ' not a count, so the count is worked out from the start and end surfaces.
+                If MIVIRO.Lens.RowCount - 2 - (InsDelNbrV - InsDelStartV + 1) < LensLoLimNbr Then
                     If ComAnalysis.Language = "ENG" Then
                         MsgBox("Number of surfaces will be smaller than Min number (" & LensLoLimNbr & "). Request canceled.", MsgBoxStyle.OkOnly, AppName)
                     Else
@@ -403,13 +403,16 @@ Friend Class DataInsDel
         End If
 
         ' The grid stays hidden while InsDel changes rows and the menus are reassigned. It is
-        ' shown again only on the path that reaches the Visible = True line below.
+        ' shown again on the error exit and at the Visible = True line below.
         MIVIRO.Lens.Visible = False
 
         Call InsDel(DataInsDelFlag, ErrFlag)
         ' On a non-zero ErrFlag the handler stops here, before the menus, the close and the
         ' paraxial check.
-        If ErrFlag <> 0 Then Exit Sub
+        If ErrFlag <> 0 Then
+            MIVIRO.Lens.Visible = True
+            Exit Sub
+        End If
 
         For i = 1 To MIVIRO.Lens.RowCount - 1
             For j = 1 To MIVIRO.Lens.ColumnCount - 1
