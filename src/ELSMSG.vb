@@ -31,6 +31,9 @@ Friend Class ELSMSG
         cs = 10
         ' Each paint clears to white and redraws the whole file text with a 10-pixel margin.
         g.DrawString(cc, fo, Brushes.Black, cw, cs)
+        fo.Dispose()
+        sb.Dispose()
+        g.Dispose()
         Me.TopMost = False
 
     End Sub
