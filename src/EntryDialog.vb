@@ -233,7 +233,7 @@ Friend Class EntryDialog
 
         ' Arrow keys move focus between controls: 37 is left, 38 is up and 39 is right.
         If KeyCode = 39 Then
-            TojiruButton.Focus()
+            If DeleteButton.Visible Then DeleteButton.Focus() Else TojiruButton.Focus()
         ElseIf KeyCode = 38 Then
             EntryNbr.Focus()
         End If
