@@ -92,6 +92,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle =
             System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
         Case 2
           Dim pen3 As New System.Drawing.Pen(Color.Magenta) 'マゼンタ
           pen3.Width = 1
@@ -100,6 +101,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle = _
             System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
         Case 3
           Dim pen3 As New System.Drawing.Pen(Color.DarkGreen) 'ダークグリーン
           pen3.Width = 1
@@ -108,6 +110,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle =
             System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
         Case 4
           Dim pen3 As New System.Drawing.Pen(Color.DarkOrange) 'オレンジ
           pen3.Width = 1
@@ -116,6 +119,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle =
           System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
         Case 5
           Dim pen3 As New System.Drawing.Pen(Color.Cyan) 'シアン
           pen3.Width = 1
@@ -124,6 +128,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle =
           System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
       End Select
     Else
       LayerMax = LenStaSurf
@@ -176,6 +181,7 @@ Partial Friend Class GraphReport
             If iChief = 1 Then pen3.DashStyle = _
               System.Drawing.Drawing2D.DashStyle.Dot
             LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+            pen3.Dispose()
           Case 2
             Dim pen3 As New System.Drawing.Pen(Color.Magenta) 'マゼンタ
             pen3.Width = 1
@@ -184,6 +190,7 @@ Partial Friend Class GraphReport
             If iChief = 1 Then pen3.DashStyle =
               System.Drawing.Drawing2D.DashStyle.Dot
             LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+            pen3.Dispose()
           Case 3
             Dim pen3 As New System.Drawing.Pen(Color.DarkGreen) 'ダークグリーン
             pen3.Width = 1
@@ -192,6 +199,7 @@ Partial Friend Class GraphReport
             If iChief = 1 Then pen3.DashStyle =
               System.Drawing.Drawing2D.DashStyle.Dot
             LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+            pen3.Dispose()
           Case 4
             Dim pen3 As New System.Drawing.Pen(Color.DarkOrange) 'オレンジ
             pen3.Width = 1
@@ -200,6 +208,7 @@ Partial Friend Class GraphReport
             If iChief = 1 Then pen3.DashStyle = _
               System.Drawing.Drawing2D.DashStyle.Dot
             LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+            pen3.Dispose()
           Case 5
             Dim pen3 As New System.Drawing.Pen(Color.Cyan) 'シアン
             pen3.Width = 1
@@ -208,12 +217,13 @@ Partial Friend Class GraphReport
             If iChief = 1 Then pen3.DashStyle = _
               System.Drawing.Drawing2D.DashStyle.Dot
             LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+            pen3.Dispose()
         End Select
 
       Next
     Else
       ' Layer1～１→ｊからの計算
-      Call CalcTTL(atop, LenStaSurf, j)
+      Call CalcTTL(atop, LenStaSurf, LenStaSurf)
       '重要！！計算ループ内でこれを変えてはいけない！！！
       abottom = xd + (Layer1Top + atop - as_xdmin) * as_xsca   '２０１５０６１３
       'Screen0　（ｙ０、ｘ０）
@@ -222,7 +232,7 @@ Partial Friend Class GraphReport
       ys = aMRy    'y=０のy位置座標
       ' No inner segments are drawn here. The branch only sets MyBeX so the closing segment has a
       ' start x.
-      Call CalcTTL(xTop, LenStaSurf, j + 1)
+      Call CalcTTL(xTop, LenStaSurf, LenStaSurf)
       MyBeX = xd + (Layer1Top + xTop - as_xdmin) * as_xsca
 
     End If
@@ -231,7 +241,7 @@ Partial Friend Class GraphReport
     If LenEndSurf = Msurf - 1 Then
       ' The image-side segment is left out when the trace failed at or before the surface after
       ' LenEndSurf.
-      If IERRAY(1) <> 0 And LenEndSurf + 1 <= IERRAY(2) Then Exit Sub
+      If IERRAY(1) <> 0 And IERRAY(2) <= LenEndSurf + 1 Then Exit Sub
       '   ｙ（像点）　＝（ｙ２）-（ｕ２'）*（L）
       BendingH = 0
       If DataMemory(LenEndSurf, 12) <> 0 Then 'uk' nikl
@@ -267,6 +277,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle = _
             System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
         Case 2
           Dim pen3 As New System.Drawing.Pen(Color.Magenta) 'マゼンタ
           pen3.Width = 1
@@ -275,6 +286,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle = _
             System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
         Case 3
           Dim pen3 As New System.Drawing.Pen(Color.DarkGreen) 'ダークグリーン
           pen3.Width = 1
@@ -283,6 +295,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle =
             System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
         Case 4
           Dim pen3 As New System.Drawing.Pen(Color.DarkOrange) 'オレンジ
           pen3.Width = 1
@@ -291,6 +304,7 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle =
             System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
         Case 5
           Dim pen3 As New System.Drawing.Pen(Color.Cyan) 'シアン
           pen3.Width = 1
@@ -299,9 +313,12 @@ Partial Friend Class GraphReport
           If iChief = 1 Then pen3.DashStyle =
             System.Drawing.Drawing2D.DashStyle.Dot
           LineG.DrawLine(pen3, CSng(abottom), CSng(ys), ixg, iyg)
+          pen3.Dispose()
       End Select
     End If
     LineG.Dispose()
+    drawFont.Dispose()
+    drawBrush.Dispose()
     ' Invalidate makes the PictureBox repaint so the lines drawn into its bitmap show.
     DrawP.Invalidate()
 
@@ -309,6 +326,9 @@ Partial Friend Class GraphReport
     Exit Sub '2012/08/20
 ErrorHandler:
     ErrorEnd = 1
+    LineG.Dispose()
+    drawFont.Dispose()
+    drawBrush.Dispose()
 
     If Language = "ENG" Then
 
