@@ -95,7 +95,11 @@ Partial Friend Class GraphReport
             End If
             ' SpdPlotScale maps to 0.35 of a column width. For example, Pic_width 100 and scale
             ' 0.02 give 1750 px per unit, so the extent is 35 px.
-            as_xsca = Pic_width * 0.35 / SpdPlotScale
+            If SpdPlotScale > 0 Then
+                as_xsca = Pic_width * 0.35 / SpdPlotScale
+            Else
+                as_xsca = 0
+            End If
             as_ysca = as_xsca
         Else
             as_xsca = Pic_width * 0.35 / SpdPlotScale
@@ -275,7 +279,7 @@ Partial Friend Class GraphReport
                 fy = fy + (ly * 0.8)
                 gyy = CDbl(SPDobjYV(jj)) * SCY0
 
-                If Th(0) >= 100000000.0 Then
+                If Math.Abs(Th(0)) >= 100000000.0 Then
                     ' The angle comes from the tangent. For example, fraction 0.5 with FANG 20°
                     ' gives atan(0.5·tan 20°) ≈ 10.31°, not 10°.
                     gyy = Math.Atan(CDbl(SPDobjYV(jj)) * Math.Tan(FANG / 180 * Pi))
@@ -351,11 +355,16 @@ Partial Friend Class GraphReport
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         g.Dispose()
+        DrawFont.Dispose()
+        DrawBrush.Dispose()
         DrawU.Invalidate()
 
         Exit Sub
 DAsk_err:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        g.Dispose()
+        DrawFont.Dispose()
+        DrawBrush.Dispose()
         If Language = "ENG" Then
             ' jj shows the field row being processed when the error occurred.
             MsgBox("Unexpected Error--GraphReport.MultiSPDbase_DrawU-" & jj, , AppName)
