@@ -100,7 +100,11 @@ Partial Friend Class GraphReport
             ' One scale-bar length maps to 35% of a column width, so a spot of that half-size
             ' spans 70% of its cell; e.g. Pic_width 100 and SpdPlotScale 0.02 give 1750 px per
             ' unit. y uses the same factor so spots keep their shape.
-            as_xsca = (Pic_width * 0.35) / SpdPlotScale
+            If 0 < SpdPlotScale Then
+                as_xsca = (Pic_width * 0.35) / SpdPlotScale
+            Else
+                as_xsca = 0
+            End If
             as_ysca = as_xsca
         Else
             as_xsca = (Pic_width * 0.35) / SpdPlotScale
@@ -276,7 +280,7 @@ Partial Friend Class GraphReport
                 y_txt = y_txt + (NcharY * 0.8)
 
                 xiv = SPDobjYV(j) * SCY0
-                If 1.0E+08 <= Th(0) Then
+                If 1.0E+08 <= Math.Abs(Th(0)) Then
                     ' Here the field fraction scales the tangent, not the angle: 0.5 with FANG 40
                     ' gives atan(0.5 × tan 40°) ≈ 22.76°. FANG is in degrees.
                     xiv = Math.Atan(SPDobjYV(j) * Math.Tan(FANG / 180 * Pi))
@@ -354,6 +358,8 @@ Partial Friend Class GraphReport
         Cursor.Current = Cursors.Default
 
         g.Dispose()
+        font.Dispose()
+        brush.Dispose()
 
         ' Drawing into the Image does not repaint the PictureBox, so it is invalidated.
         DrawT.Invalidate()
@@ -363,6 +369,10 @@ Partial Friend Class GraphReport
 DrawMultiSPD_Error:
 
         Cursor.Current = Cursors.Default
+
+        g.Dispose()
+        font.Dispose()
+        brush.Dispose()
 
         If "ENG" = Language Then
             ' j tells which field row was being drawn.
@@ -491,6 +501,8 @@ DrawMultiSPD_Error:
         Cursor.Current = Cursors.Default
 
         g.Dispose()
+        font.Dispose()
+        brush.Dispose()
         DrawU.Invalidate()
 
         Exit Sub
@@ -499,6 +511,10 @@ err_proc:
         DefocusZ = DefocusZTemp
 
         Cursor.Current = Cursors.Default
+
+        g.Dispose()
+        font.Dispose()
+        brush.Dispose()
 
         If "ENG" = Language Then
             ' m tells which field row was being drawn.
@@ -616,6 +632,8 @@ err_proc:
         Cursor.Current = Cursors.Default
 
         g.Dispose()
+        font.Dispose()
+        brush.Dispose()
         DrawT.Invalidate()
 
         Exit Sub
@@ -624,6 +642,10 @@ err_proc:
         DefocusZ = DefocusZTemp
 
         Cursor.Current = Cursors.Default
+
+        g.Dispose()
+        font.Dispose()
+        brush.Dispose()
 
         If "ENG" = Language Then
             MsgBox("Unexpected Error--GraphReport.MultiSPDdata_DrawT-" & m, MsgBoxStyle.OkOnly, AppName)
