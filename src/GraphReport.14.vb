@@ -56,7 +56,7 @@ Partial Friend Class GraphReport
 		For j = 1 To NFanField
 			For k = 1 To Nwave
 				For l = 1 To RayXNbrV
-					If (FanYErCode(j, k, l) = 0) Then
+					If (FanXErCode(j, k, l) = 0) Then
 						'使用できない光線を除く
 						
 						If (XFanDX(j, k, l) < as_ydmin) Then
@@ -147,6 +147,8 @@ Partial Friend Class GraphReport
 		Next 
 			
 			mygraphics.Dispose()
+			myFont.Dispose()
+			myBrush.Dispose()
 			
 			DrawU.Invalidate()
 	End Sub
@@ -356,7 +358,7 @@ Partial Friend Class GraphReport
 					xcc = 10.0#
 					ycc = CSng(ycc + jYSS * 0.8)
 					Temp2 = FanObjYV(i) * SCY0
-					If Th(0) >= 1.0E+08 Then 
+					If System.Math.Abs(Th(0)) >= 1.0E+08 Then 
 						' Goes through the tangent of FANG, e.g. ratio 0.5 and FANG 20 give
 						' atan(0.182) = 10.31 degrees.
 						Temp2 = System.Math.Atan(FanObjYV(i) * System.Math.Tan(FANG / 180 * Pi))
@@ -412,6 +414,8 @@ Partial Friend Class GraphReport
 		Next 
 			
 			mygraphics.Dispose()
+			myFont.Dispose()
+			myBrush.Dispose()
 			
 			DrawU.Invalidate()
 	End Sub
@@ -490,6 +494,8 @@ Partial Friend Class GraphReport
 			
 			
 			mygraphics.Dispose()
+			myFont.Dispose()
+			myBrush.Dispose()
 			
 			
 			DrawU.Invalidate()
@@ -584,6 +590,8 @@ Partial Friend Class GraphReport
 			
 			
 			mygraphics.Dispose()
+			myFont.Dispose()
+			myBrush.Dispose()
 			
 			
 			DrawU.Invalidate()
