@@ -175,6 +175,9 @@ Partial Friend Class GraphReport
 						Else
 							RayStopEP(PXE, PYE, DY, DXREF, RR)
 						End If
+					Else
+						PXE = DY
+						PYE = DXREF
 					End If
 					IPATH = 1
 					NTR = 0
