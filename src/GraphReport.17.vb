@@ -242,7 +242,7 @@ Partial Friend Class GraphReport
                             SumPowParY = SumPowParY + PointSpread(ix + 1, iy + 1) * _
                             Cos(2 * Pi() * Frequency * WorkY(ix) / (DEFINI.ChiefMemory(12) ^ 3))
                             SumCosRelY = SumCosRelY + PointSpread(ix + 1, iy + 1) * _
-                            Sin(2 * Pi() * Frequency * WorkY(ix) / DEFINI.ChiefMemory(12))
+                            Sin(2 * Pi() * Frequency * WorkY(ix) / (DEFINI.ChiefMemory(12) ^ 3))
                         End If
                     Next ix
                     RMC = RMC + SumPowParY

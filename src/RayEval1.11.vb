@@ -59,7 +59,7 @@ Partial Friend Class RayEval1
 
                         ElseIf RayAiming = 1 Then
                             CosMit = CosMit + PointSpread(j + 1, i + 1) * Math.Cos(2.0# * Pi() * Frequency * WorkY(j) / (ChiefMemory(12) ^ 3))
-                            SinMit = SinMit + PointSpread(j + 1, i + 1) * Math.Sin(2.0# * Pi() * Frequency * WorkY(j) / ChiefMemory(12))
+                            SinMit = SinMit + PointSpread(j + 1, i + 1) * Math.Sin(2.0# * Pi() * Frequency * WorkY(j) / (ChiefMemory(12) ^ 3))
                         End If
                     Next j
                     RMC = RMC + CosMit
