@@ -357,10 +357,10 @@ Partial Friend Class GraphReport
                             ComAnalysis.SpdMemory(IYY, 6) = DEFINI.DataMemory(DEFINI.Msurf, 10)
                             ComAnalysis.SpdMemory(IYY, 7) = DEFINI.DataMemory(DEFINI.Msurf, 11)
                             ComAnalysis.SpdMemory(IYY, 8) = DEFINI.DataMemory(DEFINI.Msurf, 12)
-                            If ComAnalysis.SpdMemory(IYY, 3) > ComAnalysis.DyMax(SPDwaveNbrW1) Then
+                            If Math.Abs(ComAnalysis.SpdMemory(IYY, 3)) > ComAnalysis.DyMax(SPDwaveNbrW1) Then
                                 ComAnalysis.DyMax(SPDwaveNbrW1) = Math.Abs(ComAnalysis.SpdMemory(IYY, 3))
                             End If
-                            If ComAnalysis.SpdMemory(IYY, 4) > ComAnalysis.DxMax(SPDwaveNbrW1) Then
+                            If Math.Abs(ComAnalysis.SpdMemory(IYY, 4)) > ComAnalysis.DxMax(SPDwaveNbrW1) Then
                                 ComAnalysis.DxMax(SPDwaveNbrW1) = Math.Abs(ComAnalysis.SpdMemory(IYY, 4))
                             End If
                             ' store for Distance2
@@ -523,10 +523,10 @@ Partial Friend Class GraphReport
                                 ComAnalysis.SpdMemory(IYY, 6) = DEFINI.DataMemory(DEFINI.Msurf, 10)
                                 ComAnalysis.SpdMemory(IYY, 7) = DEFINI.DataMemory(DEFINI.Msurf, 11)
                                 ComAnalysis.SpdMemory(IYY, 8) = DEFINI.DataMemory(DEFINI.Msurf, 12)
-                                If ComAnalysis.SpdMemory(IYY, 3) > ComAnalysis.DyMax(SPDwaveNbrW1) Then
+                                If Math.Abs(ComAnalysis.SpdMemory(IYY, 3)) > ComAnalysis.DyMax(SPDwaveNbrW1) Then
                                     ComAnalysis.DyMax(SPDwaveNbrW1) = Math.Abs(ComAnalysis.SpdMemory(IYY, 3))
                                 End If
-                                If ComAnalysis.SpdMemory(IYY, 4) > ComAnalysis.DxMax(SPDwaveNbrW1) Then
+                                If Math.Abs(ComAnalysis.SpdMemory(IYY, 4)) > ComAnalysis.DxMax(SPDwaveNbrW1) Then
                                     ComAnalysis.DxMax(SPDwaveNbrW1) = Math.Abs(ComAnalysis.SpdMemory(IYY, 4))
                                 End If
                                 ' store for Distance2
