@@ -423,6 +423,7 @@ Partial Friend Class GraphReport
             ' Hides the menu strip so it is left out of the captured image. It is shown again
             ' after the capture.
             MainMenu1.Visible = False
+            Me.Refresh()
 
             ' CaptureControl2 copies the client-area pixels as they are on screen, so any window
             ' overlapping this one ends up in the image.
