@@ -554,13 +554,13 @@ WORKNEXT:
 		End If
 		If (ComAnalysis.RayInterFace = 7) Then
 			works3 = "MTF"
-			asz = g.MeasureString(works3, mtfFont)
-			lft = asz.Width
-			height = asz.Height
-			XX = PEN_A
-			YY = o - height
-			g.DrawString(works3, mtfFont, Brushes.Black, XX, YY)
 		End If
+		asz = g.MeasureString(works3, mtfFont)
+		lft = asz.Width
+		height = asz.Height
+		XX = PEN_A
+		YY = o - height
+		g.DrawString(works3, mtfFont, Brushes.Black, XX, YY)
 		' The measured text height also sets the tick lengths below (0.3 or 0.6 of it).
 		asz = g.MeasureString(works3, mtfFont)
 		lft = asz.Width
@@ -617,6 +617,9 @@ WORKNEXT:
 			YY = DrawT.Height - height * 1.5
 			g.DrawString(strTemp, mtfFont, Brushes.Black, XX, YY)
 		End If
+		b.Dispose()
+		mtfFont.Dispose()
+		g.Dispose()
 		
 	End Sub
 End Class

@@ -671,17 +671,17 @@ SKiPX:
                 End If
             End If
         End If
-        ' Only RayInterFace 7 draws a contrast-axis title, always "MTF", just above the top-left
+        ' RayInterFace 7 titles the contrast axis "MTF". The title is drawn just above the top-left
         ' corner.
         If ComAnalysis.RayInterFace = 7 Then
             PL1mgnX = "MTF"
-            size = g.MeasureString(PL1mgnX, MyFont)
-            lenx3 = size.Width
-            leny3 = size.Height
-            xp1 = CSng(MOX1 - leny3)
-            yp1 = CSng(MOY2 - leny3 * 1.3)
-            g.DrawString(PL1mgnX, MyFont, Brushes.Black, xp1, yp1)
         End If
+        size = g.MeasureString(PL1mgnX, MyFont)
+        lenx3 = size.Width
+        leny3 = size.Height
+        xp1 = CSng(MOX1 - leny3)
+        yp1 = CSng(MOY2 - leny3 * 1.3)
+        g.DrawString(PL1mgnX, MyFont, Brushes.Black, xp1, yp1)
 
         ' leny3 is measured again from the title, so tick lengths follow the current font height.
         size = g.MeasureString(PL1mgnX, MyFont)
