@@ -174,6 +174,9 @@ Partial Friend Class GraphReport
         Next i
         ' The first argument is 5 here and 1 for the tangential pass.
         AkimaPlot_DrawT(5, 1, MTFstepNbr + 1)
+        brs.Dispose()
+        fnt.Dispose()
+        gr.Dispose()
 
     End Sub
     Private Sub OPDcheckWide(ByRef NoTransFlag As Object)
