@@ -35,7 +35,7 @@ Partial Friend Class GraphReport
         pi = 3.14159265358979
         pi2 = 6.28318530717958
         ' Ray aiming is switched off for this trace; the saved value is put back at the normal
-        ' end, on an image OPD error and in the error handler.
+        ' end, on an image OPD error, when no ray is transmitted and in the error handler.
         savingAplanaticAiming = RayInterFace
         RayInterFace = 0
         PeakOpd = 0
@@ -241,6 +241,8 @@ Partial Friend Class GraphReport
             If EXPob <= 0 Then
 
                 NoTransFlag = 1
+                RayInterFace = savingAplanaticAiming
+                System.Windows.Forms.Cursor.Current = Cursors.Default
                 ' When the saved aiming value is 7 the flag is still set but no message is shown.
                 If savingAplanaticAiming <> 7 Then
                     MsgBox("透過光線がありません(opdcheck)", MsgBoxStyle.OkOnly, AppName)
