@@ -181,11 +181,11 @@ Partial Friend Class GraphReport
 							ComAnalysis.SpdMemory(Nstopx, 6) = DEFINI.DataMemory(DEFINI.Msurf, 10)
 							ComAnalysis.SpdMemory(Nstopx, 7) = DEFINI.DataMemory(DEFINI.Msurf, 11)
 							ComAnalysis.SpdMemory(Nstopx, 8) = DEFINI.DataMemory(DEFINI.Msurf, 12)
+							If (System.Math.Abs(ComAnalysis.SpdMemory(Nstopx, 3)) > ComAnalysis.DyMax(I_Renamed)) Then ComAnalysis.DyMax(I_Renamed) = System.Math.Abs(ComAnalysis.SpdMemory(Nstopx, 3))
+							If (System.Math.Abs(ComAnalysis.SpdMemory(Nstopx, 4)) > ComAnalysis.DxMax(I_Renamed)) Then ComAnalysis.DxMax(I_Renamed) = System.Math.Abs(ComAnalysis.SpdMemory(Nstopx, 4))
 						Else
 						End If
 					End If
-					If (ComAnalysis.SpdMemory(Nstopx, 3) > ComAnalysis.DyMax(I_Renamed)) Then ComAnalysis.DyMax(I_Renamed) = System.Math.Abs(ComAnalysis.SpdMemory(Nstopx, 3))
-					If (ComAnalysis.SpdMemory(Nstopx, 4) > ComAnalysis.DxMax(I_Renamed)) Then ComAnalysis.DxMax(I_Renamed) = System.Math.Abs(ComAnalysis.SpdMemory(Nstopx, 4))
 				Next j
 			Next i
 			'result of vignetting and nuber of series 
