@@ -111,12 +111,12 @@ Partial Friend Class GraphReport
                     '------------------------------------------------------------------
                     nfrq = 1                ' 最長波長の番号
                     ' The search starts from wavelength 1 whatever its weight. A later wavelength
-                    ' replaces it only if its weight is positive and it is longer, and nfrq keeps
-                    ' its index for the error text.
+                    ' with positive weight replaces it if it is longer or the current one has no
+                    ' weight, and nfrq keeps its index for the error text.
                     LongWave = WaveLen(nfrq)
                     For i = 1 To Nwave
                         If WaveWgt(i) > 0 Then          ' 有効な波長
-                            If LongWave < WaveLen(i) Then
+                            If LongWave < WaveLen(i) Or WaveWgt(nfrq) <= 0 Then
                                 nfrq = i
                                 LongWave = WaveLen(i)             ' 遮断周波数を計算する 最長波長を用いる。
                             End If
@@ -201,7 +201,7 @@ Partial Friend Class GraphReport
                     ' Assigning to the Short n rounds to the nearest integer, and the 0.05 nudges
                     ' ratios that land just under a whole step. For example, 100 / 5 + 0.05 =
                     ' 20.05 gives 20 steps, and 100 / 7 + 0.05 = 14.33 gives 14.
-                    n = (MTFfrqMax / MTFfrqInterval + 0.05)
+                    n = Min(MTFfrqMax / MTFfrqInterval + 0.05, 21)
                 End If
                 '
                 If n > 20 Then             ' 周波数ステップ数の上限 20
@@ -392,6 +392,9 @@ Partial Friend Class GraphReport
                         Else
                             MsgBox("90度以上の角度が指定されました", MsgBoxStyle.OkOnly, AppName)
                         End If
+                        RayInterFace = iEvalInterface_Buff
+                        Cursor.Current = Cursors.Default
+                        iErrFlag = 1    ' エラーフラグを1(ERROR)にする
                         Exit Sub
                     End If
                     X = (Tan(X * 3.14159265358979 / 180) / Tan(FANG * 3.14159265358979 / 180))
@@ -416,6 +419,7 @@ Partial Friend Class GraphReport
                 ' Image Patch Size
                 '-----------------------------------------------
             ElseIf iEvalInterface_Buff = 5 Then
+                PatchSize = IntensityPatch
                 If PatchSize < 0 Then                      ' Ray Intense用の表示パッチ幅
                     '
                     If (Language = "ENG") Then
@@ -602,7 +606,7 @@ Partial Friend Class GraphReport
             '--------------------------------------------
             ExeMMTF(iErrFlag)
             '
-            Call GMTFplot()          ' ｇｍｔｆ同心円グラフのプロット
+            If iErrFlag = 0 Then Call GMTFplot()          ' ｇｍｔｆ同心円グラフのプロット
             '
         End If
         '------------------------------------------------------------------------------

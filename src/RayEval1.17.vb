@@ -215,7 +215,7 @@ SkipField:
 					' Assigning to a Short rounds the quotient. For example, max 100 with interval
 					' 30 gives 3.33 + 0.05, so 3 steps. The count must stay at or below 20, and
 					' MMTFG keeps slots 0 to 21 per field.
-					itemp = MTFfrqMax / MTFfrqInterval + 0.05
+					itemp = Math.Min(MTFfrqMax / MTFfrqInterval + 0.05, 21)
 				End If
 				
 				If itemp > 20 Then
