@@ -496,8 +496,8 @@ Next_i:
 
         as_xdmin = 0
         as_xdmax = 0
-        ' The limits come from PLDist over PLAxRayNbr rows whose PLChiefErCode is 0.
-        For j = 1 To PLAxRayNbr
+        ' The limits come from PLDist over PLObjNbr rows whose PLChiefErCode is 0.
+        For j = 1 To PLObjNbr
             If PLChiefErCode(j) = 0 Then
                 If PLDist(j) < as_xdmin Then
                     as_xdmin = PLDist(j)

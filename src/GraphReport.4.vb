@@ -48,7 +48,7 @@ Partial Friend Class GraphReport
 			As_xdmax = 0
 			' Min and max start at zero, so the range always includes zero. Rays with a nonzero
 			' error code are left out of the scale.
-			For fanp = 1 To PLAxRayNbr
+			For fanp = 1 To PLObjNbr
 				If PLChiefErCode(fanp) = 0 Then
 					If PLAstY(fanp) < As_xdmin Then
 						As_xdmin = PLAstY(fanp)
@@ -165,6 +165,9 @@ Partial Friend Class GraphReport
             m_yf = y1 - ylen * 0.3
 			grfx.DrawLine(System.Drawing.Pens.Black, m_x, m_y, m_xf, m_yf)
 		Next i
+		drawBrush.Dispose()
+		drawFont.Dispose()
+		grfx.Dispose()
 		
 		
 		'************************************************************************
@@ -223,6 +226,9 @@ Partial Friend Class GraphReport
         If i >= 3 Then
             SchemeAkimaPlot2(1, DrawR.Image, 1, i)
         End If
+        drawBrush.Dispose()
+        drawFont.Dispose()
+        grfx.Dispose()
 
     End Sub
 	
@@ -291,6 +297,9 @@ Partial Friend Class GraphReport
         If i >= 3 Then
             SchemeAkimaPlot2(5, DrawR.Image, 1, i)
         End If
+        drawBrush.Dispose()
+        drawFont.Dispose()
+        grfx.Dispose()
 
 
     End Sub
@@ -505,6 +514,10 @@ Partial Friend Class GraphReport
             y2sf = CSng(y1 - ylen * 0.3)
             grfx2.DrawLine(System.Drawing.Pens.Black, x1sf, y1sf, x2sf, y2sf)
         Next i
+        grfx2.Dispose()
+        drawBrush.Dispose()
+        drawFont.Dispose()
+        grfx.Dispose()
 
     End Sub
 	
@@ -573,6 +586,10 @@ Partial Friend Class GraphReport
                 SchemeAkimaPlot2(k, DrawR.Image, 1, i)
             End If
         Next k
+        grfx2.Dispose()
+        drawBrush.Dispose()
+        drawFont.Dispose()
+        grfx.Dispose()
 
     End Sub
 End Class
