@@ -78,7 +78,7 @@ Partial Friend Class GraphReport
                     RayFanAplanatic(Me, iobj, iField)
                 End If
 
-                ' This exit bypasses the error label, so iErrFlag keeps its incoming value and
+                ' This exit bypasses the error label, so iErrFlag is set here and
                 ' RayInterFace stays 11.
                 If ChiefRayError <> 0 Then
                     If Language = "ENG" Then
@@ -87,6 +87,7 @@ Partial Friend Class GraphReport
                         sMsg = "物体高 " & VB6.Format(FanObjYV(iField), "0.000000") & " に対する主光線を追跡できません"
                     End If
                     MsgBox(sMsg, MsgBoxStyle.OkOnly, AppName)
+                    iErrFlag = 1
                     RayInterFace = 11
                     'UPGRADE_WARNING: Screen プロパティは、新しいプロパティにアップグレードされました。 :"A9E4979A-37FA-4718-9994-97DD76ED70A7"'
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -226,16 +227,18 @@ CHK_DirDone:
 
         End If
 
-' Reached by On Error, by the explicit jumps and by that fall-through. It always sets iErrFlag,
-' restores RayInterFace and shows the unexpected-error message, so the jumps above show that
-' message after their own.
+' Reached by On Error, by the explicit jumps and by that fall-through. It always sets iErrFlag
+' and restores RayInterFace, and shows the unexpected-error message only for a run-time error
+' or that fall-through.
 ERR_SchemeCalcMultiFanSpot:
 
         iErrFlag = 1
         'UPGRADE_WARNING: Screen プロパティは、新しいプロパティにアップグレードされました。 :"A9E4979A-37FA-4718-9994-97DD76ED70A7"'
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         RayInterFace = SavedRayInterFace
-        MsgBox("予期しないエラーが発生しました--GraphReport.CalcMultiFanSpot", MsgBoxStyle.OkOnly, AppName)
+        If Err.Number <> 0 Or (MultiComaSpot <> 0 And MultiComaSpot <> 1) Then
+            MsgBox("予期しないエラーが発生しました--GraphReport.CalcMultiFanSpot", MsgBoxStyle.OkOnly, AppName)
+        End If
 
     End Sub
 
