@@ -76,7 +76,7 @@ Partial Friend Class GraphReport
                         Else
                             MsgBox("90度以上の角度が指定されました", MsgBoxStyle.OkOnly, DEFINI.AppName)
                         End If
-                        Exit Sub
+                        GoTo L2
                     End If
                     ' Converts the field angle into a fraction of the full field FANG using
                     ' tangents. Example: FANG = 20, DrawObjYV = 0.5 gives 10°, and tan10/tan20 ≈
@@ -259,6 +259,11 @@ Partial Friend Class GraphReport
                         ' A nonzero plot code stops drawing every remaining field point, not just
                         ' this ray.
                         If ICODE <> 0 Then
+                            For ICOL = 0 To Msurf
+                                For IROW = 0 To 12
+                                    DataMemory(ICOL, IROW) = MEMO(ICOL, IROW)
+                                Next
+                            Next ICOL
                             GoTo L2
                         End If
 
