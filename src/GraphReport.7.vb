@@ -47,7 +47,7 @@ Partial Friend Class GraphReport
                         Else
                             MsgBox("90度以上の角度が指定されました", MsgBoxStyle.OkOnly, AppName)
                         End If
-                        Exit Sub
+                        GoTo errorblock
                     End If
 
                     ' With ray aiming on and |Th(0)| at least 1e8, the field value becomes
@@ -190,7 +190,14 @@ Partial Friend Class GraphReport
                     End If
 
                     PlotSingleRay1(i, 0, errorflag)  '1: draw, 0: not draw
-                    If errorflag <> 0 Then GoTo errorblock
+                    If errorflag <> 0 Then
+                        For surf = 0 To Msurf
+                            For k = 0 To 12
+                                DataMemory(surf, k) = DataMemory2(surf, k)
+                            Next k
+                        Next surf
+                        GoTo errorblock
+                    End If
                     YA1 = YA1 + YPp
                 Next
 
@@ -371,6 +378,8 @@ errorblock:
 
         y = y + perwid
         g.Dispose()
+        fnt.Dispose()
+        brs1.Dispose()
         DrawQ.Invalidate()
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -379,6 +388,9 @@ errorblock:
 
 Eeee:
         System.Windows.Forms.Cursor.Current = Cursors.Default
+        g.Dispose()
+        fnt.Dispose()
+        brs1.Dispose()
         ' Error 6 is the Visual Basic overflow error, so it gets its own message. Any other error
         ' shows its number.
         If Language = "ENG" Then
