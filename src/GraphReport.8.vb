@@ -337,6 +337,10 @@ Partial Friend Class GraphReport
         g.DrawLine(myPen2, X1, Y1, X2, Y2)
 
 		g.Dispose()
+		myFont.Dispose()
+		objBrush.Dispose()
+		myPen.Dispose()
+		myPen2.Dispose()
 		DrawP.Invalidate()
 		
         Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -344,6 +348,11 @@ Partial Friend Class GraphReport
 
 ErrorHandle: 
         Cursor.Current = System.Windows.Forms.Cursors.Default
+        g.Dispose()
+        myFont.Dispose()
+        objBrush.Dispose()
+        If myPen IsNot Nothing Then myPen.Dispose()
+        If myPen2 IsNot Nothing Then myPen2.Dispose()
         If ComAnalysis.Language = "ENG" Then
             ' Error 6 is the runtime overflow error.
             If (Err.Number = 6) Then
