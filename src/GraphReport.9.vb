@@ -66,6 +66,7 @@ Partial Friend Class GraphReport
 			G.DrawLine(MyPen, CSng(h + Th(Msurf) * as_xsca), i, CSng(h + Th(Msurf) * as_xsca), la)
 			la2 = i + t * as_ysca
 			G.DrawLine(MyPen, CSng(h + Th(Msurf) * as_xsca), i, CSng(h + Th(Msurf) * as_xsca), la2)
+			MyPen.Dispose()
 		ElseIf rh = 0 And IASPV(j) = 0 Then 'Spherical surface
 			lag = h
 			' The sign of Rn is ignored, and the 1e-7 tolerance keeps rounding from deciding the
@@ -310,11 +311,19 @@ Partial Friend Class GraphReport
 		End If
 		
 		G.Dispose()
+		MyFont.Dispose()
+		MyBrush.Dispose()
+		MyPen1.Dispose()
+		MyPen2.Dispose()
 		DrawP.Invalidate()
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		Exit Sub
 ErrRtn: 
 		G.Dispose()
+		MyFont.Dispose()
+		MyBrush.Dispose()
+		If MyPen1 IsNot Nothing Then MyPen1.Dispose()
+		If MyPen2 IsNot Nothing Then MyPen2.Dispose()
 		DrawP.Invalidate()
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 	End Sub
