@@ -74,8 +74,7 @@ Module Interface1
                     ElseIf Celem = "EXP" Then
                         Value1 = Math.Exp(Arg1) : op_stk_C(NLoc) = Value1
                     ElseIf Celem = "LOG" Then
-                        ' Math.Log of zero or of a negative argument returns -Infinity or NaN
-                        ' without raising Rpol_Error.
+                        If Arg1 <= 0 Then Rpol_Error = Rpol_Error + 1 : Return
                         Value1 = Math.Log(Arg1) : op_stk_C(NLoc) = Value1
                     ElseIf Celem = "SQR" Then
                         If Arg1 < 0 Then
@@ -232,6 +231,7 @@ ErrHandler:
                 End If
             Next
             Funct(h2, Added_C, X)
+            If Rpol_Error <> 0 Then Exit Sub
 
             For k = 1 To p
                 If k = i Then
