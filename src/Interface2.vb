@@ -66,6 +66,7 @@ Module Interface2
                     ElseIf Celem = "EXP" Then
                         Value1 = Math.Exp(Arg1) : op_stk_C(NLoc) = Value1
                     ElseIf Celem = "LOG" Then
+                        If Arg1 <= 0 Then Rpol_Error = Rpol_Error + 1 : Exit Sub
                         Value1 = Math.Log(Arg1) : op_stk_C(NLoc) = Value1
                     ElseIf Celem = "SQR" Then
                         If Arg1 < 0 Then
@@ -173,6 +174,7 @@ Module Interface2
                 End If
             Next
             Funct2(h2, Added_C, X)
+            If Rpol_Error <> 0 Then Exit Sub
 
             For k = 1 To p
                 If k = i Then
@@ -182,6 +184,7 @@ Module Interface2
                 End If
             Next
             Funct2(h1, Added_C, X)
+            If Rpol_Error <> 0 Then Exit Sub
 
             NWData = UBound(h2, 1)
             If i = 1 Then
