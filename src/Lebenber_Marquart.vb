@@ -288,8 +288,8 @@ Module Lebenber_Marquart
                     End If 'DLSflag = 1
                     C(j) = CW(j)
                 Next j
-                ' ch2 was measured on CW before the limits were applied.
-                ochisq = ch2
+                ' ch2 was measured on CW before the limits were applied, so the baseline is taken from C.
+                ochisq = chi2(X, Y, C)
             End If 'alamda > 10.0#
             ' Every fourth pass the damping factor drops to 2 if delta is the same as at the last
             ' check, and goes back to 10 if it is not. e holds delta from that check.
@@ -384,6 +384,7 @@ Module Lebenber_Marquart
         Dim m() As Double
         Dim Ndata As Single
         Dim Nvar As Single
+        Dim w As Double
 
         ' ReDim gives a zero-filled array, which the sums below rely on. Column UBound(C) + 1
         ' holds the right-hand side.
@@ -416,14 +417,21 @@ Module Lebenber_Marquart
         Nvar = UBound(C)
 
         For i = 1 To Ndata
+            ' The operands' weights and target modes apply only to the DLS fit (DLSflag = 1); the
+            ' aspheric fits (NLfit1, NLfit2) count every point alike.
+            w = 1.0#
+            If (DLSflag = 1) Then
+                If (OpeTgtMode(i) = "DSP" Or (OpeTgtMode(i) = "HIB" And m(i) <= Y(i)) Or (OpeTgtMode(i) = "LOB" And Y(i) <= m(i))) Then Continue For
+                w = OpeWeight(i)
+            End If
 
             For j = 1 To Nvar
-                ' Residual times the derivative of point i with respect to parameter j, summed
-                ' over all points.
-                Mcoef(j, Nvar + 1) = (Y(i) - m(i)) * L(i, j) + Mcoef(j, Nvar + 1)
+                ' Weighted residual times the derivative of point i with respect to parameter j,
+                ' summed over the points that count in chi2.
+                Mcoef(j, Nvar + 1) = w * (Y(i) - m(i)) * L(i, j) + Mcoef(j, Nvar + 1)
                 ' Only the upper triangle is summed here; it is mirrored into the lower one below.
                 For k = j To Nvar
-                    Mcoef(j, k) = L(i, j) * L(i, k) + Mcoef(j, k)
+                    Mcoef(j, k) = w * L(i, j) * L(i, k) + Mcoef(j, k)
                 Next k
             Next j
         Next i
