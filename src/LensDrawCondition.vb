@@ -582,9 +582,31 @@ Friend Class LensDrawCondition
 		Dim DrawObjY2 As Double
 		
 		Dim I As Short
-		' The count is fixed at 5 here, whatever DrawObjNbr holds, and the loop reads rows 1 to 5
-		' of every array.
-		DrawObjNbrV = 5
+		Dim ObjNbr As Short
+		' The count is read from DrawObjNbr and clamped to 1..DrawObjNbrMax as in its KeyPress,
+		' and the loop reads that many rows of every array.
+		ObjNbr = CShort(Val(DrawObjNbr.Text))
+		If ObjNbr <= 0 Then
+			ObjNbr = 1
+		ElseIf ObjNbr > DrawObjNbrMax Then
+			ObjNbr = DrawObjNbrMax
+		End If
+		' Every row is checked before any global is written, so an invalid row leaves them as
+		' they were.
+		If RayAiming = 1 And System.Math.Abs(Th(0)) >= 100000000.0# Then
+			For I = 1 To ObjNbr
+				If System.Math.Abs(FANG * Val(DrawObjY(I).Text)) >= 90 Then
+					If Language = "ENG" Then
+						MsgBox("Field Angle must be less than 90deg.", MsgBoxStyle.OkOnly, AppName)
+					Else
+						MsgBox("90度以上の角度が指定されました", MsgBoxStyle.OkOnly, AppName)
+					End If
+					DrawObjY(I).Focus()
+					Exit Sub
+				End If
+			Next I
+		End If
+		DrawObjNbrV = ObjNbr
 		For I = 1 To DrawObjNbrV
 			' Val skips the leading spaces left by the "@" padding and gives 0 for blank or
 			' non-numeric text, so an empty field stores 0.
@@ -593,7 +615,7 @@ Friend Class LensDrawCondition
 			DrawRefVL(I) = Val(DrawRefL(I).Text)
 			DrawRefVU(I) = Val(DrawRefU(I).Text)
 			' CShort rounds halves to even, so "2.5" stores 2.
-			DrawRaysNbrV(I) = CShort(Val(DrawRaysNbr(I).Text))
+			DrawRaysNbrV(I) = CShort(System.Math.Min(Val(DrawRaysNbr(I).Text), Short.MaxValue))
 			
 			' This is the same test as in Load. With RayAiming 1 and Abs(Th(0)) at least 1E8, the
 			' Y field is taken as a fraction of FANG, so the label and this check must change
