@@ -356,7 +356,7 @@ L999:
 ' Normal completion also falls through here, so the RayInterFace and EntPupil restore runs on
 ' every path that reaches the end.
 ErrorFinal:
-        ComAnalysis.RayInterFace = ComAnalysis.tempRayInterFace
+        ComAnalysis.RayInterFace = [InterFace]
         ComAnalysis.EntPupil = ENP
     End Sub
 
@@ -503,10 +503,9 @@ ErrorFinal:
                 RayStart = (CLAPe - CLAPs) / (DrawRaysNbrV(K0) - 1.0#)
             End If
             CLAP = CLAPs
-            ' With IncidentTelecen = 1 the fan starts at YC instead of CLAPs and keeps the same
-            ' step.
+            ' With IncidentTelecen = 1 the fan also starts at CLAPs and keeps the same step.
             If (ComAnalysis.IncidentTelecen = 1) Then
-                CLAP = YC
+                CLAP = CLAPs
             End If
             ' Zcos stays 0, so the fan lies in the plane of the Y axis.
             Zcos = 0.0#
@@ -586,7 +585,7 @@ ErrorFinal:
         Dim temp As Double
         DrawQ.Width = Me.ClientRectangle.Width
         DrawQ.Height = Me.ClientRectangle.Height - 31
-        If (DrawQ.Image Is Nothing) Then
+        If (DrawQ.Image Is Nothing) OrElse ((DrawQ.Image.Width <> DrawQ.ClientRectangle.Width Or DrawQ.Image.Height <> DrawQ.ClientRectangle.Height) And DrawQ.ClientRectangle.Width > 0 And DrawQ.ClientRectangle.Height > 0) Then
             DrawQ.Image = New Bitmap(DrawQ.ClientRectangle.Width, DrawQ.ClientRectangle.Height)
         End If
         Dim dd As Graphics
@@ -708,6 +707,7 @@ ErrorFinal:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
 L999:
+        dd.Dispose()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         If (Language = "ENG") Then
             ' Err.Number 6 is the Visual Basic overflow error.
@@ -763,9 +763,10 @@ L999:
         DrawP.Left = 0
         DrawP.Width = Me.ClientRectangle.Width
         DrawP.Height = Me.ClientRectangle.Height - 93
-        ' The bitmap is made only when the box has none, then reused. Each redraw clears and
-        ' repaints it, and DrawEachSurf and PlotSingleRay1 draw onto the same image.
-        If (DrawP.Image Is Nothing) Then
+        ' The bitmap is made when the box has none or its size no longer matches, then reused.
+        ' Each redraw clears and repaints it, and DrawEachSurf and PlotSingleRay1 draw onto the
+        ' same image.
+        If (DrawP.Image Is Nothing) OrElse ((DrawP.Image.Width <> DrawP.ClientRectangle.Width Or DrawP.Image.Height <> DrawP.ClientRectangle.Height) And DrawP.ClientRectangle.Width > 0 And DrawP.ClientRectangle.Height > 0) Then
             DrawP.Image = New Bitmap(DrawP.ClientRectangle.Width, DrawP.ClientRectangle.Height)
         End If
         Dim gh As Graphics
@@ -932,13 +933,13 @@ L999:
             If (DEFINI.as_ydmax - DEFINI.as_ydmin <> 0.0#) Then
                 DEFINI.as_ysca = DrawP.Height * 0.9 / (DEFINI.as_ydmax - DEFINI.as_ydmin) * DrawScaleFactor
             End If
-            ' Both axes get the larger of the two fits so shapes keep their proportions; the other
-            ' axis can then run past its 80% or 90% share. Example: an x fit of 4 and a y fit of
-            ' 11.25 give 11.25 for both.
+            ' Both axes get the smaller of the two fits so shapes keep their proportions and stay
+            ' within their 80% or 90% share. Example: an x fit of 4 and a y fit of 11.25 give 4
+            ' for both.
             If (DEFINI.as_ysca > DEFINI.as_xsca) Then
-                DEFINI.as_xsca = DEFINI.as_ysca
-            Else
                 DEFINI.as_ysca = DEFINI.as_xsca
+            Else
+                DEFINI.as_xsca = DEFINI.as_ysca
             End If
         Else
             ' A fixed LenSca makes the scale bar one tenth of 80% of the picture width at factor
@@ -955,6 +956,10 @@ L999:
         Dim p1 As New Pen(Color.Black)
         p1.Width = 1
         p1.DashStyle = Drawing2D.DashStyle.Dash
+        XP2 = DEFINI.as_xzero
+        XP3 = DEFINI.as_xzero + (DEFINI.as_xdmax - DEFINI.as_xdmin) * DEFINI.as_xsca
+        YP2 = DEFINI.as_yzero
+        YP3 = DEFINI.as_yzero - (DEFINI.as_ydmax - DEFINI.as_ydmin) * DEFINI.as_ysca
         YP4 = (YP2 + YP3) * 0.5
         gh.DrawLine(p1, CType(XP2, Single), CType(YP4, Single), CType(XP3, Single), CType(YP4, Single))
         If (LenSca = 0.0#) Then
@@ -1024,6 +1029,7 @@ L999:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
 L999:
+        gh.Dispose()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         If (Language = "ENG") Then
             If (Err.Number = 6) Then
@@ -1567,6 +1573,7 @@ L999:
         ' While IERRAY(1) is nonzero the ray is drawn only up to surface IERRAY(2). If that
         ' surface lies before LenStaSurf, nothing is drawn.
         If (ComAnalysis.IERRAY(1) <> 0 And ComAnalysis.IERRAY(2) < ComAnalysis.LenStaSurf) Then
+            gh.Dispose()
             Exit Sub
         End If
         If (ComAnalysis.LenStaSurf = 1) Then
@@ -1659,6 +1666,7 @@ L999:
         For K0 = K2 To ComAnalysis.LenEndSurf - 1
             ' Segments stop before surface IERRAY(2) when the trace reported an error.
             If (ComAnalysis.IERRAY(1) <> 0 And K0 + 1 >= ComAnalysis.IERRAY(2)) Then
+                gh.Dispose()
                 Exit Sub
             End If
             CalcTTL(XTOP, ComAnalysis.LenStaSurf, K0)
@@ -1730,16 +1738,17 @@ L999:
 ' Reached only when the range holds a single surface. It sets SUMH2, the x pixel that the tail
 ' starts from.
 L103:
-        CalcTTL(XTOP, ComAnalysis.LenStaSurf, K0)
+        CalcTTL(XTOP, ComAnalysis.LenStaSurf, K2)
         XTO = y0 + (XPX + XTOP - DEFINI.as_xdmin) * DEFINI.as_xsca
         YT = Y1
-        CalcTTL(XTO1, ComAnalysis.LenStaSurf, K0 + 1)
+        CalcTTL(XTO1, ComAnalysis.LenStaSurf, K2)
         SUMH2 = y0 + (XPX + XTO1 - DEFINI.as_xdmin) * DEFINI.as_xsca
 L102:
         ' Image-side tail: LenAfter beyond LenEndSurf along the ratio of columns 10 and 12 of that
         ' row, reversed when Th(LenEndSurf) is negative.
         If (ComAnalysis.LenEndSurf = DEFINI.Msurf - 1) Then
-            If (ComAnalysis.IERRAY(1) <> 0 And ComAnalysis.LenEndSurf + 1 <= ComAnalysis.IERRAY(2)) Then
+            If (ComAnalysis.IERRAY(1) <> 0 And ComAnalysis.IERRAY(2) <= ComAnalysis.LenEndSurf + 1) Then
+                gh.Dispose()
                 Exit Sub
             End If
             X2 = 0.0#
@@ -1816,6 +1825,7 @@ L102:
         DrawP.Invalidate()
         Exit Sub
 L999:
+        gh.Dispose()
         ' ErrorEnd = 1 tells the caller to stop drawing further rays.
         ErrorEnd = 1
         If (Language = "ENG") Then
@@ -1854,6 +1864,7 @@ L999:
         Clipboard.Clear()
         ' The menu strip is hidden while the form is captured and shown again afterwards.
         MainMenu1.Visible = False
+        Me.Refresh()
         Dim bmp0 As Bitmap
         ' The whole client area of the form is captured, DrawQ's text strips included.
         bmp0 = CaptureControl(Me)
@@ -2601,10 +2612,21 @@ L999:
         End If
     End Sub
 
+    Private StopMsgShown As Boolean
+
     ''' <summary>
-    ''' Every activation runs a full view reset and redraw through LensDefalt.
+    ''' Every activation runs a full view reset and redraw through LensDefalt, except that an
+    ''' invalid stop position is reported only once until it becomes valid again.
     ''' </summary>
     Private Sub LensDrawG_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+        If (Math.Abs(DEFINI.Th(0) + EntPupil) <= 0.000001) Then
+            If (StopMsgShown) Then
+                Exit Sub
+            End If
+            StopMsgShown = True
+        Else
+            StopMsgShown = False
+        End If
         Call LensDefalt()
     End Sub
 
