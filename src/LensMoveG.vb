@@ -83,8 +83,10 @@ Friend Class LensMoveG
         Dim MojiHeightY As Double
         Dim XMoji1, XMoji2, YMoji1, YMoji2 As Double
         'マージン領域の作成
-        If MoveP.Image Is Nothing Then
+        If MoveP.Image Is Nothing OrElse MoveP.Image.Width <> Me.MoveP.ClientRectangle.Width OrElse MoveP.Image.Height <> Me.MoveP.ClientRectangle.Height Then
+            Dim OldImage As Image = MoveP.Image
             MoveP.Image = New Bitmap(Me.MoveP.ClientRectangle.Width, Me.MoveP.ClientRectangle.Height)
+            If OldImage IsNot Nothing Then OldImage.Dispose()
         End If
         Dim G As Graphics = Graphics.FromImage(Me.MoveP.Image)
         G.FillRectangle(Brushes.White, G.VisibleClipBounds)
@@ -181,11 +183,13 @@ Friend Class LensMoveG
             YE1 = as_yzero - (as_ydmax - as_ydmin) * as_ysca
             G.DrawLine(System.Drawing.Pens.Black, CSng(XB1), CSng(YB1), CSng(XE1), CSng(YE1))
         End If
-        If as_yzero + as_ydmin * as_ysca <= Yorg And as_yzero + as_ydmin * as_ysca >= Yjoho Then
+        Dim YZeroLine As Double = as_yzero + as_ydmin * as_ysca
+        If MoveDownFlag = 1 Then YZeroLine = Yjoho - as_ydmin * as_ysca
+        If YZeroLine <= Yorg And YZeroLine >= Yjoho Then
             XB1 = as_xzero
-            YB1 = as_yzero + as_ydmin * as_ysca
+            YB1 = YZeroLine
             XE1 = as_xzero + (as_xdmax - as_xdmin) * as_xsca
-            YE1 = as_yzero + as_ydmin * as_ysca
+            YE1 = YZeroLine
             G.DrawLine(System.Drawing.Pens.Black, CSng(XB1), CSng(YB1), CSng(XE1), CSng(YE1))
         End If
         ' The header is cut to its first 60 characters.
@@ -647,6 +651,7 @@ Friend Class LensMoveG
             ' The menu is hidden only around the capture, because CaptureControl reads what the
             ' window shows at that moment.
             MainMenu1.Visible = False
+            Me.Refresh()
             Dim bmp As Bitmap = CaptureControl(Me)
             Clipboard.SetImage(bmp)
             MainMenu1.Visible = True
