@@ -356,6 +356,9 @@ Partial Friend Class LevenMarqOptim
 
 218:        Call GE_DLS()
         End If
+        ' A cancelled plain run closes this dialog, and its FormClosed has already given the main
+        ' window and the lens drawing back.
+        If IsDisposed Then Exit Sub
 
 223:    CloseButton.Enabled = True
 
@@ -382,6 +385,8 @@ Partial Friend Class LevenMarqOptim
         EscWscaleBox.Enabled = True
         EscapeDtTBox.Enabled = True
         Frame1.Enabled = True
+        _LDrawButton_0.Enabled = True
+        _LdrawButton_1.Enabled = True
 
         CloseButton.Enabled = True
 
