@@ -503,7 +503,7 @@ Partial Friend Class LevenMarqOptim
     End Sub
 
     Private Sub MuValBox_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MuValBox.Enter
-        MuValBox.Tag = DampScaleBox.Text
+        MuValBox.Tag = MuValBox.Text
         MuValBox.SelectAll()
     End Sub
 

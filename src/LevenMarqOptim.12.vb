@@ -28,13 +28,13 @@ Partial Friend Class LevenMarqOptim
         e.KeyChar = Chr(KeyAscii)
         If KeyAscii = 0 Then
             e.Handled = True
-            DampScaleBox.SelectAll()
+            MuValBox.SelectAll()
         End If
 	End Sub
 
 	Private Sub MuValBox_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MuValBox.KeyUp
         If e.KeyCode = System.Windows.Forms.Keys.Escape Then
-            MuValBox.Text = CStr(DampScaleBox.Tag)
+            MuValBox.Text = CStr(MuValBox.Tag)
             MuValBox.SelectAll()
         End If
 	End Sub
