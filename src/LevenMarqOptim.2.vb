@@ -204,7 +204,7 @@ Err_:
         OpeStartFmt = getFunct0()
 
         ReDim Box(Ndv, 2)
-        On Error Resume Next
+        On Error GoTo Err_
         If RangeBox <> "" Then
             Call getConstrainBox(Box)
             Call XScaling(Box)
@@ -217,6 +217,7 @@ Err_:
             Call XScaling(OptimizeCom.VariabX)
             constr = False
         End If
+        On Error Resume Next
 
         ReDim W(Ndv + 1, Ndv)   'Predict_DLS matrix of simplex
         If Not constr Then
@@ -241,6 +242,16 @@ Err_:
             Next j
         End If
 
+        graph.Dispose()
+        font.Dispose()
+        brush.Dispose()
+        Exit Sub
+
+Err_:
+        graph.Dispose()
+        font.Dispose()
+        brush.Dispose()
+        Err.Raise(vbObjectError + 513, , Err.Description)
     End Sub
 
     ''' <summary>
