@@ -111,13 +111,13 @@ Partial Friend Class LevenMarqOptim
             ' VariabXL keeps the first local solution. Every round's distance is measured from it.
             VariabXL(I) = GeC(I) 'Variab Result after DLS optimization
             BestC(I) = GeC(I)
-            GlobalBestC(I) = theX(I)
+            GlobalBestC(I) = GeC(I)
         Next I
 
         DlsFMT = CDbl(getFunct(GeC, 1))
-        ' The global best stays at the starting data here. A round replaces it only if GrFMT3 is
-        ' below both DlsFMT and the starting FMT.
-        GlobalBestFMT = OldFMT
+        ' The global best is the first local solution here. A round replaces it only if GrFMT3 is
+        ' below both DlsFMT and the best FMT so far.
+        GlobalBestFMT = DlsFMT
 
 
         If Language = "ENG" Then
@@ -482,6 +482,7 @@ Partial Friend Class LevenMarqOptim
             End If
 
         Next EscNbr
+        InterruptQuit = 0
 
         '*********************************  end of ESC iteration **********************************************
 
@@ -564,7 +565,7 @@ Partial Friend Class LevenMarqOptim
         End If
 
         StopMessage = StopMessage & OpeStartFmt.ToString("0.00000E+00") & vbCrLf
-        StopMessage = StopMessage & DlsFMT.ToString("0.00000E+00") & vbCrLf
+        StopMessage = StopMessage & If(Language = "ENG", "FMT after optimization = ", "自動補正実行後の評価関数値FMT = ") & OpeEndFmt.ToString("0.00000E+00") & vbCrLf
         GD.DrawString(StopMessage, FontFMT, Brushes.Black, afx, afy)
 
 
@@ -582,6 +583,7 @@ Partial Friend Class LevenMarqOptim
             LensDrawG.Enabled = True
         End If
         Me.Activate()
+        GD.Dispose() : FontFMT.Dispose() : myBrush.Dispose()
         '____setup Button and exit sub at the end____________
         Exit Sub
 
@@ -615,6 +617,7 @@ UserCancel:
         CloseButton.Enabled = True
         CloseButton.Focus()
         Cursor.Current = System.Windows.Forms.Cursors.Default
+        GD.Dispose() : FontFMT.Dispose() : myBrush.Dispose()
 
     End Sub
 End Class
