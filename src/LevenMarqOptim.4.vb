@@ -88,6 +88,10 @@ Partial Friend Class LevenMarqOptim
             End If
             CloseButton.Enabled = True
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            If LensDrawnFlag = 1 Then LensDrawG.Enabled = True
+            g.Dispose()
+            drawFont.Dispose()
+            drawBrush.Dispose()
             Exit Sub
         End If
         For i = 1 To Nvariab
@@ -148,7 +152,6 @@ Partial Friend Class LevenMarqOptim
                 Else
                     MsgBox("中止ボタンで終了しました", MsgBoxStyle.OkOnly, AppName)
                 End If
-                Noperand = Noperand - 1
                 CloseButton.Enabled = True
                 Exit For
             End If
@@ -165,7 +168,6 @@ Partial Friend Class LevenMarqOptim
                 Else
                     MsgBox("中止ボタンで終了しました", MsgBoxStyle.OkOnly, AppName)
                 End If
-                Noperand = Noperand - 1
                 CloseButton.Enabled = True
                 Exit For
             End If
@@ -291,7 +293,12 @@ Partial Friend Class LevenMarqOptim
         End If
         FinalMessage = FinalMessage & OpeStartFmt.ToString("0.00000E+00") & vbCrLf
 
-        FinalMessage = FinalMessage & DlsFMT.ToString("0.00000E+00") & vbCrLf
+        If Language = "ENG" Then
+            FinalMessage = FinalMessage & "FMT(Figure of Merit function) after optimization = "
+        Else
+            FinalMessage = FinalMessage & "自動補正実行後の評価関数値FMT = "
+        End If
+        FinalMessage = FinalMessage & OpeEndFmt.ToString("0.00000E+00") & vbCrLf
         g.DrawString(FinalMessage, drawFont, Brushes.Black, x, y)
 
         OptimHyouji.Hide() : OperandOut() : OptimHyouji.Show()
@@ -303,6 +310,9 @@ Partial Friend Class LevenMarqOptim
         ' results are shown.
         If LensDrawnFlag = 1 Then LensDrawG.Enabled = True
         Call Activate()
+        g.Dispose()
+        drawFont.Dispose()
+        drawBrush.Dispose()
 
     End Sub
 End Class
