@@ -120,6 +120,8 @@ Partial Friend Class LevenMarqOptim
 			CloseButton.Enabled = True
 			CloseButton.Focus()
 			Cursor.Current = Cursors.Default
+			If LensDrawnFlag = 1 Then LensDrawG.Enabled = True
+			zzCG.Dispose() : zzfont.Dispose() : zzBrush.Dispose()
             Exit Sub
         End If
 
@@ -229,9 +231,9 @@ Partial Friend Class LevenMarqOptim
 			'**************GEを外して、FMTを計算 ==========
             LdistV = getFunct(GeC, 0)      ' EscFct外したFMT Local Solution evaluated by FMT LocalDFMT'-------allow as local Opt solution
             If Language = "ENG" Then
-                MessageLabel(1, "Exec  ... Current Local FMT" + DlsFMT.ToString("0.000E00") + " ")
+                MessageLabel(1, "Exec  ... Current Local FMT" + LdistV.ToString("0.000E00") + " ")
             Else
-                MessageLabel(1, "実行中... 現在の局所FMT" + DlsFMT.ToString("0.000E00") + " ")
+                MessageLabel(1, "実行中... 現在の局所FMT" + LdistV.ToString("0.000E00") + " ")
             End If
 
 			rmsD = 0.0#
@@ -467,7 +469,7 @@ Partial Friend Class LevenMarqOptim
 		End If
 
 		s = s + OpeStartFmt.ToString("0.00000E+00") + vbNewLine
-		s = s + DlsFMT.ToString("0.00000E+00") + vbNewLine
+		s = s + OpeEndFmt.ToString("0.00000E+00") + vbNewLine
 
 		zzCG.DrawString(s, zzfont, Brushes.Black, zzPosX, zzPosY)
 
@@ -485,6 +487,7 @@ Partial Friend Class LevenMarqOptim
 			LensDrawG.Enabled = True
 		End If
 		Me.Activate()			'念のため
+		zzCG.Dispose() : zzfont.Dispose() : zzBrush.Dispose()
 
 	End Sub
 
