@@ -127,6 +127,10 @@ Partial Friend Class LevenMarqOptim
             End If
             CloseButton.Enabled = True
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            If ComAnalysis.LensDrawnFlag = 1 Then LensDrawG.Enabled = True
+            OptimhyoujiGraphics.Dispose()
+            HyoujiStringFont.Dispose()
+            foreBrush.Dispose()
             Exit Sub
         End If
         '-----------------LeveMarq FITTING----------------------------------
@@ -139,6 +143,7 @@ Partial Friend Class LevenMarqOptim
         Next i
 
         OptimizeCom.DlsFMT = NMinterface.getFunct(OptimizeCom.GeC, 0)
+        dlsFMTstart = OptimizeCom.DlsFMT
         ' Each run starts H and W again from EscapeHsV and EscapeWsV. The loop then multiplies
         ' them by EscHscaleV and EscWscaleV.
         ComAnalysis.EscapeHV = ComAnalysis.EscapeHsV
@@ -187,7 +192,7 @@ Partial Friend Class LevenMarqOptim
                     MsgBox("中止ボタンで終了しました", MsgBoxStyle.OkOnly, DEFINI.AppName)
                 End If
 
-                OptimizeCom.Noperand = OptimizeCom.Noperand - 1
+                ComAnalysis.InterruptQuit = 0
                 CloseButton.Enabled = True
                 Exit For
             End If
@@ -203,7 +208,7 @@ Partial Friend Class LevenMarqOptim
                 Else
                     MsgBox("中止ボタンで終了しました", MsgBoxStyle.OkOnly, DEFINI.AppName)
                 End If
-                OptimizeCom.Noperand = OptimizeCom.Noperand - 1
+                ComAnalysis.InterruptQuit = 0
                 CloseButton.Enabled = True
                 Exit For
             End If
@@ -223,7 +228,7 @@ Partial Friend Class LevenMarqOptim
             message1 = message1 + RSet(ComAnalysis.EscapeHV.ToString("0.000E00"), 12) & RSet(ComAnalysis.EscapeWV.ToString("0.000E00"), 12)
             message1 = message1 & RSet(EscFMT0.ToString("0.000E00"), 12)
             message1 = message1 & RSet(OptimizeCom.EscFMT.ToString("0.000E00"), 12) & RSet(Piyo2.ToString("0.000E00"), 12)
-            ' dlsFMTstart starts as OpeStartFmt, the merit before the first fit, not DlsFMT. After
+            ' dlsFMTstart starts as DlsFMT, the merit of the local solution after the first fit. After
             ' each improving try it drops to that try's Piyo2, so every later try must beat the
             ' best value found so far.
             If Piyo2 < dlsFMTstart Then
@@ -346,6 +351,9 @@ Partial Friend Class LevenMarqOptim
         If ComAnalysis.LensDrawnFlag = 1 Then
             LensDrawG.Enabled = True
         End If
+        OptimhyoujiGraphics.Dispose()
+        HyoujiStringFont.Dispose()
+        foreBrush.Dispose()
         Me.Activate()
     End Sub
     ''' <summary>
@@ -438,6 +446,7 @@ Partial Friend Class LevenMarqOptim
             ComAnalysis.InterruptQuit = 0
             Call NMinterface.getFunct(Variable, 1)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            If ComAnalysis.LensDrawnFlag = 1 Then LensDrawG.Enabled = True
             Me.Close()
         Else
             '最小化最適化によって収斂された変数の値をVariabX()に移す
@@ -538,6 +547,9 @@ Partial Friend Class LevenMarqOptim
                 Me.Activate()
             End If
         End If
+        OptimhyoujiGraphics.Dispose()
+        HyoujiStringFont.Dispose()
+        foreBrush.Dispose()
     End Sub
 
 End Class
