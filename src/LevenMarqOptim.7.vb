@@ -85,6 +85,9 @@ Partial Friend Class LevenMarqOptim
             CloseButton.Visible = True
             LMexeButton.Visible = True
             EscButton.Visible = False
+            fnt1.Dispose()
+            bR.Dispose()
+            g1.Dispose()
             Exit Sub
         End If
 
@@ -102,6 +105,9 @@ Partial Friend Class LevenMarqOptim
             FinishMessage = Err.Description
             MessageLabel(2, Err.Description)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            fnt1.Dispose()
+            bR.Dispose()
+            g1.Dispose()
             Exit Sub
         End If
 
@@ -186,6 +192,9 @@ Partial Friend Class LevenMarqOptim
         If LensDrawnFlag = 1 Then LensDrawG.Enabled = True '描画中のレンズ図の無効化を解除
 
         Me.Activate()
+        fnt1.Dispose()
+        bR.Dispose()
+        g1.Dispose()
 
     End Sub
 
