@@ -106,6 +106,26 @@ Partial Friend Class LevenMarqOptim
         End If
         EscapeWsBox.Text = VB6.Format(EscapeWsBox.Text, "@@@@@@@@@@@@@@@@")
 
+        TempX = ComAnalysis.EscHscaleV
+        If TempX = 0 Then
+            EscHscaleBox.Text = VB6.Format(TempX, "0.000000")
+        ElseIf (System.Math.Abs(TempX) >= 100000) Or (System.Math.Abs(TempX) < 0.00001) Then
+            EscHscaleBox.Text = VB6.Format(TempX, "0.000000E+00")
+        Else
+            EscHscaleBox.Text = VB6.Format(TempX, "0.000000")
+        End If
+        EscHscaleBox.Text = VB6.Format(EscHscaleBox.Text, "@@@@@@@@@@@@@@@@")
+
+        TempX = ComAnalysis.EscWscaleV
+        If TempX = 0 Then
+            EscWscaleBox.Text = VB6.Format(TempX, "0.000000")
+        ElseIf (System.Math.Abs(TempX) >= 100000) Or (System.Math.Abs(TempX) < 0.00001) Then
+            EscWscaleBox.Text = VB6.Format(TempX, "0.000000E+00")
+        Else
+            EscWscaleBox.Text = VB6.Format(TempX, "0.000000")
+        End If
+        EscWscaleBox.Text = VB6.Format(EscWscaleBox.Text, "@@@@@@@@@@@@@@@@")
+
         TempX = ComAnalysis.EscapeDtTV
         If TempX = 0 Then
             EscapeDtTBox.Text = VB6.Format(TempX, "0.000000")
