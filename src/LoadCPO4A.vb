@@ -3,7 +3,7 @@ Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
 Public Class LoadCPO4A
 	Inherits System.Windows.Forms.Form
-    Private Sub InnerOK(ByVal NonFlag As Short)
+    Private Sub InnerOK(ByRef NonFlag As Short)
         NonFlag = 0
 
         ' File number 5 is reused for every file here, so each file must be closed before the next
@@ -80,7 +80,7 @@ Public Class LoadCPO4A
             Xi = Val(BDATA)
             ComAnalysis.nextString(ADATA, BDATA)
             ComAnalysis.nextString(ADATA, BDATA)
-            Dstep(INo) = Val(yy)
+            Dstep(INo) = Val(BDATA)
         Next INo
         FileClose(5)
 
@@ -98,10 +98,10 @@ Public Class LoadCPO4A
         ' The step range always spans five extra steps on each side of 0 to NstepV.
         SstepV = -5
         BDATA = VB6.Format(SstepV, "###0")
-        Sstep.Text = VB6.Format(Sstep.Text, "@@@@@")
+        Sstep.Text = VB6.Format(BDATA, "@@@@@")
         EstepV = NstepV + 5
         BDATA = VB6.Format(EstepV, "###0")
-        Estep.Text = VB6.Format(Estep.Text, "@@@@@")
+        Estep.Text = VB6.Format(BDATA, "@@@@@")
         ' A return value of 2 means Cancel was pressed.
         iO = MsgBox("セットされたデータを確認して下さい", MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, "ｲﾝﾅｰﾌｫｰｶｽｽﾞｰﾑ")
         If iO = 2 Then NonFlag = 1
@@ -130,6 +130,9 @@ Public Class LoadCPO4A
         Else
 
         End If
+        fn.Dispose()
+        sb.Dispose()
+        yy.Dispose()
     End Sub
     Private Sub VariOK(ByVal NonFlag As Short)
         Dim Temp, Ei, Yi As Integer
@@ -169,7 +172,7 @@ Public Class LoadCPO4A
         End If
         If NonFlag <> 0 Then
             MsgBox("不適切な面番号があります", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "カム計算データ作成")
-            BariType.Text = BariType.SelectedItem
+            BariType.Text = BariType.Items(0)
             BariType.ForeColor = System.Drawing.Color.Black
             CamTypeV = 0
             Th1.Focus()
@@ -212,10 +215,10 @@ Public Class LoadCPO4A
         Nstep.Text = VB6.Format(BDATA, "@@@@@")
         SstepV = -5
         BDATA = VB6.Format(SstepV, "###0")
-        Sstep.Text = VB6.Format(Sstep.Text, "@@@@@")
+        Sstep.Text = VB6.Format(BDATA, "@@@@@")
         EstepV = NstepV + 5
         BDATA = VB6.Format(EstepV, "###0")
-        Estep.Text = VB6.Format(Estep.Text, "@@@@@")
+        Estep.Text = VB6.Format(BDATA, "@@@@@")
         iO = MsgBox("カム外径などセットされたデータを確認して下さい", MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, "4群無限保存ﾊﾞﾘ使用ｽﾞｰﾑ")
         If iO = 2 Then NonFlag = 1
         Exit Sub
@@ -304,26 +307,6 @@ Public Class LoadCPO4A
         YsaidaiJissunV = 0.0#
         CamOut.YsaidaiJissun.Text = "          0.0"
 
-        If InnerFlag = 1 Then
-
-            SetDefocus()
-
-        Else
-
-            If ShiftMode = 0 Then
-                ' Each step adds the increment to the running shift, so Dstep(n) = PreDefocus + (n
-                ' - Sstep + 1) × increment. With 0.01, 0.002 and a start at -5, steps -5 and -4
-                ' get 0.012 and 0.014. PreDefocusV is left at the last step's value.
-                For INo = SstepV To EstepV
-                    PreDefocusV = PreDefocusV + CamDefocusV
-                    Dstep(INo) = PreDefocusV
-                Next
-            ElseIf ShiftMode = 1 Then
-                SetDefocus()
-            End If
-
-        End If
-
         If InnerFlag = 0 Then
             If CamTypeV = 0 Then
                 ' The bounds -10 to 1450 cover every step index the dialog accepts (-5 to 1445)
@@ -339,6 +322,27 @@ Public Class LoadCPO4A
                 ' so the three offsets sum to zero. With A 0.3 and C -0.5, B is 0.2.
                 Bstep(INo) = -Cstep(INo) - Astep(INo)
             Next INo
+        End If
+
+        If InnerFlag = 1 Then
+
+            SetDefocus()
+
+        Else
+
+            If ShiftMode = 0 Then
+                ' Each step adds the increment to the running shift, so Dstep(n) = PreDefocus + (n
+                ' - Sstep + 1) × increment. With 0.01, 0.002 and a start at -5, steps -5 and -4
+                ' get 0.012 and 0.014. PreDefocusV is left at the last step's value.
+                PreDefocusV = Val(PreDefocus.Text)
+                For INo = SstepV To EstepV
+                    PreDefocusV = PreDefocusV + CamDefocusV
+                    Dstep(INo) = PreDefocusV
+                Next
+            ElseIf ShiftMode = 1 Then
+                SetDefocus()
+            End If
+
         End If
 
         Me.Hide() : CamOut.Show()
@@ -777,6 +781,7 @@ Public Class LoadCPO4A
             Call InpFloat(CamDefocus, 12, kb, 1)
             KeyAscii = 0
         End If
+        If KeyAscii = 0 Then eventArgs.Handled = True
     End Sub
     Private Sub CamDefocus_LostFocus(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CamDefocus.LostFocus
         Dim yy1, yy2, yy3 As String
@@ -1034,6 +1039,7 @@ Public Class LoadCPO4A
             Call InpFloat(PreDefocus, 12, kb, 1)
             KeyAscii = 0
         End If
+        If KeyAscii = 0 Then eventArgs.Handled = True
     End Sub
     Private Sub PreDefocus_LostFocus(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles PreDefocus.LostFocus
         Dim yy1, yy2, yy3 As String
@@ -1095,6 +1101,7 @@ Public Class LoadCPO4A
             Call InpFloat(Text2, 12, kb, 1)
             KeyAscii = 0
         End If
+        If KeyAscii = 0 Then eventArgs.Handled = True
     End Sub
     Private Sub Text2_LostFocus(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text2.LostFocus
         Dim yy1, yy2, yy3 As String
