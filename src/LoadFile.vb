@@ -62,11 +62,15 @@ Friend Class LoadFile
                     Dir1.Path = DEFINI.DefaultDataPath & "\Lens"
                 End If
 
-                Drive1.Drive = Dir1.Path
+                tmpName = Dir1.Path
+                Drive1.Drive = tmpName
+                Dir1.Path = tmpName
                 FileMei.Text = "*.*"
-                FilePattern.Items.Add("*.*")
-                FilePattern.Items.Add("*.miviro")
-                FilePattern.Items.Add("*.txt")
+                If DEFINI.AspFileFlag <> 0 Then
+                    FilePattern.Items.Add("*.*")
+                    FilePattern.Items.Add("*.miviro")
+                    FilePattern.Items.Add("*.txt")
+                End If
                 FilePattern.Text = VB6.GetItemString(FilePattern, 0)
                 File1.Pattern = FilePattern.Text
             Else
@@ -86,14 +90,16 @@ Friend Class LoadFile
                 Next
 
                 FileMei.Text = "*.miviro"
-                FilePattern.Items.Add("*.*")
-                FilePattern.Items.Add("*.miviro")
-                FilePattern.Items.Add("*.txt")
+                If DEFINI.AspFileFlag <> 0 Then
+                    FilePattern.Items.Add("*.*")
+                    FilePattern.Items.Add("*.miviro")
+                    FilePattern.Items.Add("*.txt")
+                End If
                 FilePattern.Text = VB6.GetItemString(FilePattern, 0)
                 File1.Pattern = FilePattern.Text
                 File1.Pattern = FilePattern.Text
+                Drive1.Drive = Mid(tmpName, 1, tmpFileNameLen - 1)
                 Dir1.Path = Mid(tmpName, 1, tmpFileNameLen - 1)
-                Drive1.Drive = Dir1.Path
 
             End If
 
@@ -106,7 +112,9 @@ Friend Class LoadFile
                     Dir1.Path = DEFINI.DefaultDataPath & "\Lens"
                 End If
 
-                Drive1.Drive = Dir1.Path
+                tmpName = Dir1.Path
+                Drive1.Drive = tmpName
+                Dir1.Path = tmpName
                 FileMei.Text = "*.miviro"
             Else
                 tmpName = DEFINI.LensDataFile
@@ -124,19 +132,21 @@ Friend Class LoadFile
                 FileMei.Text = Mid(tmpName, tmpFileNameLen, kk)
                 FilePattern.Text = "*.*"
                 File1.Pattern = FilePattern.Text
+                Drive1.Drive = Mid(tmpName, 1, tmpFileNameLen - 1)
                 Dir1.Path = Mid(tmpName, 1, tmpFileNameLen - 1)
-                Drive1.Drive = Dir1.Path
             End If
 
         ElseIf DEFINI.FileIO = -11 Then
             ' Overwrite mode fixes the target to CurDataFile, so OutputOpen joins this name to
-            ' whatever folder Dir1 already shows.
+            ' the folder Dir1 shows, which is set to CurDataDir here.
             Drive1.Enabled = False
             Dir1.Enabled = False
             FilePattern.Enabled = False
             File1.Enabled = False
             FileMei.Text = DEFINI.CurDataFile
             FileMei.Enabled = False
+            Drive1.Drive = DEFINI.CurDataDir
+            Dir1.Path = DEFINI.CurDataDir
 
         ElseIf DEFINI.FileIO = 0 Then
             Me.Text = "データファイルディレクトリの暗黙値指定"
@@ -262,6 +272,8 @@ ErrorHandler:
 		Dim tempst As String
         Dim errobj As Exception
 
+        m_InputOpened = False
+
         'オープンするレンズファイルの絶対パス
 
         If Strings.Right(Dir1.Path, 1) = "\" Then
@@ -319,6 +331,7 @@ ErrorHandler:
 
         DEFINI.LensDataFile = tempst
 
+        m_InputOpened = True
         DEFINI.DispPxtMain()
 
         DEFINI.RayObjYV = 0
@@ -390,6 +403,7 @@ ErrorHandler:
 ' Puts the main window back into its no-data state. Controls are looked up by name, so renaming
 ' one on the main form breaks these lines.
 ErrLabel1:
+        FileClose(5)
 
         'Data file read error #/File not found/Path not found
         DEFINI.EditOpen = 0
@@ -507,7 +521,7 @@ ErrLabel1:
 
             InputOpen()
 
-            MIVIRO.m_MruList.Add(DEFINI.LensDataFile)
+            If m_InputOpened Then MIVIRO.m_MruList.Add(DEFINI.LensDataFile)
 
         ElseIf DEFINI.FileIO = -1 Then
 
@@ -573,6 +587,13 @@ ErrLabel1:
             Else
                 tempst = Dir1.Path & "\" & FileMei.Text
             End If
+            Try
+                FileOpen(6, tempst, OpenMode.Output)
+            Catch ex As Exception
+                errobj = ex
+                MsgBox("レンズファイルが開けません", MsgBoxStyle.OkOnly, DEFINI.AppName)
+                Exit Sub
+            End Try
         Else
             If Strings.Right(Dir1.Path, 1) = "\" Then
                 tempst = Dir1.Path & FileMei.Text
@@ -586,7 +607,11 @@ ErrLabel1:
 
             If DEFINI.FileIO = -1 Then
                 For i = 0 To File1.Items.Count - 1
-                    FileNamaStr = UCase(Dir1.Path & "\" & File1.Items(i))
+                    If Strings.Right(Dir1.Path, 1) = "\" Then
+                        FileNamaStr = UCase(Dir1.Path & File1.Items(i))
+                    Else
+                        FileNamaStr = UCase(Dir1.Path & "\" & File1.Items(i))
+                    End If
                     If tmp = FileNamaStr Then
                         Result_msg = MsgBox("同じ名前のファイルがあります。" & vbLf & "上書きしていいですか", MsgBoxStyle.OkCancel + MsgBoxStyle.Exclamation + MsgBoxStyle.DefaultButton1)
                         If Result_msg = MsgBoxResult.Cancel Then
@@ -679,6 +704,8 @@ ErrLabel1:
     End Sub
 
 	Private WithEvents m_MruList As MruList
+
+	Private m_InputOpened As Boolean
 
 	Private m_MenuItems As Collection
 
