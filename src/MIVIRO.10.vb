@@ -180,10 +180,12 @@ Partial Friend Class MIVIRO
                         OptimizeCom.OpeType(i) = "RAYCOY " Or OptimizeCom.OpeType(i) = "RAYCOX " Or _
                         OptimizeCom.OpeType(i) = "RAYANY " Or OptimizeCom.OpeType(i) = "RAYANX ") Then
                         ' The delete is blocked when either end of the block falls inside an
-                        ' operand's surface range jsOpe..jeOpe. Example: an operand over 3..6
+                        ' operand's surface range jsOpe..jeOpe, or the block encloses that range.
+                        ' Example: an operand over 3..6
                         ' blocks deleting 5..8, because 5 lies in 3..6.
                         If (OptimizeCom.jsOpe(i) <= iStart And iStart <= OptimizeCom.jeOpe(i)) Or _
-                           (OptimizeCom.jsOpe(i) <= iLast And iLast <= OptimizeCom.jeOpe(i)) Then j = 1
+                           (OptimizeCom.jsOpe(i) <= iLast And iLast <= OptimizeCom.jeOpe(i)) Or _
+                           (iStart <= OptimizeCom.jsOpe(i) And OptimizeCom.jeOpe(i) <= iLast) Then j = 1
                     End If
                     If j Then Exit For
                 Next i
@@ -222,7 +224,7 @@ Partial Friend Class MIVIRO
                 ' The grid stays hidden while InsDel rebuilds the rows.
                 Lens.Visible = False
                 DEFINI.InsDel(-1, ierr)
-                If ierr <> 0 Then Exit Sub 'Error in data insert or delete
+                If ierr <> 0 Then Lens.Visible = True : Lens.Focus() : Exit Sub 'Error in data insert or delete
             End If
             ' This runs whether or not the user confirmed, so a refusal still restores the focus
             ' and the cursor below.

@@ -443,8 +443,9 @@ Partial Friend Class MIVIRO
                     ' without the padding will not match.
                     If (OpeType(k) = "SYSLEN ") Or (OpeType(k) = "RAYLEN ") Or (OpeType(k) = "RAYCOY ") Or (OpeType(k) = "RAYCOX ") Or (OpeType(k) = "RAYANY ") Or (OpeType(k) = "RAYANX ") Then
                         ' And binds tighter than Or here. The operand matches when its surface
-                        ' span jsOpe to jeOpe contains either end of the cut range.
-                        If jsOpe(k) <= i1 And i1 <= jeOpe(k) Or jsOpe(k) <= i2 And i2 <= jeOpe(k) Then
+                        ' span jsOpe to jeOpe contains either end of the cut range, or the cut range
+                        ' encloses that span.
+                        If jsOpe(k) <= i1 And i1 <= jeOpe(k) Or jsOpe(k) <= i2 And i2 <= jeOpe(k) Or i1 <= jsOpe(k) And jeOpe(k) <= i2 Then
                             SameB = 1 : Exit For
                         End If
                     End If
@@ -520,8 +521,9 @@ Partial Friend Class MIVIRO
                 Call InsDel(-1, FunctionReturnValue)
 
                 ' A nonzero return from InsDel ends the routine here, before the grid is
-                ' refreshed.
+                ' refreshed; the grid is shown again first.
                 If FunctionReturnValue <> 0 Then
+                    Lens.Visible = True
                     Exit Sub
                 End If
             End If
