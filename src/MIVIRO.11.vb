@@ -12,7 +12,7 @@ Partial Friend Class MIVIRO
 		Dim String1 As String
 		Dim NothingToDo, SolveFlag As Short
 		Dim Dmy1, j As Short
-		Dim g As System.Drawing.Graphics = Chousei.CreateGraphics()
+		Using g As System.Drawing.Graphics = Chousei.CreateGraphics()
 
 		If Language = "ENG" Then
 			If EditOpen = 0 Then
@@ -56,7 +56,7 @@ Partial Friend Class MIVIRO
 			If iSolvCv(j) <> 0 Or iSolvTh(j) <> 0 Then
 				SolveFlag = 1
 				Exit For
-			ElseIf PickCoef(j, 1) <> 0 Or PickCoef(j, 2) Then
+			ElseIf PickCoef(j, 1) <> 0 Or PickCoef(j, 2) <> 0 Then
 				SolveFlag = 1
 				Exit For
 			End If
@@ -113,6 +113,7 @@ Partial Friend Class MIVIRO
 		' 1 for factor scaling. It must be set before Show.
 		ScaleType = 0
 		Chousei.Show()
+		End Using
 
 	End Sub
 
@@ -165,7 +166,7 @@ Partial Friend Class MIVIRO
 			If iSolvCv(j) <> 0 Or iSolvTh(j) <> 0 Then
 				SolveFlag = 1
 				Exit For
-			ElseIf PickCoef(j, 1) <> 0 Or PickCoef(j, 2) Then
+			ElseIf PickCoef(j, 1) <> 0 Or PickCoef(j, 2) <> 0 Then
 				SolveFlag = 1
 				Exit For
 			End If
@@ -478,7 +479,10 @@ Partial Friend Class MIVIRO
 		Dmy2 = 0
 		' Here the second argument is the abort flag, as NothingToDo is in the scaling handlers.
 		Call ConfirmE(Dmy2, Dmy1)
-		If Dmy1 <> 0 Then Exit Sub
+		If Dmy1 <> 0 Then
+			Lens.Visible = True
+			Exit Sub
+		End If
 
 		TempRow = LDrow
 		TempCol = LDcol
