@@ -208,10 +208,9 @@ EventExitSub:
                 Buntai = 1
                 Exit For
             End If
-            ' With Option Strict Off, PickCoef(N, 2) on its own is true when it is nonzero, so
-            ' both coefficients are tested alike. The loop stops at the first surface that has a
-            ' solve or pick-up.
-            If PickCoef(N, 1) <> 0# Or PickCoef(N, 2) Then
+            ' Both coefficients are compared with zero alike. The loop stops at the first surface
+            ' that has a solve or pick-up.
+            If PickCoef(N, 1) <> 0# Or PickCoef(N, 2) <> 0# Then
                 Buntai = 1
                 Exit For
             End If

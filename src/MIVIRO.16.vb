@@ -59,8 +59,8 @@ Partial Friend Class MIVIRO
         ' coefficient, rejects the whole lens.
         For Krr = 1 To Msurf - 1
             If (iSolvCv(Krr) <> 0) Or (iSolvTh(Krr) <> 0) Then Lrr = 1 : Exit For
-            ' PickCoef(Krr, 2) is tested as a Boolean, so any nonzero value counts as a pickup.
-            If (PickCoef(Krr, 1) <> 0) Or (PickCoef(Krr, 2)) Then Lrr = 1 : Exit For
+            ' PickCoef(Krr, 2) is compared with zero, so any nonzero value counts as a pickup.
+            If (PickCoef(Krr, 1) <> 0) Or (PickCoef(Krr, 2) <> 0) Then Lrr = 1 : Exit For
         Next
         If Language = "ENG" Then
             If Lrr = 1 Then
