@@ -121,11 +121,11 @@ Partial Class MIVIRO
         Dim ErrFlag As Short
         Dim ConfirmMode As Short
 
-        ' MessageForESC records how an edit with pending text was left: 1 Escape, 2 Tab, 4 Right,
-        ' 5 Left, 6 Up, 7 Down.
+        ' MessageForESC records how an edit with pending text was left: 1 Escape, 2 Tab,
+        ' 3 Shift+Tab, 4 Right, 5 Left, 6 Up, 7 Down.
         If e.KeyCode = Keys.Escape And DEFINI.TempText <> "" Then
             ComAnalysis.MessageForESC = 1
-        ElseIf e.KeyCode = Keys.Tab And DEFINI.TempText <> "" Then
+        ElseIf e.KeyCode = Keys.Tab And Not e.Shift And DEFINI.TempText <> "" Then
             ComAnalysis.MessageForESC = 2
             ComAnalysis.EnterKeyFlag = 1
         Else
@@ -133,12 +133,12 @@ Partial Class MIVIRO
                 ' Tab with no pending text clears the current cell instead of recording a code.
                 Lens.CurrentCell = Nothing
             Else
-                If e.KeyCode = (Keys.Tab Or Keys.Shift) And DEFINI.TempText <> "" Then
+                If e.KeyCode = Keys.Tab And e.Shift And DEFINI.TempText <> "" Then
                     ComAnalysis.MessageForESC = 3
                     ComAnalysis.EnterKeyFlag = 1
                     Exit Sub
                 End If
-                If e.KeyCode = (Keys.Tab Or Keys.Shift) And DEFINI.TempText = "" Then
+                If e.KeyCode = Keys.Tab And e.Shift And DEFINI.TempText = "" Then
                     Lens.CurrentCell = Nothing
                 Else
                     ' Arrow keys with pending text only record MessageForESC and EnterKeyFlag,
