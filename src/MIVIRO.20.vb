@@ -287,6 +287,7 @@ Partial Friend Class MIVIRO
         Dim StrTEMP2 As String
         Dim Org1 As System.Drawing.Graphics
         Org1 = OptimHyouji.CreateGraphics
+        Try
 
         If Language = "ENG" Then
             If EditOpen = 0 Then
@@ -394,6 +395,9 @@ Partial Friend Class MIVIRO
             Operands.Owner = Me
         End If
 
+        Finally
+            Org1.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -406,6 +410,7 @@ Partial Friend Class MIVIRO
         Dim Org1 As System.Drawing.Graphics
 
         Org1 = OptimHyouji.CreateGraphics
+        Try
         If Language = "ENG" Then
             If EditOpen = 0 Then
                 MsgBox("Lens data Is Not open.", MsgBoxStyle.Critical, AppName)
@@ -471,6 +476,9 @@ Partial Friend Class MIVIRO
             Variables.Owner = Me
         End If
 
+        Finally
+            Org1.Dispose()
+        End Try
     End Sub
 
 
