@@ -215,6 +215,7 @@ Partial Friend Class MIVIRO
 		Else
 			ParaxialSetup.SemiFieldAngle.Enabled = False
 			ParaxialSetup.ObjectHeight.Enabled = True
+			ParaxialSetup.ObjectNA.Enabled = True
 		End If
         ParaxialSetup.Controls("P_ExitPupil").Enabled = False
         ParaxialSetup.Controls("P_ExitPupil").Enabled = False
