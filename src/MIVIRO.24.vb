@@ -262,17 +262,20 @@ TRCONTI:
         Xdata(5) = 14 : Xdata(6) = 19 : Xdata(7) = 26 : Xdata(8) = 31
         Xdata(9) = 34 : Xdata(10) = 38 : Xdata(11) = 45 : Xdata(12) = 52
         Xdata(13) = 53 : Xdata(14) = 60 : Xdata(15) = 65
-        MsgBox("r11=" & slope(NPARM * 0 + 1) & vbCrLf & "r12= " & slope(NPARM * 0 + 2) & vbCrLf & "r21=" & slope(NPARM * 1 + 1) & vbCrLf & "r22= " & slope(NPARM * 1 + 2) & vbCrLf, MsgBoxStyle.OkOnly, AppName)
 
         FileOpen(9, "c:\MIVIRO\R_data.txt", OpenMode.Input)
-        ' Values read from the file replace the defaults assigned above.
-        Input(9, offsetc) : Input(9, NPARM) : Input(9, DegreeOfFreedom)
-        J = 0
-        While J > DegreeOfFreedom
-            J = J + 1
-            Input(9, slope(J))
-        End While
-        FileClose(9)
+        Try
+            ' Values read from the file replace the defaults assigned above.
+            Input(9, offsetc) : Input(9, NPARM) : Input(9, DegreeOfFreedom)
+            J = 0
+            While J < DegreeOfFreedom
+                J = J + 1
+                Input(9, slope(J))
+            End While
+        Finally
+            FileClose(9)
+        End Try
+        MsgBox("r11=" & slope(NPARM * 0 + 1) & vbCrLf & "r12= " & slope(NPARM * 0 + 2) & vbCrLf & "r21=" & slope(NPARM * 1 + 1) & vbCrLf & "r22= " & slope(NPARM * 1 + 2) & vbCrLf, MsgBoxStyle.OkOnly, AppName)
 
     End Sub
 End Class
