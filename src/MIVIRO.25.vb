@@ -16,8 +16,8 @@ Partial Friend Class MIVIRO
     '        ******************************************************************
     Private Sub SchemeCalcLongAbe()
 
-        ' Set the ray-interface mode temporally for this calculation.
-        tempRayInterFace = 12
+        ' Keep the caller's ray-interface mode; it is restored at the end.
+        tempRayInterFace = RayInterFace
         '
         Dim StartRay, PrevSurf, CurrSurf, NextNext As Short
         ' For 11 field points and every wavelength, this fills PLColor, the chief error codes,
@@ -143,11 +143,11 @@ Partial Friend Class MIVIRO
                     Else
                         TanW1 = 0 * SAY0                                ' 絞りより物体側に斜入射平行光線を入れるケース
                         TanW2 = 0 * SAY0
-
-                        ' Only this non-aiming branch traces here. In the others, IERRAY below
-                        ' still holds the result of the earlier chief trace.
-                        Call TSKEW(WaveIndex, PrevSurf, Y, V, U, TanW1, TanW2, NextNext, CurrSurf)
                     End If
+
+                    ' Every non-aiming branch traces here, so IERRAY below holds the result
+                    ' for the current wavelength.
+                    Call TSKEW(WaveIndex, PrevSurf, Y, V, U, TanW1, TanW2, NextNext, CurrSurf)
                 End If
 
                 '
