@@ -507,7 +507,7 @@ Partial Friend Class MIVIRO
             Rn(TempRow, TempCol - 5) = vvv
             ' A zero or non-numeric entry (Val returns 0) is stored as index 1.0.
             If vvv = 0.0# Then Rn(TempRow, TempCol - 5) = 1.0#
-            Lens.Item(TempCol, TempRow).Value = LenDot6format(vvv)
+            Lens.Item(TempCol, TempRow).Value = LenDot6format(Rn(TempRow, TempCol - 5))
         ElseIf TempCol = 5 + Nwave + 1 Then   'Aperture radii
             vvv = Val(Lens.Item(TempCol, TempRow).Value)
             ' A negative aperture puts back the aperture shown before (Return has already cleared
