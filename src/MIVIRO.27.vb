@@ -96,6 +96,7 @@ Partial Friend Class MIVIRO
                 e.Handled = True
                 ' Clearing TempText marks the edit as finished. Esc can restore the old value only
                 ' while TempText is not empty.
+                Dim SavedText As String = TempText
                 TempText = ""
                 If TempCol = 4 Then
                 ElseIf TempCol = 5 + DEFINI.Nwave + 2 Then 'モノによる、 Option ⑥
@@ -341,17 +342,19 @@ Partial Friend Class MIVIRO
                         ' Val returns 0 for it.
                         If TempNum = 0 Then
                             DEFINI.Rn(TempRow, TempCol - 5) = 1
+                            TempNum = 1
                         End If
                         Lens.Item(TempCol, TempRow).Value = DEFINI.LenDot6format(TempNum)
 
                     ElseIf TempCol = 5 + DEFINI.Nwave + 1 Then '有効半径
                         TempNum = Val(Lens.Item(TempCol, TempRow).Value)
 
-                        ' A negative aperture is rejected and the cell is restored from TempText.
+                        ' A negative aperture is rejected and the cell is restored from the text saved
+                        ' before the edit.
                         ' A zero aperture is accepted and stored in both Uclap and Clap.
                         If TempNum < 0.0 Then
                             MsgBox("有効半径は正値でなければなりません。元に戻します。", MsgBoxStyle.OkOnly, DEFINI.AppName)
-                            Lens.Item(TempCol, TempRow).Value = DEFINI.TempText '記憶してある値（原値）へ戻す  
+                            Lens.Item(TempCol, TempRow).Value = SavedText '記憶してある値（原値）へ戻す  
                             TempText = ""
                             e.Handled = True
                             Exit Sub
@@ -392,17 +395,16 @@ Partial Friend Class MIVIRO
 
                 ElseIf LensOrAsp = 2 Then 'Asphespericの場合...
                     If TempCol = 1 Then
-                        ' In this mode the values are read from the grid's current text, not from
-                        ' the cell value.
-                        DEFINI.Xdata(TempRow) = Val(Lens.Text)
+                        ' In this mode the values are read from the current cell value.
+                        DEFINI.Xdata(TempRow) = Val(Lens.CurrentCell.Value)
 
                     ElseIf TempCol = 2 And DEFINI.AspD3data = 1 Then
-                        DEFINI.Ydata(TempRow) = Val(Lens.Text)
+                        DEFINI.Ydata(TempRow) = Val(Lens.CurrentCell.Value)
 
                     ElseIf TempCol = 2 And AspD3data = 2 Then
-                        DEFINI.Xdatb(TempRow) = Val(Lens.Text)
+                        DEFINI.Xdatb(TempRow) = Val(Lens.CurrentCell.Value)
                     ElseIf TempCol = 3 Then
-                        DEFINI.Ydata(TempRow) = Val(Lens.Text)
+                        DEFINI.Ydata(TempRow) = Val(Lens.CurrentCell.Value)
                     End If
                 End If
 
