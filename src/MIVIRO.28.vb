@@ -45,6 +45,7 @@ Partial Friend Class MIVIRO
         ' Rn(I, 1) is the index after the surface and Rn(I - 1, 1) the index before it, so this
         ' needs a preceding row. When the two indices are equal within 1e-6, the surface has no
         ' refracting power and changing its curvature cannot steer the ray.
+        If I < 1 Then Exit Sub
         If Math.Abs(Rn(I, 1) - Rn(I - 1, 1)) < 0.000001 Then
             If Language = "ENG" Then
                 MsgBox("Front and back refractive index data for this surface are same." & vbCrLf & "CV solve is not available", Microsoft.VisualBasic.MsgBoxStyle.OkOnly, AppName)
