@@ -134,9 +134,9 @@ Partial Friend Class MIVIRO
 			My.Forms.PickUpOption.Label1.Text = "第" & VB6.Format(iPickSurf, "0") & "面のピックアップ指定"
 			My.Forms.PickUpOption.iSurfBox.Text = VB6.Format(VB6.Format(PickRefSurf(iPickSurf, iPickRTG), "0"), "@@@@@")
 		End If
-		' This uses pixel values directly with no twips conversion, unlike the thickness handlers.
+		' Top uses the pixel height directly. ScrWidth holds twips, so it is converted to pixels.
 		My.Forms.PickUpOption.Top = System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height * 0.5
-		My.Forms.PickUpOption.Left = ScrWidth * 0.5
+		My.Forms.PickUpOption.Left = VB6.TwipsToPixelsX(ScrWidth * 0.5)
 		My.Forms.PickUpOption.Show()
 	End Sub
 	
