@@ -154,7 +154,7 @@ Private Sub RayFobOpen()
     RayTraceDialog.Controls.Item("RayObjZ").Text = VB6.Format(VB6.Format(RayObjZV, "0.00000"), "@@@@@@@@@@@@@@@@")
     RayTraceDialog.Controls.Item("RefSurfNbr").Visible = False
     RayTraceDialog.Controls.Item("RayRefY").Text = VB6.Format(VB6.Format(RayRefYV, "0.00000"), "@@@@@@@@@@@@@@@@")
-    RayTraceDialog.Controls.Item("RayRefX").Text = VB6.Format(VB6.Format(RayObjXV, "0.00000"), "@@@@@@@@@@@@@@@@")
+    RayTraceDialog.Controls.Item("RayRefX").Text = VB6.Format(VB6.Format(RayRefXV, "0.00000"), "@@@@@@@@@@@@@@@@")
     RayTraceDialog.Controls.Item("WaveNbr").Visible = False             ' 高度の単位
     ' An object at infinity has no usable Z position.
     If Th(0) > FinInf Then RayTraceDialog.Controls.Item("RayObjZ").Visible = False
