@@ -136,6 +136,14 @@ Partial Friend Class MIVIRO
         End If
 
         iSur = Lens.CurrentCell.RowIndex
+        If iSur < 1 Then
+            If ComAnalysis.Language = "ENG" Then
+                VB.MsgBox("Invalid surface number.", MsgBoxStyle.Critical, DEFINI.AppName)
+            Else
+                VB.MsgBox("面番号が不適切です", MsgBoxStyle.Critical, DEFINI.AppName)
+            End If
+            Exit Sub
+        End If
         ' A nonzero pickup coefficient in column 1 means the radius is picked up; pickup and solve
         ' cannot both drive the same value.
         If ComAnalysis.PickCoef(iSur, 1) <> 0.0 Then
@@ -456,6 +464,7 @@ Partial Friend Class MIVIRO
         DEFINI.TempText = ""
         Exit Sub
 Err10:
+        FileSystem.FileClose(5)
         InpDirectErr = 1
 
     End Sub
