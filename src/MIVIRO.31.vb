@@ -290,10 +290,10 @@ Partial Friend Class MIVIRO
         If Icontinu <> 0 Then Exit Sub
 
         Me.Enabled = False
-        LevenMarqOptim.Top = Top + OutPY
-        LevenMarqOptim.Left = Left + OutPX
-        LevenMarqOptim.Width = 600
-        LevenMarqOptim.Height = 400
+        VigSet.Top = Top + OutPY
+        VigSet.Left = Left + OutPX
+        VigSet.Width = 600
+        VigSet.Height = 400
 
         DLSflag = 1 : GEflag = 0
         VigSet.Show()
