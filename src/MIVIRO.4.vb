@@ -369,7 +369,7 @@ Partial Friend Class MIVIRO
         RayTraceDialog.Controls("RayObjY").Text = VB6.Format(VB6.Format(RayObjYV, "0.00000"), "@@@@@@@@@@@@@@@@")
         RayTraceDialog.Controls("RayObjX").Text = VB6.Format(VB6.Format(RayObjXV, "0.00000"), "@@@@@@@@@@@@@@@@")
         RayTraceDialog.Controls("RayObjZ").Text = VB6.Format(VB6.Format(RayObjZV, "0.00000"), "@@@@@@@@@@@@@@@@")
-        RayTraceDialog.Controls("RefSurfNbr").Text = VB6.Format(VB6.Format(RefSurfNbrV, "1"), "@@@@@")
+        RayTraceDialog.Controls("RefSurfNbr").Text = VB6.Format(VB6.Format(RefSurfNbrV, "0"), "@@@@@")
         RayTraceDialog.Controls("RayRefY").Text = VB6.Format(VB6.Format(RayRefYV, "0.00000"), "@@@@@@@@@@@@@@@@")
         RayTraceDialog.Controls("RayRefX").Text = VB6.Format(VB6.Format(RayRefXV, "0.00000"), "@@@@@@@@@@@@@@@@")
         RayTraceDialog.Controls("WaveNbr").Text = VB6.Format(VB6.Format(WaveNbrV, "####"), "@@@@@")
