@@ -78,6 +78,22 @@ Public Class FilesTests
         CloseEditor()
     End Sub
 
+    ''' <summary>Save writes the lens again when its file was removed after it was opened.</summary>
+    <Fact>
+    Public Sub SaveWritesTheLensWhenItsFileIsGone()
+        Dim main = Ui.MainForm
+        Dim file = Path.Combine(Path.GetTempPath(), "files-gone.miviro")
+        IO.File.Copy("Lenses/files-triplet.miviro", file, True)
+        Ui.OpenLens(file)
+        IO.File.Delete(file)
+        Dim from = Ui.Messages.Count
+        Ui.Run(Sub() main.Menu_Wsave(4).PerformClick())
+        Assert.Equal("", Said(from))
+        Assert.True(IO.File.Exists(file))
+        Assert.StartsWith("RTG  3  -20.25   1  F2", IO.File.ReadAllLines(file)(11))
+        CloseEditor()
+    End Sub
+
     <Fact>
     Public Sub NewLensMakesAnEmptyLensWithinTheTrialLimit()
         Dim main = Ui.MainForm
