@@ -154,6 +154,43 @@ Public Class OptimisationTests
         Assert.True(Ui.Run(Function() main.Enabled))
     End Sub
 
+    ''' <summary>An upper bound that the lens already meets does not pull DLS away from the EFL target.</summary>
+    <Fact>
+    Public Sub DlsIgnoresAnUpperBoundAlreadyMet()
+        Dim main = Ui.MainForm
+        OpenLens("optim-singlet-efl.miviro")
+        Ui.Run(Sub() main.MenuOperands.PerformClick())
+        Dim o = Dialog(Of Global.MIVIRO.Operands)()
+        Ui.Run(Sub()
+                   o.OpeTypComboBox.SelectedIndex = 0 ' SYSEFL
+                   o.OpeTgtModeComboBox.SelectedIndex = 1 ' HIB
+                   o.OpeTargetBox.Text = "120"
+                   o.AddButton.PerformClick()
+                   o.CloseButton.PerformClick()
+               End Sub)
+        Assert.Equal({"TGT", "HIB"}, Ui.Run(Function() {OpeTgtMode(1), OpeTgtMode(2)}))
+        Ui.Run(Sub() main.MenuDlsOptim.PerformClick())
+        Dim l = Dialog(Of Global.MIVIRO.LevenMarqOptim)()
+        Ui.Run(Sub() l.LMexeButton.PerformClick())
+        Assert.Equal(100.0, ThickLensEfl(Ui.Run(Function() cv(1)), Ui.Run(Function() cv(2))), 4)
+        Ui.Run(Sub() l.CloseButton.PerformClick())
+    End Sub
+
+    ''' <summary>Stopping a DLS run closes the dialog and gives the main window back.</summary>
+    <Fact>
+    Public Sub DlsStoppedGivesTheMainWindowBack()
+        Dim main = Ui.MainForm
+        OpenLens("optim-singlet-efl.miviro")
+        Ui.Run(Sub() main.MenuDlsOptim.PerformClick())
+        Dim l = Dialog(Of Global.MIVIRO.LevenMarqOptim)()
+        Ui.Run(Sub()
+                   AddHandler l.Label_msg.TextChanged, Sub() If l.Label_msg.Text.StartsWith("Exec  ... (DLS# 2 ") Then l.EscButton.PerformClick()
+                   l.LMexeButton.PerformClick()
+               End Sub)
+        Assert.True(Ui.Run(Function() l.IsDisposed))
+        Assert.True(Ui.Run(Function() main.Enabled))
+    End Sub
+
     ''' <summary>A refused DLS entry gives the dialog back, so the corrected value can be run.</summary>
     <Fact>
     Public Sub DlsEntryRefusedGivesTheDialogBack()
