@@ -147,6 +147,23 @@ Public Class EvaluationTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub EvaluationDialogRefusesAFrequencyIntervalTooFineForTwentySteps()
+        Ui.OpenLens("Lenses/eval-slow.miviro")
+        Dim seen = Ui.Messages.Count
+        Try
+            ' 60 / 0.001 steps: far over the limit of 20, and over what a Short holds.
+            Evaluate(Ui.MainForm.MultiMTF, Sub(d)
+                                               d.Num2Box.Text = "60"
+                                               d.Num3Box.Text = "0.001"
+                                           End Sub)
+            Assert.StartsWith("Arrange the 'Max Frequency' or 'Frequency Interval'", Ui.Messages.Skip(seen).Single())
+            Assert.True(Ui.Run(Function() Dialog.Visible))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
     ''' <summary>An Evaluate menu item, its dialog filled in, then Execute.</summary>
     Private Shared Sub Evaluate(ByVal item As ToolStripMenuItem, ByVal fill As Action(Of Global.MIVIRO.RayEval1))
         Ui.Run(Sub() item.PerformClick())
