@@ -148,6 +148,32 @@ Public Class GraphsTests
     End Sub
 
     <Fact>
+    Public Sub RayFanOfOneRayTracesTheRayAtTheUpperLimit()
+        Dim main = Ui.MainForm
+        ' Lenses/listings-singlet.miviro: R1 50, t 6, n 1.5168, R2 -80, image 55 behind, stop at
+        ' surface 1 of radius 5, object at infinity. Ray Fan Numeric Analysis on axis with one ray in
+        ' each fan: the Y ray is the one at the upper limit 0.5 (y = 2.5), the X ray at 0.8 (x = 4).
+        Ui.OpenLens("Lenses/listings-singlet.miviro")
+        Ui.Dialogs.Enqueue(Sub(listing) listing.Close())
+        Ui.Run(Sub() main.RayAbeForObj.PerformClick())
+        Ui.Run(Sub()
+                   Dim d = F.Forms.RayEval2
+                   d.RayObjY(0).Text = "0"
+                   d.RayYloBox.Text = "-0.5" : d.RayYupBox.Text = "0.5" : d.RayYNbrBox.Text = "1"
+                   d.RayXloBox.Text = "0" : d.RayXupBox.Text = "0.8" : d.RayXNbrBox.Text = "1"
+                   d.ExeButton.PerformClick()
+                   d.CloseButton.PerformClick()
+               End Sub)
+        Dim singlet = {{50.0, 6.0, 1.5168}, {-80.0, 55.0, 1.0}, {0, 0, 1.0}}
+        Ui.Run(Sub()
+                   Assert.Equal(0.5, YFanYreL(1))
+                   Assert.Equal(Trace(singlet, 2.5, 0)(2), YFanDY(0, 1, 1), 0.000001)
+                   Assert.Equal(0.8, XFanXreL(1))
+                   Assert.Equal(Trace(singlet, 4.0, 0)(2), XFanDX(0, 1, 1), 0.000001)
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DistortionOfAFrontStopSingletIsBarrelOfTheTracedSize()
         Dim main = Ui.MainForm
         ' Lenses/graphs-landscape.miviro: stop (surface 1), 15 in front of a plano-convex singlet
