@@ -105,6 +105,27 @@ Public Class GraphsTests
     End Sub
 
     <Fact>
+    Public Sub DrawnRaysSetupTakesAFiveDigitRayCount()
+        Dim main = Ui.MainForm
+        Ui.OpenLens("Lenses/cooke.miviro")
+        Dim rays = Ui.Run(Function() CType(DrawRaysNbrV.Clone(), Short()))
+        Try
+            ' Edit › Drawn Rays: 40000 rays in the first row, which its five characters allow.
+            Ui.Run(Sub()
+                       main.DrawCondition.PerformClick()
+                       F.Forms.LensDrawCondition.DrawRaysNbr(1).Text = "40000"
+                       F.Forms.LensDrawCondition.UpdateButton.PerformClick()
+                   End Sub)
+            Assert.Equal(Short.MaxValue, Ui.Run(Function() DrawRaysNbrV(1)))
+        Finally
+            Ui.Run(Sub()
+                       If Application.OpenForms.OfType(Of Global.MIVIRO.LensDrawCondition)().Any() Then F.Forms.LensDrawCondition.Close()
+                       Array.Copy(rays, DrawRaysNbrV, DrawRaysNbrV.Length)
+                   End Sub)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RayFanValuesEqualTheTracedTransverseErrors()
         Dim main = Ui.MainForm
         Ui.OpenLens("Lenses/cooke.miviro")
