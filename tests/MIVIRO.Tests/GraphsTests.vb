@@ -218,6 +218,29 @@ Public Class GraphsTests
                End Sub)
     End Sub
 
+    ''' <summary>
+    ''' Report A's lateral colour with telecentric incidence and no ray aiming: the chief ray of each
+    ''' wavelength is traced, so the F and C values are their image heights less the d one.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportALateralColourTracesEachWavelength()
+        Dim main = Ui.MainForm
+        ' Lenses/files-singlet.miviro (N-BK7 plano-convex, stop at surface 1, field 5 degrees) with telecentric incidence.
+        Dim copy = Path.Combine(Path.GetTempPath(), "graphs-telecentric.miviro")
+        File.WriteAllLines(copy, File.ReadAllLines("Lenses/files-singlet.miviro").Concat({"Itelecen 1"}))
+        Ui.OpenLens(copy)
+        Ui.Run(Sub() main.Mnu_GraphFanSpd.PerformClick())
+        Settle()
+        Dim image = Function(n As Double) Trace({{51.68, 4.0, n}, {0, 97.362848, 1.0}, {0, 0, 1.0}}, 0, 5)(2)
+        Dim d = image(1.51680010973989)
+        Ui.Run(Sub()
+                   F.Forms.GraphReport.Close()
+                   Assert.Equal(d, PLColor(1, 1), 9)
+                   Assert.Equal(image(1.5223764850741) - d, PLColor(2, 1), 9)
+                   Assert.Equal(image(1.51432242520311) - d, PLColor(3, 1), 9)
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub TrialUserGetsReportAButNoCopiesReportsBOrCOrNewDrawingConditions()
         Dim main = Ui.MainForm
