@@ -592,7 +592,9 @@ Friend Class LensDrawCondition
 			ObjNbr = DrawObjNbrMax
 		End If
 		' Every row is checked before any global is written, so an invalid row leaves them as
-		' they were.
+		' they were. This is the same test as in Load. With RayAiming 1 and Abs(Th(0)) at least
+		' 1E8, the Y field is taken as a fraction of FANG, so the label and this check must change
+		' together.
 		If RayAiming = 1 And System.Math.Abs(Th(0)) >= 100000000.0# Then
 			For I = 1 To ObjNbr
 				If System.Math.Abs(FANG * Val(DrawObjY(I).Text)) >= 90 Then
@@ -617,20 +619,8 @@ Friend Class LensDrawCondition
 			' CShort rounds halves to even, so "2.5" stores 2.
 			DrawRaysNbrV(I) = CShort(System.Math.Min(Val(DrawRaysNbr(I).Text), Short.MaxValue))
 			
-			' This is the same test as in Load. With RayAiming 1 and Abs(Th(0)) at least 1E8, the
-			' Y field is taken as a fraction of FANG, so the label and this check must change
-			' together.
 			If RayAiming = 1 And System.Math.Abs(Th(0)) >= 100000000.0# Then
 				DrawObjY2 = FANG * DrawObjYV(I)
-				If System.Math.Abs(DrawObjY2) >= 90 Then
-					If Language = "ENG" Then
-						MsgBox("Field Angle must be less than 90deg.", MsgBoxStyle.OkOnly, AppName)
-					Else
-						MsgBox("90度以上の角度が指定されました", MsgBoxStyle.OkOnly, AppName)
-					End If
-					DrawObjY(I).Focus()
-					Exit Sub
-				End If
 				' Converts the angle back to a ratio of tangents. FANG 20 and fraction 0.5 give
 				' tan 10° / tan 20° ≈ 0.1763 / 0.3640 ≈ 0.484, not 0.5.
 				DrawObjY2 = System.Math.Tan(DrawObjY2 * 3.14159265358979 / 180) / System.Math.Tan(FANG * 3.14159265358979 / 180)
