@@ -180,9 +180,11 @@ Partial Module NMinterface
                         ComAnalysis.IERRAY(1) = -1
                         ComAnalysis.IERRAY(2) = -1
                     Else
+                        ComAnalysis.tempRayInterFace = ComAnalysis.RayInterFace
                         ComAnalysis.TSKEW_forOptim(iWave, iRay _
                                 , yobj, xobj, zobj _
                                 , lamdaY, xpoint, iState, iFlag)
+                        ComAnalysis.RayInterFace = ComAnalysis.tempRayInterFace
                     End If
 
                     If ComAnalysis.IERRAY(1) = 0 Then
