@@ -34,12 +34,12 @@ Partial Module NMinterface
             SPDXcent(iWave) = 0
         Else
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-            ' 1.0E+15 marks "no counted entries". Leaving here skips the zeroing below, so the
+            ' 1.0E+15 marks "no counted entries". Jumping ahead here skips the zeroing below, so the
             ' marker stays in place.
             SPDR(iWave) = 1.0E+15
             SPDX(iWave) = 1.0E+15
             SPDY(iWave) = 1.0E+15
-            Exit Sub
+            GoTo SlotZero
         End If
 
         SPDR(iWave) = 0
@@ -70,6 +70,7 @@ Partial Module NMinterface
             End If
         End If
 
+SlotZero:
         ' When optimising a single wavelength, its results are copied into slot 0, where the
         ' totals are kept.
         If (iOptWave <> 0) Then
@@ -98,27 +99,31 @@ Partial Module NMinterface
                     SPDXcent(0) = SPDXcent(0) + SPDXcent(J) * WaveWgt(J) / SumWgt
                 Next J
                 SPDY(0) = 0 : SPDX(0) = 0 : SPDR(0) = 0
+                I = 0
                 For J = 1 To Nwave
                     If NSPDtran(J) > 0 Then
+                        I = I + 1
                         SumYtran = 0 : SumXtran = 0
                         For kk = 1 To NSPDsave(J)
                             ' Deviations are taken from the combined centre SPDYcent(0), so shifts
                             ' between the wavelength centres add to the spread.
                             If SPDtran(kk, J) = 0 Then SumYtran = SumYtran + ((SPDYsave(kk, J) + ChiefMemory(1)) - SPDYcent(0)) ^ 2 : SumXtran = SumXtran + (SPDXsave(kk, J)) ^ 2
                         Next kk
-                    End If
 
-                    'just do the variance in x and y separately.
-                    SPDY(J) = SumYtran / NSPDtran(J)
-                    SPDX(J) = SumXtran / NSPDtran(J)
-                    SPDY(0) = SPDY(0) + SPDY(J) * WaveWgt(J) / SumWgt
-                    SPDX(0) = SPDX(0) + SPDX(J) * WaveWgt(J) / SumWgt
+                        'just do the variance in x and y separately.
+                        SPDY(J) = SumYtran / NSPDtran(J)
+                        SPDX(J) = SumXtran / NSPDtran(J)
+                        SPDY(0) = SPDY(0) + SPDY(J) * WaveWgt(J) / SumWgt
+                        SPDX(0) = SPDX(0) + SPDX(J) * WaveWgt(J) / SumWgt
+                    End If
                 Next J
                 ' The root is taken after the weighted sum, so this is the RMS of the weighted
                 ' mean variance.
                 SPDY(0) = Math.Sqrt(SPDY(0))
                 SPDX(0) = Math.Sqrt(SPDX(0))
                 SPDR(0) = Math.Sqrt(SPDY(0) ^ 2 + SPDX(0) ^ 2)
+                ' With no counted entries in any wavelength, slot 0 takes the 1.0E+15 marker too.
+                If I = 0 Then SPDR(0) = 1.0E+15 : SPDX(0) = 1.0E+15 : SPDY(0) = 1.0E+15
             End If
         End If
     End Sub
