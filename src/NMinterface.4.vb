@@ -309,10 +309,10 @@ Partial Module NMinterface
                 ElseIf ComAnalysis.IERRAY(1) <> 0 Then
                     ElementV = 1.0E+15
                 Else
-                    ' Only the Y term is taken relative to the chief ray. The X term is the ray's
-                    ' own X. With Y 0.3, chief Y 0.1 and X 0.15, the result is Sqrt(0.04 + 0.0225)
+                    ' Both the Y and X terms are taken relative to the chief ray. With Y 0.3, chief
+                    ' Y 0.1, X 0.15 and chief X 0, the result is Sqrt(0.04 + 0.0225)
                     ' = 0.25.
-                    ElementV = (DEFINI.DataMemory(s, 1) - DEFINI.ChiefMemory(1)) ^ 2 + (DEFINI.DataMemory(s, 2)) ^ 2
+                    ElementV = (DEFINI.DataMemory(s, 1) - DEFINI.ChiefMemory(1)) ^ 2 + (DEFINI.DataMemory(s, 2) - DEFINI.ChiefMemory(2)) ^ 2
                     ElementV = Math.Sqrt(ElementV) ';  RD
                 End If
             Case "YFANDY "
@@ -594,8 +594,8 @@ Partial Module NMinterface
                     ' ToString("0.000") uses the current culture, so the decimal separator in the
                     ' message follows the system settings.
                     ComAnalysis.RobustMsg = ComAnalysis.RobustMsg & "(" & ComAnalysis.F1VigYL.ToString("0.000") _
-                         & ", 0.000)、(" & ComAnalysis.F1VigYU.ToString("0.000") & ", 0.000)および"
-                    ComAnalysis.RobustMsg = ComAnalysis.RobustMsg & "(0.000, " & ComAnalysis.F1VigXU.ToString("0.000") & "）."
+                         & ", 0.000), (" & ComAnalysis.F1VigYU.ToString("0.000") & ", 0.000) and "
+                    ComAnalysis.RobustMsg = ComAnalysis.RobustMsg & "(0.000, " & ComAnalysis.F1VigXU.ToString("0.000") & ")."
                 Else
                     ComAnalysis.RobustMsg = "[注] 評価要素ROBUSTに使われている軸外光線の入射座標は、"
                     ComAnalysis.RobustMsg = ComAnalysis.RobustMsg & "(" & ComAnalysis.F1VigYL.ToString("0.000") _
