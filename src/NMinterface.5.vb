@@ -4,8 +4,9 @@ Partial Module NMinterface
 	
 	''' <summary>
 	''' Traces the chief ray and then one skew ray for a field point (RayObjY, RayObjX) and a pupil
-	''' point (RayRefY, RayRefX). iErrFlag ends as 0 on success, 1 when the chief ray trace fails
-	''' and 2 when RayStop reports a failure in Q.
+	''' point (RayRefY, RayRefX). iErrFlag ends as 0 on success, 1 when the chief ray trace fails,
+	''' the field angle reaches 90 degrees or a run-time error occurs, and 2 when RayStop or
+	''' RayStopEP reports a failure in Q.
 	''' </summary>
 	Private Sub OptimRayFuncWide(ByRef TypeW As String, ByRef RayObjY As Object, ByRef RayObjX As Object, ByRef RayRefY As Object, ByRef RayRefX As Object, ByRef iErrFlag As Object)
 		
@@ -90,14 +91,14 @@ Partial Module NMinterface
 			Dim FI As Double
 			FI = FANG * RayObjY
 			' Tan has no finite value at 90 degrees, so the sub returns before any trace with
-			' iErrFlag still 0.
+			' iErrFlag set to 1.
 			If System.Math.Abs(FI) >= 90.0# Then
 				If Language = "ENG" Then
 					MsgBox("Field Angle must be less than 90Deg.", MsgBoxStyle.OkOnly, AppName)
 				Else
 					MsgBox("90度以上の角度が指定されました", MsgBoxStyle.OkOnly, AppName)
 				End If
-				
+				iErrFlag = 1
 				Exit Sub
 			End If
 			FI = System.Math.Tan(FI * 3.14159265358979 / 180.0#) / System.Math.Tan(FANG * 3.14159265358979 / 180.0#)
@@ -218,6 +219,7 @@ Partial Module NMinterface
 				PPX = PlaneXe - PlaneXeCt
 			Else
 				RayStopEP(FIELDY, FIELDX, PPY, PPX, Q)
+				If Q Then iErrFlag = 2
 			End If
 			
 			
@@ -233,7 +235,7 @@ Partial Module NMinterface
 				Else
 					WW = YcosCen + RayRefYW * (YcosCen - YcosLo)
 				End If
-				If RayRefXV >= 0 Then
+				If RayRefXW >= 0 Then
 					WX = XcosCen + RayRefXW * (XcosUp - XcosCen)
 				Else
 					WX = XcosCen + RayRefXW * (XcosCen - XcosLo)
@@ -318,6 +320,8 @@ ERRORJUMP:
 		RayRefYW = RayRefY1
 		RayRefXW = RayRefX1
 		
+		CaObOffFlag = 0
+		iErrFlag = 1
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		
 	End Sub
@@ -517,6 +521,8 @@ ERRORJUMP:
 		RayRefYV = RayRefY1
 		RayRefXV = RayRefX1
 		
+		CaObOffFlag = 0
+		iErrFlag = 1
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		
 	End Sub
