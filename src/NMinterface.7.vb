@@ -83,7 +83,7 @@ Partial Module NMinterface
                     ' 20070621 73行目
                     Zd = FANG * CHIEFy
                     ' The tangent has no value at 90 degrees, so the routine leaves before
-                    ' tracing, with iErrFlag still 0 and every output still at 1.0E+15.
+                    ' tracing, with iErrFlag set to 1 and every output still at 1.0E+15.
                     If Math.Abs(Zd) >= 90 Then
                         ' エラー表示  
                         If Language = "ENG" Then
@@ -91,6 +91,7 @@ Partial Module NMinterface
                         Else
                             MsgBox("90度以上の角度が指定されました", , AppName)
                         End If
+                        iErrFlag = 1
                         Exit Sub
                     End If
                     Zd = System.Math.Tan(Zd * 3.14159265358979 / 180) / System.Math.Tan(FANG * 3.14159265358979 / 180)
