@@ -30,13 +30,14 @@ Partial Module NMinterface
         If RayAiming = 1 And Math.Abs(Th(0)) >= 100000000.0 Then
             dtemp = FANG * RayObjY 'condition:Finite and Object-top telecentric ==>0<=Theta<Pi/2
             ' The tangent diverges at 90 degrees, so the sub returns here before any tracing, with
-            ' iErrFlag and RayInterFace untouched.
+            ' iErrFlag set and RayInterFace untouched.
             If Math.Abs(dtemp) >= 90 Then '90度以上の視野を指定された
                 If Language = "ENG" Then
                     MsgBox("Field Angle must be less than 90deg.", MsgBoxStyle.OkOnly, AppName)
                 Else
                     MsgBox("90度以上の角度が指定されました", MsgBoxStyle.OkOnly, AppName)
                 End If
+                iErrFlag = 1
                 Exit Sub
             End If
             ' Remaps the field fraction to a ratio of tangents so the object height follows the
@@ -109,7 +110,7 @@ Partial Module NMinterface
                 dtemp3 = (dRmyU - dRmyL) / (dPYeLap - 1)
                 doUy = (RmyT - dRYObsv) / (dPYeLap - 1)
                 For mstop = 1 To dPYeLap
-                    YFanYreL(mstop) = 1 - (mstop - 1) * doUy  '相対瞳座標のY成分
+                    YFanYreL(mstop) = RmyT - (mstop - 1) * doUy  '相対瞳座標のY成分
                     dPy = dRmyU - (mstop - 1) * dtemp3
                     dPx = 0
                     mfan = 0
