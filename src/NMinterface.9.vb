@@ -37,7 +37,7 @@ Partial Module NMinterface
 
         ' Only the limits for the chosen fan direction are set. The other direction's limits stay
         ' zero and are never traced.
-        If FANtype = 0 Then
+        If FANtype = 0 Or FANtype = 2 Then
             RayYLo = RayLo
             RayYHi = RayUp
             RayYNbr = RayNbr
