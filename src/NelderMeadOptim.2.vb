@@ -32,7 +32,7 @@ Partial Friend Class NelderMeadOptim
             PrintLine(9, prli)
         End If
         PrintLine(9, Astring)
-        If n <= 0 Then Exit Sub
+        If n <= 0 Then FileClose(9) : Exit Sub
         ' The index is printed once at the start of the line, and then all n values follow on that
         ' same line.
         For j As Short = 1 To n
@@ -44,9 +44,9 @@ Partial Friend Class NelderMeadOptim
             prli = VB6.Format(rx, "####0.000000E+00")
             prli = " " + VB6.Format(prli, "@@@@@@@@@@@@@@@@")
             If j = n Then
-                PrintLine(9, rx)
+                PrintLine(9, prli)
             Else
-                Print(9, rx)
+                Print(9, prli)
             End If
         Next j
         FileClose(9)
@@ -83,21 +83,21 @@ Partial Friend Class NelderMeadOptim
 
         prli = "Minimization1内でSimplexに渡すS(i,j)のマトリックス"
         PrintLine(9, prli)
-        If n <= 0 Then Exit Sub
+        If n <= 0 Then FileClose(9) : Exit Sub
         ' This writes n+1 rows of n values, one row per simplex vertex, matching the shape of p.
         For j As Short = 1 To n + 1
             For jj As Short = 1 To n
                 If jj = 1 Then
-                    rx = j : prli = " " + VB6.Format(VB6.Format(jj, "####0"), "@@@@@")
+                    rx = j : prli = " " + VB6.Format(VB6.Format(j, "####0"), "@@@@@")
                     Print(9, prli)
                 End If
                 rx = s(j, jj)
                 prli = VB6.Format(rx, "####0.000000E+00")
                 prli = " " + VB6.Format(prli, "@@@@@@@@@@@@@@@@")
                 If jj = n Then
-                    PrintLine(9, rx)
+                    PrintLine(9, prli)
                 Else
-                    Print(9, rx)
+                    Print(9, prli)
                 End If
             Next jj
         Next j
@@ -184,8 +184,8 @@ Partial Friend Class NelderMeadOptim
                 Next
             Next
         End If
-        ' The lens drawing window is disabled for the run and re-enabled near the end of the
-        ' successful branch.
+        ' The lens drawing window is disabled for the run and re-enabled near the end of
+        ' either branch.
         If LensDrawnFlag = 1 Then LensDrawG.Enabled = False
         '------------------Min1のサブルーチンを作動しMinをさがし、結果をソート-------------------
 
@@ -203,6 +203,7 @@ Partial Friend Class NelderMeadOptim
             FinishStatus = 2
             FinishMessage = Err.Description
             MessageLabel(2, Err.Description)
+            If LensDrawnFlag = 1 Then LensDrawG.Enabled = True
             Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Else
             sw.Stop()
@@ -259,18 +260,22 @@ Partial Friend Class NelderMeadOptim
                 strYenG = "自動補正実行前の評価関数値="
             End If
             strYenG += OpeStartFmt.ToString("0.00000E+00")
+            OptimHyouji.Hide()
+            OperandOut()
+            OptimHyouji.Show()
+            OptimHyouji.Update()
             ' LXG and LYG are never assigned and stay 0, so the text starts at the top-left of the
             ' result window.
             bmpG.DrawString(strYenG, f1GetFunctG, Brushes.Black, LXG, LYG)
 
-            OptimHyouji.Hide()
-            OperandOut()
-            OptimHyouji.Show()
             MIVIRO.Lens.CurrentCell = MIVIRO.Lens.Item(LDcol, LDrow)
             If LensDrawnFlag = 1 Then LensDrawG.TopMost = True
             If LensDrawnFlag = 1 Then LensDrawG.Enabled = True
             Me.Activate()
         End If
+        bmpG.Dispose()
+        f1GetFunctG.Dispose()
+        dBrushG.Dispose()
 
 
     End Sub
