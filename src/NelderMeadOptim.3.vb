@@ -137,7 +137,12 @@ Partial Friend Class NelderMeadOptim
             FinishStatus = 2
             FinishMessage = Err.Description
             MessageLabel(2, Err.Description)
+            NMexeButton.Visible = True
+            EscButton.Visible = False
+            If LensDrawnFlag = 1 Then LensDrawG.Enabled = True
+            EscapeHVtemp = -1.0#
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            PictRect.Dispose() : Outfont.Dispose() : OutBrush.Dispose()
             Exit Sub
         Else
             For i = 1 To Nvariab
@@ -359,6 +364,17 @@ Partial Friend Class NelderMeadOptim
             EscapeHVtemp = -1.0# ' 元に戻さないとNelder Meadが使えない　2016.1.8
             Me.Controls("NMexeButton").Visible = True
             Me.Controls("EscButton").Visible = False
+            If InterruptQuit = 1 Then
+                NM_sw.Stop()
+                InterruptQuit = 0
+                For i = 1 To Nvariab
+                    VariabX(i) = VXreturn(i)
+                Next i
+                getFunct(VariabX, 1)
+                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                PictRect.Dispose() : Outfont.Dispose() : OutBrush.Dispose()
+                Exit Sub
+            End If
 
             For i = 1 To Nvariab
                 ' The final point is the best one found, not the last point of the loop.
@@ -415,7 +431,12 @@ Partial Friend Class NelderMeadOptim
                 Textout = "自動補正実行前の評価関数値FMT = "
             End If
             Textout &= OpeStartFMT.ToString("0.00000E+00") & vbCrLf
-            Textout &= NmsFMT.ToString("0.00000E+00") & vbCrLf
+            If Language = "ENG" Then
+                Textout &= "FMT(Figure of Merit function) after optimization = "
+            Else
+                Textout &= "自動補正実行後の評価関数値FMT = "
+            End If
+            Textout &= OpeEndFMT.ToString("0.00000E+00") & vbCrLf
             ' MinDX and MinDY are never assigned, so the text starts at 0,0.
             PictRect.DrawString(Textout, Outfont, System.Drawing.Brushes.Black, MinDX, MinDY) '2014.5.23
             OptimHyouji.Hide()
@@ -427,6 +448,7 @@ Partial Friend Class NelderMeadOptim
             If LensDrawnFlag = 1 Then LensDrawG.TopMost = True
             If LensDrawnFlag = 1 Then LensDrawG.Enabled = True '2016.2.4
             Activate() 'ELSフォームをトップに戻す 2014.10.23
+            PictRect.Dispose() : Outfont.Dispose() : OutBrush.Dispose()
             Exit Sub
         End If
 
@@ -455,6 +477,7 @@ Partial Friend Class NelderMeadOptim
         End If
         CloseButton.Enabled = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        PictRect.Dispose() : Outfont.Dispose() : OutBrush.Dispose()
     End Sub
 
     '##### メソッド＝＞CloseButton_Click() ######################################################
