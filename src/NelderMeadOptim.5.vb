@@ -104,7 +104,7 @@ Partial Friend Class NelderMeadOptim
 		End If
 		
 		' The Me.Text and Label_iter.Text set in this block replace the ones chosen by GEflag
-		' above.
+		' above, except in Global Explorer mode.
 		If Language = "ENG" Then
 			MnuClose.Text = "Close"
 			MnuReSet.Text = "Reset"
@@ -112,8 +112,10 @@ Partial Friend Class NelderMeadOptim
 			NMexeButton.Text = "Execute"
 			EscButton.Text = "Cancel"
 			CloseButton.Text = "Close"
-			Me.Text = "Execute Nelder-Mead Simplex"
-			Label_iter.Text = "Max Number for iterrations"
+			If GEflag <> 1 Then
+				Me.Text = "Execute Nelder-Mead Simplex"
+				Label_iter.Text = "Max Number for iterrations"
+			End If
 			ScopeLabel.Text = "[Variable scope for starting point search]"
 			VariScopeLabel.Text = "Fractional scope for non-zero variable "
 			Label2.Text = "(except N1, NV)"
@@ -138,8 +140,10 @@ Partial Friend Class NelderMeadOptim
 			NMexeButton.Text = "実行"
 			EscButton.Text = "中止"
 			CloseButton.Text = "キャンセル"
-			Me.Text = "Simplex自動補正の実行設定"
-			Label_iter.Text = "逐次近似の最大回数"
+			If GEflag <> 1 Then
+				Me.Text = "Simplex自動補正の実行設定"
+				Label_iter.Text = "逐次近似の最大回数"
+			End If
 			ScopeLabel.Text = "[初期探索点は以下の変数域内で、疑似乱数を使って探索されます。]"
 			VariScopeLabel.Text = "現在値が0でない変数の±変数域比率"
 			Label2.Text = "（N1,NV以外）"
