@@ -48,6 +48,9 @@ Partial Friend Class NelderMeadOptim
                 XTem(I) = X(J, I)
             Next
             If Constrain = True Then Constrain_Point(XTem)
+            For I = 1 To N
+                X(J, I) = XTem(I)
+            Next
             y(J) = getFunct(XTem, 0)
         Next J
         Orden(X, y)
@@ -189,6 +192,9 @@ Partial Friend Class NelderMeadOptim
                                 XTem(I) = X(J, I)
                             Next
                             If Constrain = True Then Constrain_Point(XTem)
+                            For I = 1 To N
+                                X(J, I) = XTem(I)
+                            Next
                             y(J) = getFunct(XTem, 0)
                         Next
                     End If
@@ -211,6 +217,9 @@ Partial Friend Class NelderMeadOptim
                                 XTem(I) = X(J, I)
                             Next
                             If Constrain = True Then Constrain_Point(XTem)
+                            For I = 1 To N
+                                X(J, I) = XTem(I)
+                            Next
                             y(J) = getFunct(XTem, 0)
                         Next
                     End If
@@ -254,7 +263,11 @@ NelderMeadESC:
         CloseButton.Enabled = True
         Exit Sub
         '::::::::::::::::::::::::::::::::::::::::
-ErrHand:        Err.Raise(vbObjectError + 513, , Err.Description)
+ErrHand:
+        Dim ErrDesc As String = Err.Description
+        Me.Controls.Item("NMexeButton").Visible = True
+        Me.Controls.Item("EscButton").Visible = False
+        Err.Raise(vbObjectError + 513, , ErrDesc)
     End Sub
     ''' <summary>
     ''' Insertion sort of the vertices by ascending Y, moving each row of X with its value. Strict
