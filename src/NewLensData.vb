@@ -439,7 +439,7 @@ Friend Class NewLensData
 		If KeyCode = System.Windows.Forms.Keys.Right Then
 			Cancel_Button.Focus()
 		ElseIf KeyCode = System.Windows.Forms.Keys.Up Then 
-			NbrData.Focus()
+			NbrWave.Focus()
 		End If
 	End Sub
 	
