@@ -878,7 +878,7 @@ Partial Friend Class Operands
         End If
         OpeVal = Val(OpeTargetBox.Text)
         OpeVig = Val(OpeWeightBox.Text)
-        IRobust = 1
+        If OpeType = "ROBUST " Then IRobust = 1
         If OpeType = "ROBUST " Then 'When the type of element is ROBUST
             RobustFobY = 1.0#
             F0VigYU = 1.0#
@@ -935,7 +935,7 @@ Partial Friend Class Operands
             ElseIf (OptimizeCom.OpeTgtMode(Noperand) = "DSP") Then
                 OptimizeCom.OpeValue(Noperand) = 0.0#
             Else
-                OptimizeCom.OpeValue(Noperand) = (bufOpa - OpeVal) ^ 2.0# * OpeVig
+                OptimizeCom.OpeValue(Noperand) = (bufOpa - OptimizeCom.OpeTarget(Noperand)) ^ 2.0# * OpeVig
             End If
         End If
 
