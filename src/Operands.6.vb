@@ -103,6 +103,7 @@ Partial Friend Class Operands
             OpeRefX(i) = OpeRefX(i + 1)
             jsOpe(i) = jsOpe(i + 1)
             jeOpe(i) = jeOpe(i + 1)
+            jOpe(i) = jOpe(i + 1)
             OpeTarget(i) = OpeTarget(i + 1)
             OpeTgtMode(i) = OpeTgtMode(i + 1)
             OpeWeight(i) = OpeWeight(i + 1)
