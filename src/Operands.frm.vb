@@ -149,8 +149,8 @@ Partial Friend Class Operands
         '-------------------------------------------------------------------------------------------------
         '物体値・光線座標をチェックする
         '-------------------------------------------------------------------------------------------------
-        If 0 < jType < 5 Then jj = Val(OpeObjBox.Text)
-        If 0 < jType < 5 Then
+        If 0 < jType And jType < 5 Then jj = Val(OpeObjBox.Text)
+        If 0 < jType And jType < 5 Then
             If ComAnalysis.RayAiming = 1 And System.Math.Abs(DEFINI.Th(0)) >= 100000000.0# Then
                 ' The field value scales ComAnalysis.FANG into an angle in degrees. For example,
                 ' FANG 20 and field 0.5 give 10 degrees. Anything at or beyond 90 degrees is
@@ -228,7 +228,7 @@ Partial Friend Class Operands
         '面番号をチェックする
         '----------------------------------------------------------------
         If qwork = "SYSLEN " Then
-            jjs = Val(jsOpeBox.Text)
+            jjs = System.Math.Min(System.Math.Max(Val(jsOpeBox.Text), Short.MinValue), Short.MaxValue)
             If jjs < 0 Or DEFINI.Msurf < jjs Then
                 If ComAnalysis.Language = "ENG" Then
                     MsgBox("Invalid surface number.", MsgBoxStyle.OkOnly, DEFINI.AppName)
