@@ -721,7 +721,7 @@ Partial Friend Class Operands
 		
 		vtarget = vtargetQ
 		vweight = vweightQ
-		ComAnalysis.IRobust = 1
+		If vtype = "ROBUST " Then ComAnalysis.IRobust = 1
 		
 		' Adding a ROBUST operand resets the vignetting limits to their defaults. Any vignetting
 		' set whose object value is exactly 1.0 then overrides them; if several match, the last
