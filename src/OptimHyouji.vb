@@ -116,7 +116,7 @@ Partial Friend Class OptimHyouji
         ElseIf Variables.Visible Then
             Me.Left = Variables.Left + Variables.Width
             OptimHyoujiWidth = 500
-            OptimHyoujiHeight = Operands.Height * 0.9
+            OptimHyoujiHeight = Variables.Height * 0.9
         End If
 
         Me.Width = OptimHyoujiWidth
