@@ -113,8 +113,8 @@ Module OptimizeCom
     ''' <summary>
     ''' Collects the distinct object values of SYSAC and CH_ elements into FObjYtable(1..NoptimObj),
     ''' in order of first appearance. Duplicates are found by exact Double equality. Once 20 entries
-    ''' exist, the next SYSAC or CH_ element shows a message, sets NoptimError to 1 and stops the
-    ''' scan.
+    ''' exist, the next SYSAC or CH_ element with a new value shows a message, sets NoptimError to 1
+    ''' and stops the scan.
     ''' </summary>
     Public Sub CreateOptimObjTable()
         'Copy FObjYtable(MoptimObj) for Merit Function Y
@@ -135,6 +135,9 @@ Module OptimizeCom
                     NoptimObj = 1
                     FObjYtable(NoptimObj) = OpeObj(ii)
                 Else
+                    For io = 1 To NoptimObj
+                        If OpeObj(ii) = FObjYtable(io) Then GoTo JumpAddTable
+                    Next io
                     If NoptimObj >= 20 Then
                         ' Any Language value other than "ENG" gives the Japanese text. The same
                         ' rule holds for every message in this module.
@@ -146,9 +149,6 @@ Module OptimizeCom
                         NoptimError = 1
                         Exit Sub
                     End If
-                    For io = 1 To NoptimObj
-                        If OpeObj(ii) = FObjYtable(io) Then GoTo JumpAddTable
-                    Next io
                     NoptimObj = NoptimObj + 1
                     FObjYtable(NoptimObj) = OpeObj(ii)
                 End If
@@ -433,6 +433,7 @@ JumpAddTable:
         ii = 1 : VariabClip(Moji, ii)
         XP = 0 : YP = Y * 0.5
         Graphics1.DrawString(Moji, Font1, Brushes.Black, XP, YP)
+        Font1.Dispose() : Brush1.Dispose()
 
         Cursor.Current = Cursors.Default
         Exit Sub
@@ -444,6 +445,7 @@ ErrorJump:
         Else
             MsgBox("予期しないエラーが発生しました--VariabOut", , AppName)
         End If
+        Font1.Dispose() : Brush1.Dispose()
     End Sub
 
     Public Sub OperandClip(ByRef Moji As String, ByRef WindowOutFlag As Integer)
@@ -509,7 +511,7 @@ ErrorJump:
                 R = OpeStartFmt
                 ' RMS over the non-DSP elements. Example: terms 0.04 and 0.5 give Sqrt(0.54/2) ≈
                 ' 0.5196.
-                OpeStartFmt = Sqrt(R / (Noperand - jj))
+                If Noperand > jj Then OpeStartFmt = Sqrt(R / (Noperand - jj))
             End If
 
             If ComAnalysis.Language = "ENG" Then
@@ -943,6 +945,7 @@ ErrorJump:
         ii = 1 : OperandClip(Moji, ii)
         XP = 0 : YP = Y * 0.5
         Graphics1.DrawString(GEmessage, Font1, Brushes.Black, XP, YP)
+        Font1.Dispose() : Brush1.Dispose()
 
         Cursor.Current = Cursors.Default
         Exit Sub
@@ -954,6 +957,7 @@ ErrorJump:
         Else
             MsgBox("予期しないエラーが発生しました--GeOnTheWay", , AppName)
         End If
+        Font1.Dispose() : Brush1.Dispose()
     End Sub
 
     Public Sub OperandOut()
@@ -998,6 +1002,7 @@ ErrorJump:
         ii = 1 : OperandClip(Moji, ii)
         XP = 0 : YP = Y * 0.5
         Graphics1.DrawString(Moji, Font1, Brushes.Black, XP, YP)
+        Font1.Dispose() : Brush1.Dispose()
 
         Cursor.Current = Cursors.Default
         Exit Sub
@@ -1009,6 +1014,7 @@ ErrorJump:
         Else
             MsgBox("予期しないエラーが発生しました--ElementOut", , AppName)
         End If
+        Font1.Dispose() : Brush1.Dispose()
     End Sub
 
     ''' <summary>
