@@ -53,7 +53,7 @@ Partial Friend Class ParaxialSetup
 			If tempSysMag <> 0.0# Then
 				Temp = Math.Abs(tempObjNA / tempSysMag)
 			Else
-				Temp = Math.Abs(tempSAY1 / (SysBack - SysFnp))
+				Temp = Math.Abs(tempSAY1 / (tempSysBack - tempSysFnp))
 			End If
 			If Math.Abs(Temp) >= 100000.0# Or Math.Abs(Temp) < 0.00001 Then
 				ImageNA.Text = VB6.Format(Temp, "0.000000E+00")
