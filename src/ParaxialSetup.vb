@@ -19,12 +19,13 @@ Partial Friend Class ParaxialSetup
 
         VarA = 0
 
-        ' This range covers 0, negatives, and the last surface or beyond. ASTOP is reset to 1
-        ' here, while tempASTOP keeps its value.
+        ' This range covers 0, negatives, and the last surface or beyond. ASTOP and tempASTOP
+        ' are reset to 1 here.
         If (ComAnalysis.tempASTOP <= 0) Or (ComAnalysis.tempASTOP >= DEFINI.Msurf) Then
             ComAnalysis.tempEntPupil = 0.0#
             ComAnalysis.tempExtPupil = 0.0#
             ComAnalysis.ASTOP = 1
+            ComAnalysis.tempASTOP = 1
         End If
 
         If ComAnalysis.tempASTOP = 1 Then
