@@ -265,6 +265,7 @@ Friend Class PickUpOption
             MIVIRO.Lens.Item(5, iPickSurf).Value = "P"
             For Wcol = 1 To Nwave
                 temp = Rn(iPickSurf, Wcol)
+                MIVIRO.Lens.Item(5 + Wcol, iPickSurf).Value = LenDot6format(temp)
             Next Wcol
         End If
 
