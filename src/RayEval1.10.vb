@@ -102,11 +102,11 @@ Partial Friend Class RayEval1
         End If
 
 
-        ' SPDwaveNbr = 0 takes every wavelength. Any other value runs only wavelength index 1.
+        ' SPDwaveNbr = 0 takes every wavelength. Any other value runs only that wavelength index.
         If SPDwaveNbr = 0 Then
             iwStart = 1 : iwEnd = Nwave
         Else
-            iwStart = 1 : iwEnd = 1
+            iwStart = SPDwaveNbr : iwEnd = SPDwaveNbr
         End If
 
         ' TotalWgt covers the same wavelength range as the main loop. If all these weights are
@@ -198,7 +198,7 @@ Partial Friend Class RayEval1
             End If
 
             ix = 0
-            Do While Ypos < Xstop - Zstop
+            Do While Ypos < Xstop - Zstop + If(IncidentTelecen = 1, Yobj, 0.0)
                 Ypos = Ypos + Zstop
                 If IncidentTelecen = 1 Then
                     Xmin = Xobj - Zstop / 2
@@ -224,7 +224,7 @@ Partial Friend Class RayEval1
 
                 ' Xmin also runs over cell centres, but only from Zstop/2 to Xstop-Zstop/2, which
                 ' gives 16 columns.
-                Do While Xmin < Xstop - Zstop
+                Do While Xmin < Xstop - Zstop + If(IncidentTelecen = 1, Xobj, 0.0)
                     Xmin = Xmin + Zstop
 
                     If IncidentTelecen = 1 Then
@@ -297,7 +297,7 @@ Partial Friend Class RayEval1
                     ' The mirror column takes the traced value. SpdMemory holds only the traced
                     ' half, so the direct sums below use those rays alone.
                     WaveMap(ix, iyc) = WaveMap(ix, iy)
-                    AmpMap(ix, iyc) = 1
+                    AmpMap(ix, iyc) = AmpMap(ix, iy)
                     If IncidentTelecen = 1 Then
                         WorkX(iyc) = -(Xmin - Xobj)
                     Else
@@ -334,6 +334,7 @@ Partial Friend Class RayEval1
                 If Nspdii(k) <= 0 Then
                     str = "全系透過光線がありません（波長" & k & ")(pspread)"
                     MsgBox(str, MsgBoxStyle.OkOnly, AppName)
+                    Exit Sub
                 Else
                     For Mpupil = 1 To Nspdii(k)
 
@@ -400,7 +401,7 @@ Partial Friend Class RayEval1
                     Xdatb(Mamp) = ys
                     Xdata(Mamp) = xs
 
-                    YwrkC = OPDintP * WaveWgt(k) / TotalWgt
+                    YwrkC = Ydata(Mamp) + OPDintP * WaveWgt(k) / TotalWgt
                     Ydata(Mamp) = YwrkC
 
                     ' With Yobj = 0, the value on the y axis is copied to the same distance on the
@@ -447,7 +448,7 @@ Partial Friend Class RayEval1
                     Xdatb(Mamp) = ys
                     Xdata(Mamp) = xs
 
-                    YwrkC = OPDintP * WaveWgt(k) / TotalWgt
+                    YwrkC = Ydata(Mamp) + OPDintP * WaveWgt(k) / TotalWgt
                     Ydata(Mamp) = YwrkC
 
                     If Yobj = 0 Then
@@ -498,7 +499,7 @@ Partial Friend Class RayEval1
                         Xdatb(Mamp) = ys
                         Xdata(Mamp) = xs
 
-                        YwrkC = OPDintP * WaveWgt(k) / TotalWgt
+                        YwrkC = Ydata(Mamp) + OPDintP * WaveWgt(k) / TotalWgt
                         Ydata(Mamp) = YwrkC
 
 
@@ -548,7 +549,7 @@ Partial Friend Class RayEval1
                         Xdatb(Mamp) = ys
                         Xdata(Mamp) = xs
 
-                        YwrkC = OPDintP * WaveWgt(k) / TotalWgt
+                        YwrkC = Ydata(Mamp) + OPDintP * WaveWgt(k) / TotalWgt
                         Ydata(Mamp) = YwrkC
 
                         Mamp = Mamp + 1
@@ -595,7 +596,7 @@ Partial Friend Class RayEval1
                         Xdatb(Mamp) = ys
                         Xdata(Mamp) = xs
 
-                        YwrkC = OPDintP * WaveWgt(k) / TotalWgt
+                        YwrkC = Ydata(Mamp) + OPDintP * WaveWgt(k) / TotalWgt
                         Ydata(Mamp) = YwrkC
 
                         Mamp = Mamp + 1
