@@ -207,7 +207,7 @@ Partial Friend Class RayEval1
             j = 0.0#
             ' The grid origin is offset by half a pitch, so samples fall at cell centres rather
             ' than on the centre lines.
-            If IncidentTelecen = 1 Then YCC = RayY + dd * 0.5 Else YCC = 0 - dd * 0.5
+            If IncidentTelecen = 1 Then YCC = RayY - dd * 0.5 Else YCC = 0 - dd * 0.5
             If IncidentTelecen = 1 Then XCC = RayX - dd * 0.5 Else XCC = 0 - dd * 0.5
 
             Nspdi1 = 0
@@ -303,10 +303,10 @@ Partial Friend Class RayEval1
                     SpdMemory(Nspd, 7) = DataMemory(Msurf, 11)         ' Nor ya
                     SpdMemory(Nspd, 8) = DataMemory(Msurf, 12)         ' Nor za
 
-                    If SpdMemory(Nspd, 3) > DyMax(Ik) Then
+                    If Math.Abs(SpdMemory(Nspd, 3)) > DyMax(Ik) Then
                         DyMax(Ik) = Math.Abs(SpdMemory(Nspd, 3))
                     End If
-                    If SpdMemory(Nspd, 4) > DxMax(Ik) Then
+                    If Math.Abs(SpdMemory(Nspd, 4)) > DxMax(Ik) Then
                         DxMax(Ik) = Math.Abs(SpdMemory(Nspd, 4))
                     End If
 
@@ -433,10 +433,10 @@ LOOP_90:
                         SpdMemory(Nspd, 7) = DataMemory(Msurf, 11)         ' Nor ya
                         SpdMemory(Nspd, 8) = DataMemory(Msurf, 12)         ' Nor za
 
-                        If SpdMemory(Nspd, 3) > DyMax(Ik) Then
+                        If Math.Abs(SpdMemory(Nspd, 3)) > DyMax(Ik) Then
                             DyMax(Ik) = Math.Abs(SpdMemory(Nspd, 3))
                         End If
-                        If SpdMemory(Nspd, 4) > DxMax(Ik) Then
+                        If Math.Abs(SpdMemory(Nspd, 4)) > DxMax(Ik) Then
                             DxMax(Ik) = Math.Abs(SpdMemory(Nspd, 4))
                         End If
 
@@ -546,7 +546,7 @@ LOOP_188:
             StrehlDefini = 1.0# - (2 * a * WvfRms) ^ 2
             PeakOpdCheck(Ik) = PeakOpd
             ValleyOpdCheck(Ik) = ValleyOpd
-            PVopdCheck(Ik) = PVopd
+            PVopdCheck(Ik) = PeakOpd - ValleyOpd
 
             ' ***********************************************
             ' revision 30 obt aberration free PSF
