@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
+Imports System.Globalization
 Partial Friend Class RayEval1
 	Inherits System.Windows.Forms.Form
 
@@ -14,11 +15,11 @@ Partial Friend Class RayEval1
         ' gives 12.
         Temp1 = Val(Arg3Box.Text)
         If Temp1 = 0 Then
-            Arg3Box.Text = VB6.Format(Temp1, "0.000000")
+            Arg3Box.Text = Temp1.ToString("0.000000", CultureInfo.InvariantCulture)
         ElseIf Math.Abs(Temp1) >= 100000 Or Math.Abs(Temp1) < 0.00001 Then
-            Arg3Box.Text = VB6.Format(Temp1, "0.000000E+00")
+            Arg3Box.Text = Temp1.ToString("0.000000E+00", CultureInfo.InvariantCulture)
         Else
-            Arg3Box.Text = VB6.Format(Temp1, "#####0.000000")
+            Arg3Box.Text = Temp1.ToString("#####0.000000", CultureInfo.InvariantCulture)
         End If
         ' The sixteen @ placeholders right-align the text in a 16-character field, which matches
         ' the 16-character limit passed to InpFloat. The longest results, such as "-99999.999999"
@@ -168,11 +169,11 @@ Partial Friend Class RayEval1
         Temp1 = Val(Num2Box.Text)
         TempText = ""
         If Temp1 = 0 Then
-            Num2Box.Text = VB6.Format(Temp1, "0.000000")
+            Num2Box.Text = Temp1.ToString("0.000000", CultureInfo.InvariantCulture)
         ElseIf Math.Abs(Temp1) >= 100000 Or Math.Abs(Temp1) < 0.00001 Then
-            Num2Box.Text = VB6.Format(Temp1, "0.000000E+00")
+            Num2Box.Text = Temp1.ToString("0.000000E+00", CultureInfo.InvariantCulture)
         Else
-            Num2Box.Text = VB6.Format(Temp1, "#####0.000000")
+            Num2Box.Text = Temp1.ToString("#####0.000000", CultureInfo.InvariantCulture)
         End If
         Num2Box.Text = VB6.Format(Num2Box.Text, "@@@@@@@@@@@@@@@@")
 
@@ -264,11 +265,11 @@ Partial Friend Class RayEval1
         TempText = ""
         Num3Box.Text = VB6.Format(Num3Box.Text, "@@@@@")
         If Temp1 = 0 Then
-            Num3Box.Text = VB6.Format(Temp1, "0.000000")
+            Num3Box.Text = Temp1.ToString("0.000000", CultureInfo.InvariantCulture)
         ElseIf Math.Abs(Temp1) >= 100000 Or Math.Abs(Temp1) < 0.00001 Then
-            Num3Box.Text = VB6.Format(Temp1, "0.000000E+00")
+            Num3Box.Text = Temp1.ToString("0.000000E+00", CultureInfo.InvariantCulture)
         Else
-            Num3Box.Text = VB6.Format(Temp1, "#####0.000000")
+            Num3Box.Text = Temp1.ToString("#####0.000000", CultureInfo.InvariantCulture)
         End If
         Num3Box.Text = VB6.Format(Num3Box.Text, "@@@@@@@@@@@@@@@@")
     End Sub
@@ -350,11 +351,11 @@ Partial Friend Class RayEval1
         TempText = ""
         Temp1 = Val(Parm1Box.Text)
         If Temp1 = 0 Then
-            Parm1Box.Text = VB6.Format(Temp1, "0.000000")
+            Parm1Box.Text = Temp1.ToString("0.000000", CultureInfo.InvariantCulture)
         ElseIf Math.Abs(Temp1) >= 100000 Or Math.Abs(Temp1) < 0.00001 Then
-            Parm1Box.Text = VB6.Format(Temp1, "0.000000E+00")
+            Parm1Box.Text = Temp1.ToString("0.000000E+00", CultureInfo.InvariantCulture)
         Else
-            Parm1Box.Text = VB6.Format(Temp1, "#####0.000000")
+            Parm1Box.Text = Temp1.ToString("#####0.000000", CultureInfo.InvariantCulture)
         End If
         Parm1Box.Text = VB6.Format(Parm1Box.Text, "@@@@@@@@@@@@@@@@")
 
@@ -435,11 +436,11 @@ Partial Friend Class RayEval1
         TempText = ""
         Temp1 = Val(Parm2Box.Text)
         If Temp1 = 0 Then
-            Parm2Box.Text = VB6.Format(Temp1, "0.000000")
+            Parm2Box.Text = Temp1.ToString("0.000000", CultureInfo.InvariantCulture)
         ElseIf Math.Abs(Temp1) >= 100000 Or Math.Abs(Temp1) < 0.00001 Then
-            Parm2Box.Text = VB6.Format(Temp1, "0.000000E+00")
+            Parm2Box.Text = Temp1.ToString("0.000000E+00", CultureInfo.InvariantCulture)
         Else
-            Parm2Box.Text = VB6.Format(Temp1, "#####0.000000")
+            Parm2Box.Text = Temp1.ToString("#####0.000000", CultureInfo.InvariantCulture)
         End If
         Parm2Box.Text = VB6.Format(Parm2Box.Text, "@@@@@@@@@@@@@@@@")
 
