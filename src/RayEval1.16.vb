@@ -517,14 +517,14 @@ Partial Friend Class RayEval1
                 Exit Sub
             End If
 
-            ' SPDwaveNbr = 0 checks every wavelength from 1 to Nwave; otherwise only index 1 is
+            ' SPDwaveNbr = 0 checks every wavelength from 1 to Nwave; otherwise only index SPDwaveNbr is
             ' checked. Wavelengths with zero weight are skipped.
             If SPDwaveNbr = 0 Then
                 waveIndex1 = 1
                 waveindex = Nwave
             Else
-                waveIndex1 = 1
-                waveindex = 1
+                waveIndex1 = SPDwaveNbr
+                waveindex = SPDwaveNbr
             End If
 
             For ii = waveIndex1 To waveindex
