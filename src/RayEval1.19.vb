@@ -346,10 +346,10 @@ Partial Friend Class RayEval1
                         End If
                     End If
 
-                    If SpdMemory(TransCnt, 3) > DyMax(iWav) Then
+                    If TransCnt > 0 AndAlso Math.Abs(SpdMemory(TransCnt, 3)) > DyMax(iWav) Then
                         DyMax(iWav) = Math.Abs(SpdMemory(TransCnt, 3))
                     End If
-                    If SpdMemory(TransCnt, 4) > DxMax(iWav) Then
+                    If TransCnt > 0 AndAlso Math.Abs(SpdMemory(TransCnt, 4)) > DxMax(iWav) Then
                         DxMax(iWav) = Math.Abs(SpdMemory(TransCnt, 4))
                     End If
                 Next DevPntX
@@ -374,6 +374,8 @@ Partial Friend Class RayEval1
 
                 FileClose(9)
 
+                RayInterFace = 4
+                NpupilDev = TransNbr
                 Exit Sub
             End If
 
