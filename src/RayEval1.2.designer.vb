@@ -196,7 +196,7 @@ Partial Friend Class RayEval1
 		Me.DPout.Cursor = System.Windows.Forms.Cursors.Default
 		Me.DPout.ForeColor = System.Drawing.SystemColors.WindowText
 		Me.HelpProvider1.SetHelpKeyword(Me.DPout, "\hlp\MIVIRO.chm")
-		Me.HelpProvider1.SetHelpNavigator(Me.DPout, System.Windows.Forms.HelpNavigator.TopicId)
+		Me.HelpProvider1.SetHelpNavigator(Me.DPout, System.Windows.Forms.HelpNavigator.TableOfContents)
 		Me.DPout.Location = New System.Drawing.Point(15, 76)
 		Me.DPout.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
 		Me.DPout.Name = "DPout"
@@ -714,7 +714,7 @@ Partial Friend Class RayEval1
 		Me.Cursor = System.Windows.Forms.Cursors.Default
 		Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
 		Me.HelpProvider1.SetHelpKeyword(Me, "\hlp\MIVIRO.chm")
-		Me.HelpProvider1.SetHelpNavigator(Me, System.Windows.Forms.HelpNavigator.TopicId)
+		Me.HelpProvider1.SetHelpNavigator(Me, System.Windows.Forms.HelpNavigator.TableOfContents)
 		Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
 		Me.Location = New System.Drawing.Point(10, 63)
 		Me.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
