@@ -171,9 +171,9 @@ Partial Friend Class RayEval1
                 If ComAnalysis.RayAiming = 1 Then
 
                 ElseIf ComAnalysis.IncidentTelecen = 1 Then
-                    yobliq = yS
+                    yobliq = yS : yo = yS : zo = XPupil
                 Else
-                    yobliq = yS
+                    yobliq = yS : yo = yS : zo = XPupil
                 End If
                 If NMinterface.VigCheck(ObjPupil, XOY0, yo, zo) <> 0 Then
                     ComAnalysis.IERRAY(1) = -1 : ComAnalysis.IERRAY(2) = -1 : yS = yo : XPupil = zo : GoTo J180
@@ -438,11 +438,12 @@ J250:       Next K
         Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
 
-' Any error closes the file and restores the cursor without a message, so a partly written file
-' can remain.
+' Any error closes the file, restores the cursor and shows the error message; a partly written
+' file can remain.
 PRO_Error:
         FileClose(9)
         Cursor.Current = System.Windows.Forms.Cursors.Default
+        MsgBox(Err.Description, MsgBoxStyle.OkOnly, DEFINI.AppName)
     End Sub
 
 End Class
