@@ -213,8 +213,8 @@ Partial Friend Class RayEval1
                     End If
 
 
-                    If SpdMemory(NspiSave, 3) > DyMax(iw) Then DyMax(iw) = System.Math.Abs(SpdMemory(NspiSave, 3))
-                    If SpdMemory(NspiSave, 4) > DxMax(iw) Then DxMax(iw) = System.Math.Abs(SpdMemory(NspiSave, 4))
+                    If System.Math.Abs(SpdMemory(NspiSave, 3)) > DyMax(iw) Then DyMax(iw) = System.Math.Abs(SpdMemory(NspiSave, 3))
+                    If System.Math.Abs(SpdMemory(NspiSave, 4)) > DxMax(iw) Then DxMax(iw) = System.Math.Abs(SpdMemory(NspiSave, 4))
 
                 Next Lpupil
 
@@ -233,6 +233,8 @@ Partial Friend Class RayEval1
                     MsgBox("透過光線がありません(波長番号 " & CStr(iw) & ") ", MsgBoxStyle.OkOnly, AppName)
                 End If
                 NoTransFlag = 1
+                RayInterFace = 4
+                NpupilDev = SaveNpupilDev
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 FileClose(9)
                 Exit Sub
@@ -260,11 +262,13 @@ Partial Friend Class RayEval1
                 RMC = 0
                 RMS = 0
                 RM = 0
-                ' At or above the cutoff, only MtfRS and MtfRM are set to zero, and AdjustMTF is
-                ' not applied.
+                ' At or above the cutoff, MtfRS, MtfRM, MtfRMC and MtfRMS are set to zero, and
+                ' AdjustMTF is not applied.
                 If Frequency >= CutOffFrq Then
                     MtfRS(iw, iFrq) = 0
                     MtfRM(iw, iFrq) = 0
+                    MtfRMC(iw, iFrq) = 0
+                    MtfRMS(iw, iFrq) = 0
                     GoTo EndIFrq
                 End If
                 If Nspdii(iw) <= 0 Then
