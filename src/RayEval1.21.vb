@@ -269,7 +269,7 @@ Partial Friend Class RayEval1
             e.Handled = True     ' Bell
             ' Invalid keystrokes end with a SelectAll, so the next key typed replaces the whole
             ' entry.
-            RayObjY.SelectAll()
+            RayObjX.SelectAll()
         End If
     End Sub
 
