@@ -16,7 +16,7 @@ Partial Friend Class RayEval1
         FileOpen(9, DEFINI.SavePath & "\IntensityBefore.txt", OpenMode.Output)
         Dim s1 As String = DEFINI.LensHeadder
         Dim s2 As String = s1 & vbCrLf & "FFT実行前のAmpMap"
-        PrintLine(9, s1)
+        PrintLine(9, s2)
         Dim m, n, o As Short
         Dim PointMax As Object
         For m = 1 To ComAnalysis.NFFTgrid
@@ -43,7 +43,7 @@ Partial Friend Class RayEval1
         Next m
         s1 = DEFINI.LensHeadder
         s2 = s1 & vbCrLf & "FFT実行前のWaveMap"
-        PrintLine(9, s1)
+        PrintLine(9, s2)
         ' Every WaveMap cell is divided by the value at (NFFTgrid2 + 1, NFFTgrid2 + 1), so
         ' that element must lie inside the array.
         PointMax = WaveMap(ComAnalysis.NFFTgrid2 + 1, ComAnalysis.NFFTgrid2 + 1)
@@ -247,7 +247,7 @@ ErrHand2:
         PointAverage = ComAnalysis.PointTemp(ComAnalysis.NFFTgrid2 + 1, ComAnalysis.NFFTgrid2 + 1)
         s1 = DEFINI.LensHeadder
         s2 = s1 & vbCrLf & "FFT実行後のPointSpread"
-        PrintLine(9, s1)
+        PrintLine(9, s2)
         For m = 1 To ComAnalysis.NFFTgrid
             n = m
             s1 = "m=" & VB6.Format(VB6.Format(n, "##0"), "@@@@@")
