@@ -266,7 +266,8 @@ Partial Friend Class RayEval1
                     Else
                         xxx = xxx + XBRD_START
                         ' Jumping to EndTrace skips the remaining rows, the rest of the wavelength
-                        ' loop and the ILAST and JLAST assignments. The jump is taken when the X
+                        ' loop and the ILAST and JLAST assignments after it, so EndTrace sets them
+                        ' again. The jump is taken when the X
                         ' cosine passes PXMAX or when 1 - yyy² - xxx² is negative, where no real
                         ' direction exists.
                         If xxx > PXMAX Then
@@ -363,6 +364,9 @@ Partial Friend Class RayEval1
 
                         '-- if ImageOpdError in TSKEW, return
                         If ComAnalysis.ImageOpdError <> 0 Then
+                            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                            ComAnalysis.RayInterFace = 3
+                            ComAnalysis.NpupilDev = NpupilDevBak
                             Exit Sub
                         End If
 
@@ -414,7 +418,7 @@ Partial Friend Class RayEval1
                     ' The left half of each row is copied from the traced right-half cell, so the
                     ' map is taken to be symmetric about X = 0.
                     WaveMap(ipup, ipup3) = WaveMap(ipup, ipup2)
-                    AmpMap(ipup, ipup3) = 1.0
+                    AmpMap(ipup, ipup3) = AmpMap(ipup, ipup2)
 
                     If ComAnalysis.RayAiming = 1 Then
                         WorkX(ipup3) = -CON1X
@@ -436,6 +440,8 @@ Partial Friend Class RayEval1
         Next SvectorErrH
 
 EndTrace:
+        ILAST = CCOUNTHH    'CHH
+        JLAST = CCOUNTWW    'CWW
         '
         'Mapping OPD
         '
