@@ -232,8 +232,11 @@ Partial Friend Class RayEval1
                         ngo1 = 0
 
                         Call TSKEW(kk, pid, Ystart, Xstart, Zstart, Start, Slope, Nrefrex, ngo1)
-                        ' A nonzero ImageOpdError leaves at once, before NpupilDev is restored.
-                        If ImageOpdError <> 0 Then Exit Sub
+                        ' A nonzero ImageOpdError leaves at once, after NpupilDev is restored.
+                        If ImageOpdError <> 0 Then
+                            NpupilDev = klKeep
+                            Exit Sub
+                        End If
 
                         If IERRAY(1) = 0 Then
                             ' Increase of number in SpdMemory(SCAM,NCAM)             (2011.01.18)
@@ -271,7 +274,7 @@ Partial Friend Class RayEval1
                     ' symmetric in X by construction.
                     j3 = j3 - 1
                     WaveMap(kl3, j3) = WaveMap(kl3, j2)
-                    AmpMap(kl3, j3) = 1
+                    AmpMap(kl3, j3) = AmpMap(kl3, j2)
                     If (AplanaticAiming = 0 Or ObjNA <= 0.1) Then
                         If IncidentTelecen = 1 Then
                             WorkX(j3) = -(Slope - Xstart)
@@ -289,6 +292,8 @@ Partial Friend Class RayEval1
             kl5 = pidr
         Next kk
 1000:
+        kl4 = pidL
+        kl5 = pidr
         '
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         ' Define Xdata,Xdatb,Ydata, YFdata (for Graph and Table View)
@@ -398,7 +403,7 @@ Partial Friend Class RayEval1
             Else
                 MsgBox("パスが見つかりません。--RayEval1-OPDplotAplanatic", 0, AppName)
             End If
-        Else
+        ElseIf Err.Number <> 0 Then
             If Language = "ENG" Then
                 MsgBox("Unexpected error.--RayEval1-OPDplotAplanatic", 0, AppName)
             Else
