@@ -69,7 +69,7 @@ Partial Friend Class RayEval1
                 ' not add up.
                 For jm = 1 To ComAnalysis.NfftGrid
                     For jn = 1 To ComAnalysis.NfftGrid
-                        WaveMapTemp(jm, jn) = WaveMap(jm, jn)
+                        WaveMapTemp(jm, jn) = If(ComAnalysis.AberrationFree <> 0, 0, WaveMap(jm, jn))
                     Next jn
                 Next jm
                 Cnt = 0
@@ -82,7 +82,7 @@ Partial Friend Class RayEval1
                                 ResumeFlag = 0
                             End If
                             OPD = (ExitY(jm, jn) * YY + ExitX(jm, jn) * XX) / ComAnalysis.SphereImR
-                            WaveMapTemp(jm, jn) = WaveMap(jm, jn) + OPD
+                            WaveMapTemp(jm, jn) = If(ComAnalysis.AberrationFree <> 0, 0, WaveMap(jm, jn)) + OPD
                         End If
                     Next jn
                 Next jm
