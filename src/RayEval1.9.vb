@@ -13,7 +13,8 @@ Partial Friend Class RayEval1
 	Private Sub PSPin_FFT2(ByRef iWave As Object)
 		
 		Dim ImgDel, ImgPickUp, HalfNpupilDev As Short
-		Dim ifft1, i, j, M, ipupil As Short
+		Dim ifft1, i, j, ipupil As Short
+		Dim M As Integer
 		Dim NDPmax, K As Short
 		
 		'FFT Multiplied Pi and divided by lambda
@@ -59,10 +60,10 @@ Partial Friend Class RayEval1
 		
 		ComAnalysis.PatchDel = ComAnalysis.IntensityPatch / (ComAnalysis.NpupilDev - 1)
 		For ifft1 = 1 To ComAnalysis.NpupilDev
-			WorkY(ifft1) = -ComAnalysis.PatchHalfInt + (ifft1) * ComAnalysis.PatchDel
+			WorkY(ifft1) = -ComAnalysis.PatchHalfInt + (ifft1 - 1) * ComAnalysis.PatchDel
 		Next 
         For i = 1 To ComAnalysis.NpupilDev
-            WorkX(i) = -ComAnalysis.PatchHalfInt + (i) * ComAnalysis.PatchDel
+            WorkX(i) = -ComAnalysis.PatchHalfInt + (i - 1) * ComAnalysis.PatchDel
         Next
         M = 0
         For ifft1 = 1 To ComAnalysis.NpupilDev
@@ -120,6 +121,7 @@ Partial Friend Class RayEval1
             Dim msg As String
             msg = "全系透過光線がありません（波長" & iWave & ")"
             MsgBox(msg, , AppName)
+            Exit Sub
         Else
             For iOpd = 1 To ComAnalysis.Nspdii(iWave)
                 ' The centre point uses the stored OPD in column 5 directly instead of calling
@@ -155,8 +157,8 @@ Partial Friend Class RayEval1
                 For iOpd = 1 To ComAnalysis.Nspdii(iWave)
                     ' Leaving here keeps the earlier NOBS and NDPend while Xdata and Ydata are
                     ' partly rewritten.
-                    If ComAnalysis.ImageOpdError <> 0 Then Exit Sub
                     Opd = CalcOpd(iOpd, Yp, Xp)
+                    If ComAnalysis.ImageOpdError <> 0 Then Exit Sub
                     SumCos = SumCos + System.Math.Cos(tpik * Opd)
                     SumSin = SumSin + System.Math.Sin(tpik * Opd)
                 Next
