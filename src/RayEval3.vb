@@ -334,7 +334,7 @@ Friend Class RayEval3
                 Else
                     MsgBox("軸上開口比率1.0のセルは変更入力ができません", MsgBoxStyle.OkOnly, AppName)
                 End If
-            ElseIf Index = 11 Then
+            ElseIf Index = 10 Then
                 If Language = "ENG" Then
                     MsgBox(" Not able to change for 0.0 axial ray height", MsgBoxStyle.OkOnly, AppName)
                 Else
