@@ -242,6 +242,8 @@ Friend Class RayTraceDialog
                             ErrMessage = ErrMessage & vbCrLf & "絞り面の有効径外の座標が指定されました"
                         End If
                     End If
+                    RayInterFace = tempRayInterFace
+                    Cursor.Current = System.Windows.Forms.Cursors.Default
                     MsgBox(ErrMessage, MsgBoxStyle.OKOnly, DEFINI.AppName)
                     Exit Sub
                 End If
@@ -254,6 +256,16 @@ Friend Class RayTraceDialog
                 ChiefRayDy = DEFINI.RayRefYV * ApIrisDia
                 ChiefRayDx = DEFINI.RayRefXV * ApIrisDia
                 RayStopEP(ChiefRayDy, ChiefRayDx, ApStopRefY, ApStopRefX, ApStopRef)
+                If ApStopRef Then
+                    RayInterFace = tempRayInterFace
+                    Cursor.Current = System.Windows.Forms.Cursors.Default
+                    If Language = "ENG" Then
+                        MsgBox("Indicated ray not found.", MsgBoxStyle.OKOnly, DEFINI.AppName)
+                    Else
+                        MsgBox("指定位置に入射する光線は見つかりません", MsgBoxStyle.OKOnly, DEFINI.AppName)
+                    End If
+                    Exit Sub
+                End If
             End If
         Else
             If (AplanaticAiming = 1) And (ObjNA > 0.1) Then
