@@ -391,12 +391,14 @@ Partial Friend Class RayEval1
                 If RayInterFaceRecord <> 7 Then
                     MsgBox("透過光線がありません(opdcheckwide)", , AppName)
                 End If
+                RayInterFace = RayInterFaceRecord
+                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 Exit Sub
             End If
 
             PeakOpdCheck(in_Renamed) = PeakOpd
             ValleyOpdCheck(in_Renamed) = ValleyOpd
-            PVopdCheck(in_Renamed) = PVopd
+            PVopdCheck(in_Renamed) = PeakOpd - ValleyOpd
         Next in_Renamed
 
         Noffax = 0
@@ -678,12 +680,14 @@ ErrorHandler:
                 If RayInterFaceRecord <> 7 Then
                     MsgBox("透過光線がありません(opdcheck)", , AppName)
                 End If
+                RayInterFace = RayInterFaceRecord
+                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 Exit Sub
             End If
 
             PeakOpdCheck(in_Renamed) = PeakOpd
             ValleyOpdCheck(in_Renamed) = ValleyOpd
-            PVopdCheck(in_Renamed) = PVopd
+            PVopdCheck(in_Renamed) = PeakOpd - ValleyOpd
         Next in_Renamed
 
         Noffax = 0
