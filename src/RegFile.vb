@@ -409,7 +409,15 @@ L1:
             NDP = 0
             ' Data file layout: a title line, then param (1 = x,y pairs; 2 = x1,x2,y triples),
             ' then the point count NDP, then NDP records.
+            If Not File.Exists(AspDataFile) Then
+                Call MsgBox("ファイルが見つかりません。", MsgBoxStyle.OkOnly, AppName)
+                Exit Sub
+            End If
+            Dim OldXdata As Object = Xdata.Clone()
+            Dim OldXdatb As Object = Xdatb.Clone()
+            Dim OldYdata As Object = Ydata.Clone()
             FileOpen(9, AspDataFile, OpenMode.Input)
+            Try
             mMsg = LineInput(9)
             If TutorialFlag Then
                 If (SampNbr = 104) And (mMsg = "Asp104steps_CSV") Then
@@ -461,8 +469,9 @@ L1:
                 Exit Sub
             End If
 
-            ' Xdata, Xdatb and Ydata are overwritten while reading. Asp_Title, NOBS and the range
-            ' globals are set only after every check passes.
+            ' Xdata, Xdatb and Ydata are overwritten while reading and restored from the copies
+            ' above if the file is rejected. Asp_Title, NOBS and the range globals are set only
+            ' after every check passes.
             LoopN = 0
             NDPstat = 0
             NDPend = 0
@@ -479,6 +488,9 @@ L1:
                     If LoopN > 1 And Xdata(LoopN) <= Xdata(LoopN - 1) Then
                         MsgBox("xデータが単調増加になっていません", MsgBoxStyle.OkOnly, AppName)
                         FileClose(9)
+                        Xdata = OldXdata
+                        Xdatb = OldXdatb
+                        Ydata = OldYdata
                         Exit Sub
                     End If
                     ' NDPstat is the first and NDPend the last index with |y| < 1E10. For example,
@@ -503,6 +515,14 @@ L1:
 
                 End If
             Loop
+            Catch ex As Exception
+                FileClose(9)
+                Xdata = OldXdata
+                Xdatb = OldXdatb
+                Ydata = OldYdata
+                Call MsgBox("データが適切ではありません", MsgBoxStyle.OkOnly, AppName)
+                Exit Sub
+            End Try
 
             FileClose(9)
 
@@ -513,11 +533,17 @@ L1:
                 errdat = CheckDoubleValue(NDP)
                 If errdat Then
                     FileClose(9)
+                    Xdata = OldXdata
+                    Xdatb = OldXdatb
+                    Ydata = OldYdata
                     Exit Sub
                 Else
                     errd3dat = D3DataCheck(NDP)
                     If errd3dat Then
                         FileClose(9)
+                        Xdata = OldXdata
+                        Xdatb = OldXdatb
+                        Ydata = OldYdata
                         Exit Sub
                     End If
                 End If
@@ -570,7 +596,7 @@ L1:
             LoopCount = 0
 
             Do While LoopCount < nk
-                asm = UCase(Dir1.Path & "\" & File1.Items(LoopCount))
+                asm = UCase(Dir1.Path & If(Microsoft.VisualBasic.Right(Dir1.Path, 1) = "\", "", "\") & File1.Items(LoopCount))
                 If aspModelTitle = asm Then
                     LineMess = CStr(MsgBox("同じ名前のファイルがあります。" & vbLf & "上書きしていいですか", MsgBoxStyle.OkCancel Or MsgBoxStyle.Exclamation))
                     ' Cancel returns focus to the name box and writes nothing.
@@ -588,6 +614,15 @@ L1:
 
         ElseIf AspFileFlag = 10 Or AspFileFlag = 101 Then
 
+            If Not File.Exists(AspFuncFile) Then
+                Call MsgBox("ファイルが見つかりません。", MsgBoxStyle.OkOnly, AppName)
+                Exit Sub
+            End If
+            Dim OldFuncTitle As Object = AspFuncTitle
+            Dim OldD3func As Object = AspD3func
+            Dim OldFuncVar As Object = AspFuncVar
+            Dim OldFuncVar2 As Object = AspFuncVar2
+            Dim OldStdIn As Object = AspStdIn
             AspFuncTitle = ""
             AspD3func = 0
             AspFuncVar = ""
@@ -597,6 +632,7 @@ L1:
             ' Function file layout: a title line, AspD3func (1 or 2), one or two variable names,
             ' then the definition text.
             FileOpen(9, AspFuncFile, OpenMode.Input)
+            Try
 
             If TutorialFlag Then
 
@@ -673,12 +709,21 @@ L1:
                 Input(9, Linej)
                 AspStdIn = AspStdIn & Linej
             Loop
+            Catch ex As Exception
+                ' A malformed file is rejected below like one with no definition text.
+                AspStdIn = ""
+            End Try
 
             ' A file with no definition text aborts here. In mode 10 this happens before any
             ' main-window control is changed.
             If AspStdIn = "" Then
                 MsgBox("近似関数の定義がありません。", MsgBoxStyle.OkOnly, AppName)
                 FileClose(9)
+                AspFuncTitle = OldFuncTitle
+                AspD3func = OldD3func
+                AspFuncVar = OldFuncVar
+                AspFuncVar2 = OldFuncVar2
+                AspStdIn = OldStdIn
                 Exit Sub
             End If
 
@@ -731,7 +776,7 @@ L1:
             LoopCount = 0
 
             Do While LoopCount < nk
-                asm = UCase(Dir1.Path & "\" & File1.Items(LoopCount))
+                asm = UCase(Dir1.Path & If(Microsoft.VisualBasic.Right(Dir1.Path, 1) = "\", "", "\") & File1.Items(LoopCount))
                 If aspModelTitle = asm Then
                     LineMess = CStr(MsgBox("同じ名前のファイルがあります。" & vbLf & "上書きしていいですか", MsgBoxStyle.OkCancel Or MsgBoxStyle.Exclamation))
                     If LineMess = MsgBoxResult.Cancel Then
