@@ -396,6 +396,8 @@ L0:
             Dim buff As String = ""
             Dim tmpD3data As Short = 0
             Dim tmpNOBS As Integer = 0
+            Dim tmpXdata(1024) As Double
+            Dim tmpYdata(1024) As Double
             ' Data file layout: the first line is the title and is read whole. Then come the
             ' dimension (1 = curve, 2 = surface) and the count N, then N records: x and y for
             ' curves, or two x values and y for surfaces.
@@ -484,26 +486,25 @@ L0:
 
             For kazu = 1 To tmpNOBS
                 If (tmpD3data = 1) Then
-                    ' Records go straight into the shared arrays. If the file is rejected later,
-                    ' these arrays already hold the new leading records, while NOBS, AspD3data and
-                    ' Asp_Title keep their previous values.
-                    Input(9, Xdata(kazu))
-                    Input(9, Ydata(kazu))
+                    ' Curve records are held in local arrays and copied to the shared arrays
+                    ' only after every check has passed.
+                    Input(9, tmpXdata(kazu))
+                    Input(9, tmpYdata(kazu))
 
                     If (kazu > 1) Then
                         ' Curve x values must rise strictly, so equal neighbours are rejected.
                         ' Surface data has no order check here and relies on the two checks after
                         ' the loop.
-                        If (Xdata(kazu) <= Xdata(kazu - 1)) Then
+                        If (tmpXdata(kazu) <= tmpXdata(kazu - 1)) Then
                             MsgBox("xデータが単調増加になっていません", MsgBoxStyle.OKOnly, AppName)
                             FileClose(9)
                             Exit Sub
                         End If
                     End If
-                    If ((NDPstat = 0) And (System.Math.Abs(Ydata(kazu)) < 1.0E+10)) Then
+                    If ((NDPstat = 0) And (System.Math.Abs(tmpYdata(kazu)) < 1.0E+10)) Then
                         NDPstat = kazu
                     Else
-                        If ((NDPstat > 0) And (System.Math.Abs(Ydata(kazu)) < 1.0E+10)) Then
+                        If ((NDPstat > 0) And (System.Math.Abs(tmpYdata(kazu)) < 1.0E+10)) Then
                             NDPend = kazu
                         End If
                     End If
@@ -539,6 +540,13 @@ L0:
                     FileClose(9)
                     Exit Sub
                 End If
+            End If
+
+            If (tmpD3data = 1) Then
+                For kazu = 1 To tmpNOBS
+                    Xdata(kazu) = tmpXdata(kazu)
+                    Ydata(kazu) = tmpYdata(kazu)
+                Next kazu
             End If
 
             ' Title, dimension and count are committed only here, after every check has passed.
@@ -590,10 +598,10 @@ L0:
 
             UcaseAspDataFile = UCase(AspDataFile)
             kazu = File1.Items.Count
-            For N = 0 To kazu
+            For N = 0 To kazu - 1
                 ' Full paths are compared in upper case, so a name that differs only in letter
                 ' case still counts as the same file.
-                UcaseTextFileListBox = UCase(Dir1.Path & "\" & File1.Items(N))
+                UcaseTextFileListBox = UCase(Dir1.Path & If(Microsoft.VisualBasic.Right(Dir1.Path, 1) = "\", "", "\") & File1.Items(N))
                 If UcaseAspDataFile = UcaseTextFileListBox Then
                     Temporary = CStr(MsgBox("同じ名前のファイルがあります。" & vbLf & "上書きしていいですか", MsgBoxStyle.OKCancel + MsgBoxStyle.Exclamation, Nothing))
 
