@@ -311,6 +311,9 @@ L0:
 
                     Case "SQR"
                         S3 = System.Math.Sqrt(S1)
+
+                    Case "ABS"
+                        S3 = System.Math.Abs(S1)
                 End Select
 
             Else
@@ -405,7 +408,7 @@ L0:
 
         func = -1
         temp_str = UCase(Mid(s, s_pointer, 3))
-        For i = 0 To Len(prime) - 1
+        For i = 0 To (Len(prime) + 1) \ 4 - 1
             prime_str = Mid(prime, 4 * i + 1, 3)
             If temp_str = prime_str Then
                 s_pointer = s_pointer + 3
@@ -421,7 +424,7 @@ L0:
 
         func4 = -1
         temp_str = UCase(Mid(s, s_pointer, 4))
-        For i = 0 To Len(prime) - 1
+        For i = 0 To (Len(prime4) + 1) \ 5 - 1
             prime_str = Mid(prime4, 5 * i + 1, 4)
             If temp_str = prime_str Then
                 s_pointer = s_pointer + 4
@@ -573,6 +576,10 @@ L0:
             ISCX = 1
             CodeGen(prev_op_G)
             token_str = token(s)
+            If token_str = "*" And Mid(s, s_pointer + 1, 1) = "*" Then
+                token_str = "^"
+                s_pointer = s_pointer + 1
+            End If
         Loop
     End Sub
 
