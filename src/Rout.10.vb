@@ -168,7 +168,7 @@ ERROR_Renamed:
 		
 		' The form is shown before drawing so the text lands on a visible surface.
 		Me.Show()
-        G.Clear(Color.Empty)
+        G.Clear(Color.White)
 
         If ComAnalysis.Language = "ENG" Then
             Me.Text = "Chief Ray"
@@ -188,12 +188,12 @@ ERROR_Renamed:
         MojiReturn = mm * 1.1 * 2
 
 		aLL = MojiReturn + (mm * 1.1)
-		' Treated as twips in the check below. With mm = 14, aLL = 30.8 + 15.4 = 46.2; with
-		' MaxDataMemory = 20 that gives 1386 twips, about 92 pixels at 15 twips per pixel.
+		' Compared in pixels with the form height below. With mm = 14, aLL = 30.8 + 15.4 = 46.2; with
+		' MaxDataMemory = 20 that gives 1386 pixels.
 		GouLength = aLL * DEFINI.MaxDataMemory * 1.5
 
-		If GouLength >= VB6.PixelsToTwipsY(Me.Height) Then
-			Me.Height = CInt(VB6.TwipsToPixelsY(GouLength))
+		If GouLength >= Me.Height Then
+			Me.Height = CInt(GouLength)
 		End If
 
 		' ErrCode is only set further down, so it is still 0 here and the summary is always added.
@@ -277,7 +277,7 @@ ERROR_Renamed:
 						Str2 = "   入射光のテレセントリック指定時、有効径考慮した開口中心光線が見つかりません"
 					End If
 				End If
-				Moji = Moji & Str2
+				Moji = Moji & Str2 & vbCrLf
 			Else
 				Kei = 12
 				For iC = 1 To Kei
@@ -305,6 +305,7 @@ ERROR_Renamed:
         Next B1
 
         G.DrawString(Moji, AA, Brushes.Black, MojiLeft, MojiReturn)
+		G.Dispose() : AA.Dispose() : Br1.Dispose()
 		'UPGRADE_WARNING: Screen プロパティ Screen.MousePointer には新しい既定プロパティが適用されました。 詳細については、'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6BA9B8D2-2A32-4B6E-8D36-44949974A5B4"'をクリックしてください。
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 		Exit Sub
@@ -325,6 +326,7 @@ ERROR_Renamed:
                 MsgBox("予期しないエラーが発生しました--Rout-RayFobOut", MsgBoxStyle.OkOnly, DEFINI.AppName)
 			End If
 		End If
+		G.Dispose() : AA.Dispose() : Br1.Dispose()
 	End Sub
 
     ''' <summary>
