@@ -83,6 +83,7 @@ Partial Friend Class Rout
         End If
 
         Cursor.Current = System.Windows.Forms.Cursors.Default
+        f.Dispose() : b.Dispose() : g.Dispose()
         Exit Sub
 
 ERR_Renamed:
@@ -111,6 +112,7 @@ beforeCloseFileFrDT:
                     MsgBoxStyle.OkOnly, AppName)
             End If
         End If
+        f.Dispose() : b.Dispose() : g.Dispose()
 
     End Sub
 
@@ -486,6 +488,7 @@ beforeCloseFileRyMO:
         ' again.
         RayMemoClip(D1, 1)
         g.DrawString(D1, f, Brushes.Black, RayMemoX, RayMemoY)
+        f.Dispose() : b.Dispose() : g.Dispose()
 
         Cursor.Current = System.Windows.Forms.Cursors.Default
 
@@ -512,6 +515,7 @@ ERR_Renamed:
                 MsgBox("予期しないエラーが発生しました--Rout-RayMemoOut", MsgBoxStyle.OkOnly, AppName)
             End If
         End If
+        f.Dispose() : b.Dispose() : g.Dispose()
     End Sub
 
 End Class
