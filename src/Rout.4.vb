@@ -98,6 +98,10 @@ Partial Friend Class Rout
         '--------------------------------------------------------------------------------
 ErrorHandler:
         System.Windows.Forms.Cursor.Current = Cursors.Default
+        If Not fnt Is Nothing Then fnt.Dispose()
+        If Not brs Is Nothing Then brs.Dispose()
+        If Not FrgBrush Is Nothing Then FrgBrush.Dispose()
+        If Not Sf Is Nothing Then Sf.Dispose()
     End Sub
     '--------------------------------------------------------------------------------
     '   NAME:  サグ値計算処理
@@ -168,6 +172,14 @@ ErrorHandler:
             ' SAGZ writes the sag into ComAnalysis.SagZV. It has to be formatted before any later
             ' SAGZ call that targets the same field.
             ComAnalysis.SAGZ(ComAnalysis.SagSurfV, Y, ComAnalysis.SagXV, ComAnalysis.SagZV, ErCode)
+            If ErCode <> 0 Then
+                If ComAnalysis.Language = "ENG" Then
+                    Moji = Moji & "  Sag not computed." & vbCrLf
+                Else
+                    Moji = Moji & "  サグ値を計算できません" & vbCrLf
+                End If
+                Continue For
+            End If
             DEFINI.Conv166New(keyword, ComAnalysis.SagZV)
             Moji = Moji & keyword
             ' The last row is Y = 0, so no lower sample is taken and the slope is set to 0.
@@ -179,6 +191,10 @@ ErrorHandler:
                 ' - Z(Y-Yd)) / Yd. It is a secant over one step, not the tangent at Y. SagZV still
                 ' holds Z(Y) here because the second SAGZ call writes into ZZ.
                 TanG = (ComAnalysis.SagZV - ZZ) / Yd
+            End If
+            If ErCode <> 0 Then
+                Moji = Moji & vbCrLf
+                Continue For
             End If
             DEFINI.Conv166New(keyword, TanG)
             Moji = Moji & keyword & vbCrLf
@@ -272,6 +288,8 @@ ErrorHandler:
         ' Y starts at 0, so the table begins one line height (times 1.1) from the top.
         Y = CShort(Y + Texthigh * 1.1)
         gr.DrawString(Moji, fnt, Brushes.Black, XX, Y)
+        fnt.Dispose()
+        brs.Dispose()
 
         'カーソルを元に戻す
         System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -281,6 +299,8 @@ ErrorHandler:
         '--------------------------------------------------------------------------------
 ErrorHandler:
         System.Windows.Forms.Cursor.Current = Cursors.Default
+        If Not fnt Is Nothing Then fnt.Dispose()
+        If Not brs Is Nothing Then brs.Dispose()
     End Sub
 
     '--------------------------------------------------------------------------------
@@ -396,7 +416,7 @@ ErrorHandler:
             YY = ComAnalysis.PLObjY(i)
             ' The row number is written with two decimals. Example: 3 prints as "3.00".
             Keyword = VB6.Format(i, "0.00")
-            moji = moji & Keyword
+            moji = moji & Keyword.PadLeft(6)
             YY = ComAnalysis.PLObjY(i) '物体Y位置
             If YY = 0 Then
                 YStr = YY.ToString("0.000000")
@@ -409,7 +429,7 @@ ErrorHandler:
                     YStr = YY.ToString("0.000000")
                 End If
             End If
-            moji = moji & YStr
+            moji = moji & YStr.PadLeft(14)
             Ercode = ComAnalysis.PLChiefErCode(i)
             ' When the chief ray fails, one message replaces every image column for that row.
             If Ercode <> 0 Then
@@ -419,7 +439,7 @@ ErrorHandler:
                     YStr = "主光線が見つかりません"
                 End If
 
-                moji = moji & YStr
+                moji = moji & "  " & YStr
             Else
                 YY = ComAnalysis.PLColor(1, i) '実像高
                 If YY = 0 Then
@@ -431,7 +451,7 @@ ErrorHandler:
                         YStr = YY.ToString("0.000000")
                     End If
                 End If
-                moji = moji & YStr
+                moji = moji & YStr.PadLeft(14)
                 ' The X image coordinate column is always written as zero.
                 YY = 0
                 If YY = 0 Then
@@ -443,7 +463,7 @@ ErrorHandler:
                         YStr = YY.ToString("0.000000")
                     End If
                 End If
-                moji = moji & YStr
+                moji = moji & YStr.PadLeft(14)
 
                 YY = ComAnalysis.PLAstY(i)
                 If YY = 0 Then
@@ -455,7 +475,7 @@ ErrorHandler:
                         YStr = YY.ToString("0.000000")
                     End If
                 End If
-                moji = moji & YStr
+                moji = moji & YStr.PadLeft(14)
 
                 YY = ComAnalysis.PLAstX(i)
                 If YY = 0 Then
@@ -467,7 +487,7 @@ ErrorHandler:
                         YStr = YY.ToString("0.000000")
                     End If
                 End If
-                moji = moji & YStr
+                moji = moji & YStr.PadLeft(14)
 
                 YY = ComAnalysis.PLDist(i)                 '%歪曲収差
                 If YY = 0 Then
@@ -479,7 +499,7 @@ ErrorHandler:
                         YStr = YY.ToString("0.000000")
                     End If
                 End If
-                moji = moji & YStr
+                moji = moji & YStr.PadLeft(14)
                 If DEFINI.Nwave >= 2 Then
                     YY = ComAnalysis.PLColor(2, i) '倍率色収差2-1
                     If YY = 0 Then
@@ -491,7 +511,7 @@ ErrorHandler:
                             YStr = YY.ToString("0.000000")
                         End If
                     End If
-                    moji = moji & YStr
+                    moji = moji & YStr.PadLeft(14)
                 End If
                 If DEFINI.Nwave >= 3 Then
                     YY = ComAnalysis.PLColor(3, i) '倍率色収差3-1
@@ -504,7 +524,7 @@ ErrorHandler:
                             YStr = YY.ToString("0.000000")
                         End If
                     End If
-                    moji = moji & YStr
+                    moji = moji & YStr.PadLeft(14)
                 End If
             End If
             moji = moji & vbCrLf
@@ -538,7 +558,7 @@ ErrorHandler:
             For i = 1 To ComAnalysis.PLAxRayNbr
 
                 Keyword = VB6.Format(i, "0")
-                moji = moji & Keyword
+                moji = moji & Keyword.PadLeft(6)
 
                 YY = ComAnalysis.PLAxialY(i)  '軸上Y位置
                 If YY = 0 Then
@@ -550,7 +570,7 @@ ErrorHandler:
                         Keyword = YY.ToString("0.000000")
                     End If
                 End If
-                moji = moji & Keyword
+                moji = moji & Keyword.PadLeft(14)
                 YY = ComAnalysis.PLFanYref(i) '開口座標
                 If YY = 0 Then
                     Keyword = YY.ToString("0.000000")
@@ -561,7 +581,7 @@ ErrorHandler:
                         Keyword = YY.ToString("0.000000")
                     End If
                 End If
-                moji = moji & Keyword
+                moji = moji & Keyword.PadLeft(14)
                 ' A nonzero code replaces LAY with a message that names the surface taken from
                 ' PLFanYErSurf.
                 Ercode = ComAnalysis.PLFanYErCode(j, i)
@@ -617,7 +637,7 @@ ErrorHandler:
                             Keyword = YY.ToString("0.000000")
                         End If
                     End If
-                    moji = moji & Keyword
+                    moji = moji & Keyword.PadLeft(14)
                 End If
                 moji = moji & vbCrLf
             Next i
