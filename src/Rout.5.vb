@@ -579,7 +579,7 @@ L100:
 
         Moji = Moji & vbCrLf & vbCrLf & "  ***** グラフ　スケール *****" & vbCrLf
         a = "  球面収差            "
-        Moji = vbCrLf & Moji & a
+        Moji = Moji & vbCrLf & a
         a = "非点収差             "
         Moji = Moji & a
         a = "%歪曲収差            "
