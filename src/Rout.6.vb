@@ -417,19 +417,19 @@ Partial Friend Class Rout
             If DEFINI.ITILT(i) <> 0 Then
                 If s = 0 Then
                     Moji = Moji & vbCrLf
-                    h = "  ***** 偏芯データ *****"
+                    h = "  ***** Decenter Data *****"
                     Moji = Moji & h & vbCrLf
-                    h = "面番号"
+                    h = "   Srf"
                     Moji = Moji & h
-                    h = "    Y-ディセンタ"
+                    h = "      Y-Decenter"
                     Moji = Moji & h
-                    h = "    X-ディセンタ"
+                    h = "      X-Decenter"
                     Moji = Moji & h
-                    h = "     α-ティルト"
+                    h = "      Alpha-Tilt"
                     Moji = Moji & h
-                    h = "     β-ティルト"
+                    h = "       Beta-Tilt"
                     Moji = Moji & h
-                    h = "     γ-ティルト"
+                    h = "      Gamma-Tilt"
                     Moji = Moji & h
                     Moji = Moji & vbCrLf
                     s = 1
@@ -559,8 +559,8 @@ Partial Friend Class Rout
             Moji = Moji & vbCrLf & vbCrLf & "  ***** Graphic Scale *****" & vbCrLf
 
             h = "  Londitudinal SA     "
-            ' This puts a line break in front of the whole listing, not only before this section.
-            Moji = vbCrLf & Moji & h
+            ' A line break goes before the scale headings.
+            Moji = Moji & vbCrLf & h
             h = "Astigma              "
             Moji = Moji & h
             h = "%Distortion           "
@@ -798,6 +798,8 @@ Err_Renamed:
         ' The whole multi-line listing goes out in one DrawString call, starting one scaled line
         ' from the top.
         grp.DrawString(Moji, fnt, System.Drawing.Brushes.Black, x, y)
+        fnt.Dispose()
+        k_Brush.Dispose()
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
@@ -807,6 +809,8 @@ Err_Renamed:
 
 Err_Renamed:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        fnt.Dispose()
+        k_Brush.Dispose()
         Exit Sub
     End Sub
 End Class
