@@ -79,11 +79,11 @@ Partial Friend Class Rout
             ChiefRayClip = ss
             ' Beyond this point only developer mode or DispChiefOpd adds anything, so the result
             ' is assigned just before the possible exit. Callers then get the header plus
-            ' ChiefRayClip1's text alone.
-            If DevelopMode <> 1 And DispChiefOpd <> 1 Then Exit Function
-            ' Restores the wave saved on entry so the WaveLen lookup below uses that wave,
-            ' whatever ChiefRayClip1 left in CurrentWave.
+            ' ChiefRayClip1's text alone. The wave saved on entry is restored first, on both
+            ' paths, so the WaveLen lookup below and the caller get that wave, whatever
+            ' ChiefRayClip1 left in CurrentWave.
             CurrentWave = currentWaveTemp
+            If DevelopMode <> 1 And DispChiefOpd <> 1 Then Exit Function
             ss += vbCrLf
 
             If (Language = "ENG") Then
@@ -307,6 +307,9 @@ Partial Friend Class Rout
         startx = 0.0
         starty = starty + TN * 1.1#
         G.DrawString(ss, DMincho10, System.Drawing.Brushes.Black, startx, starty)
+        SolidBrush1.Dispose()
+        DMincho10.Dispose()
+        G.Dispose()
     End Sub
     Private Sub DispOneForm1(ByRef Object1 As Form, ByRef Moji As Object, ByRef startx As Object, ByRef cont As Object)
 
