@@ -92,7 +92,7 @@ Partial Friend Class Rout
 			' tan(FANG)); for fraction 0.5 and FANG 40 deg that is atan(0.5 * 0.8391) = 22.76 deg,
 			' not 20.
 			FangOut = ComAnalysis.SCY0 * DEFINI.RayObjYV
-			If DEFINI.Th(0) >= 100000000.0 Then FangOut = System.Math.Atan(DEFINI.RayObjYV * System.Math.Tan(ComAnalysis.FANG / 180 * Pi)) * 180 / Pi
+			If System.Math.Abs(DEFINI.Th(0)) >= 100000000.0 Then FangOut = System.Math.Atan(DEFINI.RayObjYV * System.Math.Tan(ComAnalysis.FANG / 180 * Pi)) * 180 / Pi
 			If FangOut = 0 Then 
 				FangOutStr = VB6.Format(FangOut, "0.000")
 			Else
@@ -454,6 +454,8 @@ ErrorHandler:
 		sngY = Barlh * 0.5
 		Graph.DrawString(Moji, midasiFont, Brushes.Black, sngX, sngY)
 		
+		midasiFont.Dispose()
+		RectangleB.Dispose()
 		Exit Sub
 		
 ErrorHandler: 
@@ -472,5 +474,7 @@ ErrorHandler:
 				MsgBox("予期しないエラーが発生しました--Rout-GmtfOut", MsgBoxStyle.OkOnly, DEFINI.AppName)
 			End If 
 		End If 
+		midasiFont.Dispose()
+		RectangleB.Dispose()
 	End Sub
 End Class
