@@ -174,7 +174,7 @@ Partial Friend Class RoutG
         Else
             '物体高ならば
             Dim Wy As Double = ComAnalysis.SCY0 * RayObjYV
-            If Th(0) >= 100000000.0 Then '無限遠物体ならば
+            If Abs(Th(0)) >= 100000000.0 Then '無限遠物体ならば
                 ' For an object at infinity the fraction scales the tangent of the half field
                 ' angle, not the angle itself. For example, FANG = 20 and a fraction of 0.5 give
                 ' atan(0.5 × tan 20°) = 10.31 deg, not 10.
@@ -319,6 +319,8 @@ Partial Friend Class RoutG
         g.DrawString(FF, a, Brushes.Black, Xc, Yc)
 
         g.Dispose()
+        a.Dispose()
+        BlueBrush.Dispose()
 
         ' After the Graphics is disposed, Invalidate asks the box to repaint with the new drawing.
         OutP.Invalidate()
@@ -329,6 +331,8 @@ Partial Friend Class RoutG
 ' Nspdi.
 Error0:
         g.Dispose()
+        a.Dispose()
+        BlueBrush.Dispose()
 
         Cursor.Current = System.Windows.Forms.Cursors.Default
 
@@ -383,6 +387,7 @@ Error0:
                     g.DrawString(a1, a, Brushes.DarkGreen, Xc, Yc)
                 End If
 
+                a.Dispose()
             Else
                 Dim a As Font = New Font("ＭＳ 明朝", 6, FontStyle.Regular)
                 '
@@ -507,10 +512,13 @@ Error0:
                     End If
                     '
                 End If
+                a.Dispose()
             End If
         Next j
 
         g.Dispose()
+        Font1.Dispose()
+        BlueBrush.Dispose()
 
     End Sub
 End Class
