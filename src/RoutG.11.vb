@@ -68,6 +68,9 @@ Partial Friend Class RoutG
             End If
         Next iw
         g2.Dispose()
+        F1.Dispose()
+        F2.Dispose()
+        iBrush.Dispose()
         'Plot the text on the Stock Form
         OutP.Invalidate()
         Exit Sub
@@ -188,6 +191,8 @@ Partial Friend Class RoutG
             g1.DrawEllipse(Pens.Red, xs1, ys1, xs2, ys2)
         End If
         g1.Dispose()
+        F1.Dispose()
+        iBrush.Dispose()
         'Plot the text on the Stock Form
         OutP.Invalidate()
         Exit Sub
@@ -315,7 +320,7 @@ Partial Friend Class RoutG
             xc = SCY0 * DEFINI.RayObjYV
             ' Equal image height: angle = atan(fraction * tan FANG). Example: FANG 20 and fraction
             ' 0.5 give atan(0.182) = 10.314 degrees.
-            If DEFINI.Th(0) >= 100000000.0# Then
+            If Abs(DEFINI.Th(0)) >= 100000000.0# Then
                 'Equal Image Ht. Angular diameter
                 xc = Atan(DEFINI.RayObjYV * Tan(FANG / 180 * Pi()))
                 xc = xc * 180.0# / Pi()
@@ -543,6 +548,8 @@ Partial Friend Class RoutG
 
         End If
         g1.Dispose() 'Generate Graphic images
+        F1.Dispose()
+        iBrush.Dispose()
         'Plot the text on the Stock Form
         OutQ.Invalidate()
         Exit Sub
