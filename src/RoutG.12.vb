@@ -126,10 +126,10 @@ Partial Friend Class RoutG
 			End If
 		Else 
 			TX = SCY0 * RayObjYV
-			' An object thickness of 1E+08 or more counts as an object at infinity. The label then
+			' An object thickness of magnitude 1E+08 or more counts as an object at infinity. The label then
 			' shows the real field angle, atan(frac*tan(FANG)). For example, frac 0.5 with FANG 45
 			' gives 26.565 deg rather than 22.5.
-			If Th(0) >= 1.0E+08 Then TX = Math.Atan(RayObjYV * Math.Tan(FANG / 180 * Pi())) * 180 / Pi() 'Gaussian angle
+			If Math.Abs(Th(0)) >= 1.0E+08 Then TX = Math.Atan(RayObjYV * Math.Tan(FANG / 180 * Pi())) * 180 / Pi() 'Gaussian angle
 			If TX = 0 Then 
 				TY = VB6.Format(TX, "0.000")
 			ElseIf Math.Abs(TX) >= 1000 Or Math.Abs(TX) <= 0.001 Then 
@@ -230,6 +230,8 @@ Partial Friend Class RoutG
 		L1 = Rh : L2 = Ll
 		Fig1.DrawString(Moji, Font1, Brushes.Black, L1, L2)
 		Fig1.Dispose()
+		Font1.Dispose()
+		Brush1.Dispose()
 		
 		OutP.Invalidate()
 		Cursor.Current = Cursors.Default
@@ -238,7 +240,9 @@ PlotSPDbase_ErrorHandler:
         ' Error trapping is turned off first, so a failure inside this handler is not trapped
         ' again.
         On Error GoTo 0
-        Fig1.Dispose()
+        If Not Fig1 Is Nothing Then Fig1.Dispose()
+        If Not Font1 Is Nothing Then Font1.Dispose()
+        If Not Brush1 Is Nothing Then Brush1.Dispose()
 
         Cursor.Current = Cursors.Default
         If Language = "ENG" Then
@@ -304,6 +308,7 @@ PlotSPDbase_ErrorHandler:
                     L2 = as_yzero + PupilMemory(I, 1) * outq_ysca - (SizY * 0.5)
                     Fig1.DrawString(V, myFont, Brushes.DarkGreen, L1, L2)
                 End If
+				myFont.Dispose()
 			Else 
 				Dim myFont As System.Drawing.Font
 				myFont = New System.Drawing.Font("ＭＳ 明朝", 6, System.Drawing.FontStyle.Regular)
@@ -385,9 +390,12 @@ PlotSPDbase_ErrorHandler:
                         Fig1.DrawString(V, myFont, Brushes.Magenta, L1, L2)
                     End If
                 End If
+				myFont.Dispose()
 			End If 
 		Next I
 		Fig1.Dispose()
+		Font1.Dispose()
+		Brush1.Dispose()
 	End Sub
 	''ピックアップデータのプロット 
 	Private Sub PlotSPDdata()
