@@ -57,6 +57,9 @@ Partial Friend Class RoutG
             End If
         Next iw
 
+        Fon.Dispose()
+        Fon2.Dispose()
+        Brs.Dispose()
         Grapx.Dispose()
         ' Drawing goes straight onto the form surface. The picture box is invalidated afterwards.
         OutP.Invalidate()
@@ -181,6 +184,8 @@ Partial Friend Class RoutG
             SPh = CType(Value * 2 * DEFINI.as_ysca, Single)
             Grapx.DrawEllipse(Pens.Red, SPx, SPy, SPw, SPh)
         End If
+        Fon.Dispose()
+        Brs.Dispose()
         Grapx.Dispose()
         OutP.Invalidate()
     End Sub
@@ -304,13 +309,13 @@ Partial Friend Class RoutG
                                 SumTX = SumTX + (ComAnalysis.SPDXsave(NTR, j)) ^ 2
                             End If
                         Next NTR
+                        ComAnalysis.SPDY(j) = SumTY / ComAnalysis.NSPDtran(j)
+                        ComAnalysis.SPDX(j) = SumTX / ComAnalysis.NSPDtran(j)
+                        ' The weighted mean of mean squares is rooted below. The combined RMS is
+                        ' therefore not the weighted mean of the per-wavelength RMS values.
+                        ComAnalysis.SPDY(0) = ComAnalysis.SPDY(0) + ComAnalysis.SPDY(j) * ComAnalysis.WaveWgt(j) / SUMWGT
+                        ComAnalysis.SPDX(0) = ComAnalysis.SPDX(0) + ComAnalysis.SPDX(j) * ComAnalysis.WaveWgt(j) / SUMWGT
                     End If
-                    ComAnalysis.SPDY(j) = SumTY / ComAnalysis.NSPDtran(j)
-                    ComAnalysis.SPDX(j) = SumTX / ComAnalysis.NSPDtran(j)
-                    ' The weighted mean of mean squares is rooted below. The combined RMS is
-                    ' therefore not the weighted mean of the per-wavelength RMS values.
-                    ComAnalysis.SPDY(0) = ComAnalysis.SPDY(0) + ComAnalysis.SPDY(j) * ComAnalysis.WaveWgt(j) / SUMWGT
-                    ComAnalysis.SPDX(0) = ComAnalysis.SPDX(0) + ComAnalysis.SPDX(j) * ComAnalysis.WaveWgt(j) / SUMWGT
                 Next j
                 ComAnalysis.SPDY(0) = Math.Sqrt(ComAnalysis.SPDY(0))
                 ComAnalysis.SPDX(0) = Math.Sqrt(ComAnalysis.SPDX(0))
