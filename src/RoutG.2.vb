@@ -119,7 +119,7 @@ Partial Friend Class RoutG
 			End If
 		Else
 			i = SCY0 * RayObjYV
-			If Th(0) >= 100000000.0 Then
+			If Math.Abs(Th(0)) >= 100000000.0 Then
 				' The fraction scales the tangent, not the angle. For example, FANG 20 and
 				' fraction 0.5 give atan(0.5*tan 20°), about 10.31 degrees.
 				i = Math.Atan(RayObjYV * System.Math.Tan(FANG / 180 * Pi()))
