@@ -163,7 +163,7 @@ Partial Friend Class RoutG
         Next iWave
         For iWave = iwStart To iwEnd
             If iWave = 1 Then
-                If ComAnalysis.SPDwaveNbr = 1 Then
+                If ComAnalysis.SPDwaveNbr = 1 Or ComAnalysis.SPDwaveNbr = 0 Then
                     PlotSPDdata()
                 End If
                 ComAnalysis.SPDR(0) = ComAnalysis.SPDR(0) + ComAnalysis.SPDR(iWave) * ComAnalysis.WaveWgt(iWave) / sumWgt
@@ -252,6 +252,7 @@ Partial Friend Class RoutG
 Err_Renamed:
 
         ComAnalysis.RayInterFace = 2
+        ComAnalysis.NpupilDev = SaveNpupilDev
         KK = iWave
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
