@@ -228,6 +228,10 @@ Partial Friend Class RoutG
 					Else
 						Ylocal = yRef
 					End If
+					If RayAiming <> 1 Then
+						x0 = yRef
+						y0 = xRef
+					End If
 					' A vignetted ray is flagged -1 in both error slots and keeps its pupil point
 					' for the pupil map.
 					If VigCheck(Entr, yc, x0, y0) Then
@@ -448,6 +452,10 @@ Partial Friend Class RoutG
 								Ylocal = yRef
 							Else
 								Ylocal = yRef
+							End If
+							If RayAiming <> 1 Then
+								x0 = yRef
+								y0 = xRef
 							End If
 							If VigCheck(Entr, yc, x0, y0) Then
 								IERRAY(1) = -1
