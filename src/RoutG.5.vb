@@ -179,6 +179,13 @@ Partial Friend Class RoutG
                     SpdWV1(K10, 4) = y
                     SpdWV1(K10, 5) = IERRAY(1)
                     SpdWV1(K10, 6) = IERRAY(2)
+                Else
+                    SpdWV1(K10, 1) = yref
+                    SpdWV1(K10, 2) = xref
+                    SpdWV1(K10, 3) = yref
+                    SpdWV1(K10, 4) = xref
+                    SpdWV1(K10, 5) = 0
+                    SpdWV1(K10, 6) = 0
                 End If
                 SpdMemory(K10, 0) = 0.0#
                 IPupilMemory(K10) = 0
