@@ -152,7 +152,7 @@ Partial Friend Class RoutG
                             RayStopEasy(XP, YP, yref, xref, Iray)
                         End If
                         SpdWV1(Nspd, 1) = yref
-                        SpdWV1(Nspd, 2) = yref
+                        SpdWV1(Nspd, 2) = xref
                     End If
                     SpdMemory(Nspd, 0) = 0
                     ' Only the failure branch writes this flag, so it must be cleared before every
