@@ -760,6 +760,9 @@ SKiPX:
             g.DrawString(TmpDEF, MyFont, Brushes.Black, xp1, yp1)
         End If
 
+        Brush.Dispose()
+        MyFont.Dispose()
+        g.Dispose()
         Exit Sub
     End Sub
 End Class
