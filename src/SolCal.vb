@@ -58,6 +58,7 @@ Friend Class SolCal
         Dim fx, dfdx, d2fdxdx As Double
         Dim F2d, Df_dx, Df_dy, D2f_dxdy As Double
         Dim IniKeiToriatu(DEFINI.NPARM) As Double
+        Dim splineFileOpen As Boolean = False
         On Error GoTo ErrorHandler
 
         If (DEFINI.AspSplineMode = 0) Then
@@ -166,6 +167,7 @@ Friend Class SolCal
             ElseIf (DEFINI.AspD3data = 2) Then
                 ' ２５Ｋ仕様のデータ読み込み
                 FileOpen(9, "SplineBuilded", OpenMode.Input)
+                splineFileOpen = True
                 ' The file starts with the total element count, which is also stored in
                 ' Spline3D(0). The remaining totalnum - 1 values fill indices 1 onward.
                 Input(9, totalnum)
@@ -175,6 +177,7 @@ Friend Class SolCal
                     Input(9, Spline3D(i))
                 Next i
                 FileClose(9)
+                splineFileOpen = False
 
                 fbnum = CShort(Spline3D(2))
 
@@ -217,6 +220,7 @@ Friend Class SolCal
 
 ' Every runtime error in the click handler ends here, with the cursor reset and a generic message.
 ErrorHandler: 
+        If splineFileOpen Then FileClose(9)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         MsgBox("予期しないエラーが発生しました--" & modname, MsgBoxStyle.OkOnly, DEFINI.AppName)
 
