@@ -70,9 +70,6 @@ Module Solve_Linear_Sistems
         Next k
 
         max = er(rin)
-        If max = 0 Then
-            Exit Sub
-        End If
 
         For k = rin + 1 To n
             If max < er(k) Then
@@ -80,7 +77,7 @@ Module Solve_Linear_Sistems
                 For c = rin To n + 1
                     t = Mc(rin, c)
                     Mc(rin, c) = Mc(k, c)
-                    Mc(k, c) = t
+                    Mc(k, c) = -t
                 Next c
                 max = er(k)
             End If
