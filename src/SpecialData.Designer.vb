@@ -315,7 +315,7 @@ Partial Class SpecialData
         Me.Picture2.Font = New System.Drawing.Font("ＭＳ Ｐゴシック", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.Picture2.ForeColor = System.Drawing.SystemColors.ControlText
         Me.Picture2.Image = CType(resources.GetObject("Picture2.Image"), System.Drawing.Image)
-        Me.Picture2.Location = New System.Drawing.Point(12, 34)
+        Me.Picture2.Location = New System.Drawing.Point(12, 3)
         Me.Picture2.Name = "Picture2"
         Me.Picture2.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Picture2.Size = New System.Drawing.Size(666, 162)

@@ -553,8 +553,8 @@ Friend Class SpecialData
 			Delete_Button.Text = "Delete"
 			HelpButton.Text = "Help [F1]"
 			Label6.Text = "Surface Number"
-			' Both pictures are the same size. The language decides which one is shown, and it is
-			' moved to the top-left spot, since Picture2 is placed lower in the designer.
+			' Both pictures are the same size and share the top-left spot. The language decides
+			' which one is shown.
 			Picture2.Left = 12
 			Picture2.Top = 3
 			Picture1.Visible = False
