@@ -78,7 +78,7 @@ Friend Class SystemSet
         ' default PVOPD
 
 
-        MTFswitchBox.Text = RSet(PVopdLimDefault.ToString("G2"), 8)
+        MTFswitchBox.Text = RSet(PVopdLimDefault.ToString("G"), 13)
         ' The inner format gives whole digits and the outer one right-aligns them in 6 characters,
         ' e.g. 50 becomes "    50". Val later ignores the leading spaces.
         NMItersDefaultBox.Text = VB6.Format(VB6.Format(NM_ItMaxDefault, "#0"), "@@@@@@")
