@@ -37,9 +37,11 @@ Partial Friend Class Tansaku
         '----------------------------------------------------------
         If DEFINI.Gunsu = 2 Then
             CalcTTL(TTL(1), BX, BY)
+            CalcTTL(TTL(2), SX, VX)
         ElseIf DEFINI.Gunsu = 3 Then
             CalcTTL(TTL(1), BX, BY)
             CalcTTL(TTL(2), SX, SY)
+            CalcTTL(TTL(3), TX, VX)
         Else
             ' Any Gunsu other than 2 or 3 is treated as four groups.
             CalcTTL(TTL(1), BX, BY)
