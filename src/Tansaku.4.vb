@@ -36,6 +36,8 @@ Partial Friend Class Tansaku
         Dim tate, yoko, tate0, tate1, dyoko As Single
         Dim dtate As Double
 
+        Try
+
         ' Only visible boxes are checked, in the order FcsNbr, BariNbr, CompeNbr. The first
         ' nonzero ErrCoord decides which box gets focus.
         If FcsNbr.Visible Then
@@ -585,6 +587,12 @@ Partial Friend Class Tansaku
             Ztarget.Focus()
         Else
         End If
+
+        Finally
+            dc.Dispose()
+            fnt.Dispose()
+            br.Dispose()
+        End Try
 
     End Sub
 
