@@ -209,7 +209,7 @@ Partial Friend Class Tansaku
 		
 		ZtargetV = Val(Ztarget.Text)
 		
-		If ZtargetV >= 100000000 Then 'target精度は小さな数を要求される。0.01 10^-8単位まで位相差は要求されるのだろう
+		If ZtargetV > 1000000000000000.0# Then 'target精度は小さな数を要求される。0.01 10^-8単位まで位相差は要求されるのだろう
 			ZtargetV = 1000000000000000.0#
 		ElseIf ZtargetV < -1000000000000000.0# Then 
 			ZtargetV = -1000000000000000.0#
