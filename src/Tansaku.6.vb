@@ -400,7 +400,7 @@ Partial Friend Class Tansaku
                 Else
                     MsgBox("内部移動群の終了面番号が不適切です", , AppName)
                 End If
-                BariNbr.Focus()
+                CompeNbr.Focus()
                 Exit Sub
             End If
 
