@@ -87,6 +87,9 @@ Partial Friend Class Tansaku
                 ErrorText = "面番号が不適切です"
                 ErrorText &= "（第3群最終面は第2群最終面より後になければならない）"
                 MsgBox(ErrorText, 48, "4群ズームポジション探索")
+                If 0 < FcsNbrV And FcsNbrV < Msurf Then
+                    GapText = VB6.Format(Th(FcsNbrV), "#0.00000")
+                End If
                 ObjLabel.Text = "第1-2群間現在値 " & GapText & "～"
             End If
             BariNbr.Focus()
@@ -156,7 +159,7 @@ Partial Friend Class Tansaku
                 MsgBox(ErrorText, 48, "4群ズームポジション変化")
             End If
             MoveStepNbr.Focus()
-        ElseIf Mokuteki = 11 And (MaxDataMemory + MoveStepNbrV) > MaxMoveStepNbr Then
+        ElseIf Mokuteki = 11 And ((MaxDataMemory + MoveStepNbrV) > MaxMoveStepNbr Or (MaxDataMemory <= 1 And (MaxDataMemory + MoveStepNbrV) >= MaxMoveStepNbr)) Then
             If ComAnalysis.Language = "ENG" Then
                 ErrorText = "Number of steps is invalid"
                 ErrorText = ErrorText & vbCrLf & "(Total number of steps exceed the upper limit " & MaxMoveStepNbr - 1 & ")"
@@ -240,6 +243,9 @@ Partial Friend Class Tansaku
                         ObjGiven.Focus()
                         UpdateTh.Visible = False
                         Cursor.Current = System.Windows.Forms.Cursors.Default
+                        g.Dispose()
+                        f.Dispose()
+                        b.Dispose()
                         Exit Sub
                     Else
                         ' Step 0 is stored only while the table holds at most one row; otherwise
@@ -296,9 +302,15 @@ Partial Friend Class Tansaku
                 ObjGiven.Text = ""
                 ObjGiven.Focus()
                 MemoryHyouji.Visible = True
+                g.Dispose()
+                f.Dispose()
+                b.Dispose()
                 Exit Sub
             End If
         End If
+        g.Dispose()
+        f.Dispose()
+        b.Dispose()
     End Sub
 
     Private Sub UpdTh()
