@@ -395,12 +395,12 @@ Friend Class TiltDec
 		' skips the leading spaces.
 		WorkValue2 = VB6.Format(NbrSurf.Text, "@@@@@")
 		NbrSurf.Text = WorkValue2
-		Dim NSurf As Short
+		Dim NSurf As Integer
 		NSurf = Val(WorkValue2)
 
-        ' Option Strict Off lets the padded text compare against the number. Valid surface numbers
+        ' Valid surface numbers
         ' run from 1 to Msurf - 1, and focus is sent back until one is entered.
-        If NSurf < 1 Or NbrSurf.Text > Msurf - 1 Then
+        If NSurf < 1 OrElse NSurf > Msurf - 1 Then
             MsgBox("面番号が適切ではありません", MsgBoxStyle.OkOnly, AppName)
             NbrSurf.Focus()
         Else
@@ -442,7 +442,7 @@ Friend Class TiltDec
 		TILT(NSurf, 3) = Val(GammaBox.Text)
 		' ITILT is set only when some entered value is nonzero. When every value is zero, ITILT
 		' keeps whatever it held before.
-		If (DEC(NSurf, 1) <> 0 Or DEC(NSurf, 2) <> 0 Or TILT(NSurf, 1) <> 0 Or TILT(NSurf, 2) <> 0) Or CLng(TILT(NSurf, 3)) Then
+		If (DEC(NSurf, 1) <> 0 Or DEC(NSurf, 2) <> 0 Or TILT(NSurf, 1) <> 0 Or TILT(NSurf, 2) <> 0) Or TILT(NSurf, 3) <> 0 Then
 			If TiltSelButton.Checked Then
 				' 1 means shift in Y first, then tilt by α, as the TiltSelButton caption says.
 				ITILT(NSurf) = 1
