@@ -94,9 +94,9 @@ Partial Friend Class Variables
             ElseIf Th(i) < 0 Then
                 tRN1 = -1000
                 tRN2 = -0.1
-                ' With a negative thickness and this index test true, the range becomes -1000 to
-                ' -100.
-                If (Math.Abs(Rn(i, 1)) - 1) < 1.0E-06 Then tRN2 = -100
+                ' With a negative thickness and this index test true, the range becomes -100 to
+                ' -0.1.
+                If (Math.Abs(Rn(i, 1)) - 1) < 1.0E-06 Then tRN1 = -100
             Else
                 ' For zero thickness the sign of Rn picks the side. When the index test is true
                 ' the range is 0 to 1000 or -1000 to 0; otherwise it is 0 to 100 or -100 to 0.
@@ -168,13 +168,13 @@ Partial Friend Class Variables
             NVblc = Nvariab + 5
 
             ReDim Preserve VariabX(NVblc), VariabXL(NVblc), GeC(NVblc), BestC(NVblc)
-            ReDim Preserve GlobalBestC(Nvariab)
+            ReDim Preserve GlobalBestC(NVblc)
             ReDim Preserve VariabType(NVblc), jVariab(NVblc)
             ReDim Preserve VariabLo(NVblc), VariabUp(NVblc)
             ReDim Preserve VariabLoT(NVblc), VariabUpT(NVblc)
 
 
-            ReDim Preserve VariabDeriv(Nvariab), VariabDerivT(Nvariab)
+            ReDim Preserve VariabDeriv(NVblc), VariabDerivT(NVblc)
 
             ReDim Preserve VariabTemp(NVblc)
 
@@ -326,6 +326,13 @@ DispVariab:
             Exit Sub
         End If
 
+
+        If VTyp = "N1" Then
+            If Rn(jSurf, 1) < 0 Then
+                MinVV = -VariabUp(i)
+                MaxVV = -VariabLo(i)
+            End If
+        End If
 
         ' The inner format turns the number into integer text, and "@@@@@@" right-aligns it in six
         ' characters. Example: 3 becomes "     3".
