@@ -1405,7 +1405,7 @@ Partial Public Class VigSet
         ' All captions and the explanatory text depend on Language being exactly "ENG". Any other
         ' value gives the Japanese texts.
         If Language = "ENG" Then
-            Me.Text = "Setup Vinetting"
+            If RayInterFace <> 12 Then Me.Text = "Setup Vignetting"
             MenuClose.Text = "Close"
             Help.Text = "Help"
             SetteiButton.Text = "Setup"
@@ -1597,9 +1597,10 @@ Partial Public Class VigSet
                     VigXUV(It) = Val(VigXU5.Text)
             End Select
         Next It
+        ' Rows at object height 0 are axial and ignored, so only off-axis heights must differ.
         For It = 2 To Nvigset
-            For j = 1 To j - 1
-                If VigObjV(It) = VigObjV(j) Then
+            For j = 1 To It - 1
+                If VigObjV(It) <> 0.0# And VigObjV(It) = VigObjV(j) Then
                     If Language = "ENG" Then
                         MsgBox("The same object points are specified.", , AppName)
                     Else
