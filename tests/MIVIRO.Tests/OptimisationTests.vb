@@ -125,6 +125,29 @@ Public Class OptimisationTests
         Assert.Equal(T, Ui.Run(Function() OpeElmt(1)), 9)
     End Sub
 
+    ''' <summary>With ray aiming, a Y fan from -0.5 to 0.5 of three rays traces the rays at 0.5, 0 and -0.5 of the pupil.</summary>
+    <Fact>
+    Public Sub AimedYFanTracesItsOwnPupilLimits()
+        OpenLens("optim-singlet-efl.miviro")
+        Ui.Run(Sub() Ui.MainForm.MenuOperands.PerformClick())
+        Dim o = Dialog(Of Global.MIVIRO.Operands)()
+        Ui.Run(Sub()
+                   o.OpeTypComboBox.SelectedIndex = 26 ' RAY_DY
+                   o.OpeObjBox.Text = "0" : o.OpeRefYBox.Text = "0.5" : o.OpeRefXBox.Text = "0"
+                   o.AddButton.PerformClick()
+                   o.OpeTypComboBox.SelectedIndex = 30 ' YFANDY
+                   o.OpeObjBox.Text = "0" : o.OpeRefYBox.Text = "-0.5" : o.OpeRefXBox.Text = "0.5"
+                   o.jsOpeBox.Text = "1" : o.jeOpeBox.Text = "3"
+                   o.AddButton.PerformClick()
+                   o.CloseButton.PerformClick()
+               End Sub)
+        Assert.Equal({"RAY_DY ", "YFANDY "}, Ui.Run(Function() {OpeType(2), OpeType(3)}))
+        ' On axis the rays at 0.5 and -0.5 miss the chief ray by the same amount, and the ray at 0 meets it.
+        Dim dy = Ui.Run(Function() OpeElmt(2))
+        Assert.True(Math.Abs(dy) > 0.1)
+        Assert.Equal(Math.Abs(dy) * Math.Sqrt(2 / 3.0), Ui.Run(Function() OpeElmt(3)), 6)
+    End Sub
+
     ''' <summary>Optimize › DLS brings the singlet to its EFL target, shows its progress and leaves the lens in the grid.</summary>
     <Fact>
     Public Sub DlsBringsTheSingletToItsEflTarget()
