@@ -235,6 +235,33 @@ Public Class OptimisationTests
         Ui.Run(Sub() l.CloseButton.PerformClick())
     End Sub
 
+    ''' <summary>The variables template on a lens with an aspheric surface also takes its conic and four coefficients; the lens is then saved with all of them.</summary>
+    <Fact>
+    Public Sub TemplateOnAnAsphericLensIsSaved()
+        Dim main = Ui.MainForm
+        Dim work = OpenLens("optim-singlet.miviro")
+        ' Surface 1 becomes aspheric, as the grid's Special column menu makes it.
+        Ui.Click(5 + Ui.Run(Function() Nwave) + 3, 1, MouseButtons.Left)
+        Ui.Run(Sub() main.Aspheric.PerformClick())
+        Dim asp = Dialog(Of Global.MIVIRO.SpecialData)()
+        Ui.Run(Sub() asp.NbrCC.Focus())
+        Ui.Type("-1{ENTER}")
+        Ui.Run(Sub() asp.OK_Button.PerformClick())
+        Ui.Run(Sub() main.MenuVariables.PerformClick())
+        Ui.Run(Sub()
+                   Dim v = Application.OpenForms.OfType(Of Global.MIVIRO.Variables)().Single()
+                   v.MnuTemplate.PerformClick()
+                   v.CloseButton.PerformClick()
+               End Sub)
+        Assert.Equal({"CV", "CV", "TH", "TH", "CC", "AD", "AE", "AF", "AG"}, Ui.Run(Function() VariabType.Skip(1).Take(Nvariab).ToArray()))
+        Dim said = Ui.Messages.Count
+        Ui.Run(Sub() main.Menu_Wsave(4).PerformClick())
+        Assert.Empty(MessagesSince(said))
+        Dim saved = File.ReadAllLines(work).Select(Function(l) String.Join(" ", l.Split({" "c, vbTab(0)}, StringSplitOptions.RemoveEmptyEntries))).ToArray()
+        Assert.Contains("NVARIAB 9", saved)
+        Assert.Equal(9, saved.Count(Function(l) l.StartsWith("VARIAB ")))
+    End Sub
+
     ''' <summary>What a trial user and an empty setup are refused: ten variables and ten elements at most, no Simplex nor Global Explorer, no DLS run without elements.</summary>
     <Fact>
     Public Sub TrialLimitsAndAnEmptySetupAreRefused()
