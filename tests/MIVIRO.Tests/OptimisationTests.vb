@@ -262,6 +262,29 @@ Public Class OptimisationTests
         Assert.Equal(9, saved.Count(Function(l) l.StartsWith("VARIAB ")))
     End Sub
 
+    ''' <summary>Optimize › Setup Vignetting refuses one off-axis height in two rows; the rows left on axis are ignored.</summary>
+    <Fact>
+    Public Sub VignettingRefusesAnOffAxisHeightGivenTwice()
+        OpenLens("optim-singlet.miviro")
+        Ui.Run(Sub() Ui.MainForm.MenuVigSet.PerformClick())
+        Dim s = Dialog(Of Global.MIVIRO.VigSet)()
+        Dim said = Ui.Messages.Count
+        Ui.Run(Sub()
+                   s.ObjY1.Text = "0.5" : s.ObjY2.Text = "0.5"
+                   s.SetteiButton.PerformClick()
+               End Sub)
+        Assert.Equal({"The same object points are specified."}, MessagesSince(said))
+        Assert.False(Ui.Run(Function() s.IsDisposed))
+        Ui.Run(Sub()
+                   s.ObjY2.Text = "1" : s.VigYL2.Text = "-0.8"
+                   s.SetteiButton.PerformClick()
+               End Sub)
+        Assert.Equal({"The same object points are specified."}, MessagesSince(said))
+        Assert.True(Ui.Run(Function() s.IsDisposed))
+        Assert.Equal({0.5, 1.0, 0.0, 0.0, 0.0}, Ui.Run(Function() Global.MIVIRO.ComAnalysis.VigObjV.Skip(1).ToArray()))
+        Assert.Equal(-0.8, Ui.Run(Function() Global.MIVIRO.ComAnalysis.F1VigYL))
+    End Sub
+
     ''' <summary>What a trial user and an empty setup are refused: ten variables and ten elements at most, no Simplex nor Global Explorer, no DLS run without elements.</summary>
     <Fact>
     Public Sub TrialLimitsAndAnEmptySetupAreRefused()
