@@ -433,7 +433,7 @@ SkipField:
 				NpupilSPD = 256
 			End If
 			
-		ElseIf EvalInterFaceB = 4 Or EvalInterFaceB = 7 And iCheckOPD = 1 Then 
+		ElseIf EvalInterFaceB = 4 Or EvalInterFaceB = 7 Then 
 			
 			If OptionButton(0).Checked Then
 				NpupilSPD = 16
@@ -490,7 +490,8 @@ SkipField:
 			' The FFT grid is always twice the pupil sample count.
 			NfftGrid = NpupilDev * 2
 			
-		ElseIf EvalInterFaceB = 6 Or EvalInterFaceB = 61 Or (RayInterFace = 7 And iCheckOPD = 2) Then 
+		End If
+		If EvalInterFaceB = 6 Or EvalInterFaceB = 61 Or EvalInterFaceB = 7 Then
 			
 			If OptionButton(0).Checked Then NpupilDev = 16
 			If OptionButton(1).Checked Then NpupilDev = 32
