@@ -521,7 +521,7 @@ Partial Friend Class GraphReport
             End If
             PeakOpdCheck(iWave) = PeakOpd
             ValleyOpdCheck(iWave) = ValleyOpd
-            PVopdCheck(iWave) = PVopd
+            PVopdCheck(iWave) = PeakOpd - ValleyOpd
 
         Next iWave
         Nnh = 0
