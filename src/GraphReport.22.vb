@@ -253,7 +253,7 @@ Partial Friend Class GraphReport
 
             PeakOpdCheck(J) = PeakOpd
             ValleyOpdCheck(J) = ValleyOpd
-            PVopdCheck(J) = PVopd
+            PVopdCheck(J) = PeakOpd - ValleyOpd
 
 NextJ2:
         Next J
