@@ -120,6 +120,35 @@ Public Class EvaluationTests
     End Sub
 
     <Fact>
+    Public Sub MtfRunAgainAfterAGeometricFallbackTakesTheChosenPupilGrid()
+        Ui.OpenLens("Lenses/eval-slow.miviro")
+        Try
+            ' A P-V limit below the lens's 0.018 waves: the field falls back to the geometric MTF.
+            Evaluate(Ui.MainForm.MultiMTF, Sub(d)
+                                               For Each tb In New TextBox() {d.RayObjY, d.RayObjX, d.RayObjZ, d.RayObjY4, d.RayObjY5}
+                                                   tb.Text = "0"
+                                               Next
+                                               d.Num2Box.Text = "60"
+                                               d.Num3Box.Text = "10"
+                                               d.Arg2Box.Text = "0.001"
+                                           End Sub)
+            Assert.Equal(1S, Ui.Run(Function() MMTFtyp(1)))
+            ' Closing the result window brings the dialog back; run again with a 16 x 16 grid and a wide limit.
+            Ui.Run(Sub() Application.OpenForms("RoutG")?.Close())
+            Assert.True(Ui.Run(Function() Dialog.Visible))
+            Ui.Run(Sub()
+                       Dialog.OptionButton(0).Checked = True
+                       Dialog.Arg2Box.Text = "10"
+                       Dialog.ExeButton.PerformClick()
+                   End Sub)
+            Assert.Equal(2S, Ui.Run(Function() MMTFtyp(1)))
+            Assert.Equal(16S, Ui.Run(Function() mmNPupilDev))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EvaluationDialogRefusesWhatItCannotRun()
         Ui.OpenLens("Lenses/eval-slow.miviro")
         Dim main = Ui.MainForm
