@@ -193,7 +193,7 @@ Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
 Me.AutoSize = True
 Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
 Me.BackColor = System.Drawing.SystemColors.Window
-Me.CancelButton = Me.OK_Button
+Me.CancelButton = Me.Cancell_Button
 Me.ClientSize = New System.Drawing.Size(823, 360)
 Me.Controls.Add(Me.FileMei)
 Me.Controls.Add(Me.FilePattern)
