@@ -190,7 +190,7 @@
         Me.AutoSize = True
         Me.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
         Me.BackColor = System.Drawing.SystemColors.Window
-        Me.CancelButton = Me.OK_Button
+        Me.CancelButton = Me.Cancell_Button
         Me.ClientSize = New System.Drawing.Size(823, 359)
         Me.Controls.Add(Me.FileMei)
         Me.Controls.Add(Me.FilePattern)
