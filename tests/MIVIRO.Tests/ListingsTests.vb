@@ -201,6 +201,24 @@ Public Class ListingsTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The aberration listing (Rout's text for the field figures that Report A works out) holds the
+    ''' chief-ray table in columns: each row is the field and one number per heading, the image
+    ''' height as traced.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportAListingKeepsTheChiefRayColumnsApart()
+        Ui.OpenLens("Lenses/files-singlet.miviro")
+        Ui.Run(Sub() Ui.MainForm.Mnu_GraphFanSpd.PerformClick())
+        Ui.Settle()
+        Ui.Run(Sub() Global.MIVIRO.My.MyProject.Forms.GraphReport.Close())
+        Dim text = Ui.Run(Function() Listing(Rout, "LongClip", 1))
+        Dim values = Numbers(Row(text, "1.00"))
+        Assert.Equal(6 + Nwave, values.Length)
+        Assert.Equal(1.0, values(0))
+        Assert.Equal(Ui.Run(Function() Global.MIVIRO.ComAnalysis.PLColor(1, 1)), values(2), 6)
+    End Sub
+
     ''' <summary>Tools › Surface sag lists z = c r² / (1 + √(1 − c² r²)) of a sphere, with r² = x² + y².</summary>
     <Fact>
     Public Sub SagListingOfASphere()
