@@ -143,6 +143,9 @@ Partial Friend Class RoutG
             End If
         Next isagi
         AkimaPlot(5, Me, 1, ComAnalysis.MTFstepNbr + 1)
+        gr.Dispose()
+        fo0.Dispose()
+        bsb0.Dispose()
     End Sub
 
     ''' <summary>
@@ -248,7 +251,7 @@ Partial Friend Class RoutG
             End If
         Else
             chiefangl = SCY0 * RayObjYV
-            If Th(0) >= 1.0E+08 Then
+            If Math.Abs(Th(0)) >= 1.0E+08 Then
                 ' The fraction scales the tangent, not the angle: FANG 20 and RayObjYV 0.5 give
                 ' atan(0.5 × 0.364), about 10.3 degrees rather than 10.
                 chiefangl = Math.Atan(RayObjYV * Math.Tan(FANG / 180.0 * Pi))
@@ -456,6 +459,8 @@ Partial Friend Class RoutG
         End If
 
         gr.Dispose()
+        fo0.Dispose()
+        bsb0.Dispose()
         ' Invalidate so that OutQ repaints with the new header.
         OutQ.Invalidate()
     End Sub
