@@ -340,10 +340,10 @@ Friend Class AbeDrawG1
                 ppx1 = 10
                 ppy1 = ppy1 + at
                 ppx = SPDobjYV(Nj) * SCY0
-                ' Otherwise, with Th(0) of 1.0E+08 or more, the angle follows the tangent:
+                ' Otherwise, with |Th(0)| of 1.0E+08 or more, the angle follows the tangent:
                 ' fraction 0.5 and FANG 20 give atan(0.5·tan 20°) ≈ 10.31 deg. Below that, the
                 ' label is the fraction times SCY0, shown in mm.
-                If Th(0) >= 1.0E+08 Then
+                If Math.Abs(Th(0)) >= 1.0E+08 Then
                     ppx = Math.Atan(SPDobjYV(Nj) * Math.Tan(FANG / 180 * Pi))
                     ppx = ppx * 180 / Pi
                 End If
@@ -822,7 +822,7 @@ L0:
                 ux1 = 10
                 uy1 = uy1 + at
                 Wy = FanObjYV(i) * SCY0
-                If Th(0) >= 1.0E+08 Then
+                If Math.Abs(Th(0)) >= 1.0E+08 Then
                     Wy = Math.Atan(FanObjYV(i) * Math.Tan(FANG / 180 * Pi))
                     Wy = Wy * 180 / Pi
                 End If
