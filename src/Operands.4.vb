@@ -878,8 +878,8 @@ Partial Friend Class Operands
         End If
         OpeVal = Val(OpeTargetBox.Text)
         OpeVig = Val(OpeWeightBox.Text)
-        If OpeType = "ROBUST " Then IRobust = 1
         If OpeType = "ROBUST " Then 'When the type of element is ROBUST
+            IRobust = 1
             RobustFobY = 1.0#
             F0VigYU = 1.0#
             F1VigYL = -1.0#

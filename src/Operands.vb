@@ -721,12 +721,12 @@ Partial Friend Class Operands
 		
 		vtarget = vtargetQ
 		vweight = vweightQ
-		If vtype = "ROBUST " Then ComAnalysis.IRobust = 1
 		
 		' Adding a ROBUST operand resets the vignetting limits to their defaults. Any vignetting
 		' set whose object value is exactly 1.0 then overrides them; if several match, the last
 		' one wins.
 		If vtype = "ROBUST " Then 
+			ComAnalysis.IRobust = 1
 			
 			ComAnalysis.RobustFobY = 1#
 			ComAnalysis.F0VigYU = 1#
