@@ -53,6 +53,19 @@ Friend Class LensDrawCondition
 		End If
 	End Sub
 	
+	''' <summary>
+	''' The count in DrawObjNbr, clamped to 1..DrawObjNbrMax, so 0 or a negative number becomes 1.
+	''' Val skips the five-character padding of the box.
+	''' </summary>
+	Private Function DrawObjCount() As Short
+		DrawObjCount = CShort(Val(DrawObjNbr.Text))
+		If DrawObjCount <= 0 Then
+			DrawObjCount = 1
+		ElseIf DrawObjCount > DrawObjNbrMax Then
+			DrawObjCount = DrawObjNbrMax
+		End If
+	End Function
+	
 	Private Sub DrawObjNbr_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles DrawObjNbr.KeyPress
 		Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
 		Dim ObjNbr As Short
@@ -60,15 +73,8 @@ Friend Class LensDrawCondition
 			TempText = "" 
 			DrawObjNbr.Text = VB6.Format(DrawObjNbr.Text, "@@@@@")
 			KeyAscii = 0
-			' Val skips the five-character padding applied just above. The count is clamped to
-			' 1..DrawObjNbrMax before DrawRaysCondUpdate, so 0 or a negative number becomes 1. The
-			' text box keeps what was typed.
-			ObjNbr = CShort(Val(DrawObjNbr.Text))
-			If ObjNbr <= 0 Then
-				ObjNbr = 1
-			ElseIf ObjNbr > DrawObjNbrMax Then
-				ObjNbr = DrawObjNbrMax
-			End If
+			' The count is clamped before DrawRaysCondUpdate. The text box keeps what was typed.
+			ObjNbr = DrawObjCount()
 			Call DrawRaysCondUpdate(ObjNbr)
 			DrawObjY(1).Focus()
 		Else 
@@ -583,14 +589,9 @@ Friend Class LensDrawCondition
 		
 		Dim I As Short
 		Dim ObjNbr As Short
-		' The count is read from DrawObjNbr and clamped to 1..DrawObjNbrMax as in its KeyPress,
-		' and the loop reads that many rows of every array.
-		ObjNbr = CShort(Val(DrawObjNbr.Text))
-		If ObjNbr <= 0 Then
-			ObjNbr = 1
-		ElseIf ObjNbr > DrawObjNbrMax Then
-			ObjNbr = DrawObjNbrMax
-		End If
+		' The count is read from DrawObjNbr and clamped as in its KeyPress, and the loop reads
+		' that many rows of every array.
+		ObjNbr = DrawObjCount()
 		' Every row is checked before any global is written, so an invalid row leaves them as
 		' they were. This is the same test as in Load. With RayAiming 1 and Abs(Th(0)) at least
 		' 1E8, the Y field is taken as a fraction of FANG, so the label and this check must change
