@@ -924,12 +924,6 @@ Partial Friend Class AspG2
             If iSPcoef = 0 Then
                 x0 = xm
                 y0 = ym
-                If dblDataSet2(iSPcoef) < ymin1 Then
-                    ymin1 = dblDataSet2(iSPcoef)
-                End If
-                If ymax1 < dblDataSet2(iSPcoef) Then
-                    ymax1 = dblDataSet2(iSPcoef)
-                End If
             Else
                 ix = x0 : iy = y0 : xi = xm : yi = ym
                 If DEFINI.AspSplineMode = 0 And iPow = 1 Then
@@ -941,14 +935,13 @@ Partial Friend Class AspG2
                 End If
                 x0 = xm
                 y0 = ym
+            End If
 
-                If dblDataSet2(iSPcoef) < ymin1 Then
-                    ymin1 = dblDataSet2(iSPcoef)
-                End If
-                If ymax1 < dblDataSet2(iSPcoef) Then
-                    ymax1 = dblDataSet2(iSPcoef)
-                End If
-
+            If dblDataSet2(iSPcoef) < ymin1 Then
+                ymin1 = dblDataSet2(iSPcoef)
+            End If
+            If ymax1 < dblDataSet2(iSPcoef) Then
+                ymax1 = dblDataSet2(iSPcoef)
             End If
 
         Next
