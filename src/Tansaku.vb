@@ -64,6 +64,9 @@ Partial Friend Class Tansaku
         Dim b As New SolidBrush(Color.Black)
         Dim k, i As Short
         Dim fs As New SizeF
+
+        Try
+
         ' Only the first failing check is reported. Together they require 1 <= FcsNbrV < BariNbrV
         ' < CompeNbrV <= Msurf - 2, so each group has surfaces and at least one surface follows
         ' the third group.
@@ -243,9 +246,6 @@ Partial Friend Class Tansaku
                         ObjGiven.Focus()
                         UpdateTh.Visible = False
                         Cursor.Current = System.Windows.Forms.Cursors.Default
-                        g.Dispose()
-                        f.Dispose()
-                        b.Dispose()
                         Exit Sub
                     Else
                         ' Step 0 is stored only while the table holds at most one row; otherwise
@@ -302,15 +302,16 @@ Partial Friend Class Tansaku
                 ObjGiven.Text = ""
                 ObjGiven.Focus()
                 MemoryHyouji.Visible = True
-                g.Dispose()
-                f.Dispose()
-                b.Dispose()
                 Exit Sub
             End If
         End If
-        g.Dispose()
-        f.Dispose()
-        b.Dispose()
+
+        Finally
+            g.Dispose()
+            f.Dispose()
+            b.Dispose()
+        End Try
+
     End Sub
 
     Private Sub UpdTh()
