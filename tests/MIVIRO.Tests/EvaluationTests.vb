@@ -100,13 +100,7 @@ Public Class EvaluationTests
                        iCheckOPD = 0
                        NpupilDev = 0
                    End Sub)
-            Evaluate(Ui.MainForm.MultiMTF, Sub(d)
-                                               For Each tb In New TextBox() {d.RayObjY, d.RayObjX, d.RayObjZ, d.RayObjY4, d.RayObjY5}
-                                                   tb.Text = "0"
-                                               Next
-                                               d.Num2Box.Text = "60"
-                                               d.Num3Box.Text = "10"
-                                           End Sub)
+            Evaluate(Ui.MainForm.MultiMTF, AddressOf OnAxisTo60PerMm)
             Dim cutoff = 2 * (2.5 / 100) / Wave                                   ' 85.1 lp/mm
             For Each k In {2, 5}                                                   ' 20 and 50 lp/mm
                 Dim phi = Math.Acos(10 * k / cutoff)
@@ -125,11 +119,7 @@ Public Class EvaluationTests
         Try
             ' A P-V limit below the lens's 0.018 waves: the field falls back to the geometric MTF.
             Evaluate(Ui.MainForm.MultiMTF, Sub(d)
-                                               For Each tb In New TextBox() {d.RayObjY, d.RayObjX, d.RayObjZ, d.RayObjY4, d.RayObjY5}
-                                                   tb.Text = "0"
-                                               Next
-                                               d.Num2Box.Text = "60"
-                                               d.Num3Box.Text = "10"
+                                               OnAxisTo60PerMm(d)
                                                d.Arg2Box.Text = "0.001"
                                            End Sub)
             Assert.Equal(1S, Ui.Run(Function() MMTFtyp(1)))
@@ -198,6 +188,15 @@ Public Class EvaluationTests
         Ui.Run(Sub() item.PerformClick())
         Ui.Run(Sub() fill(Dialog))
         Ui.Run(Sub() Dialog.ExeButton.PerformClick())
+    End Sub
+
+    ''' <summary>The multi-field MTF dialog filled for the axis alone, up to 60 lp/mm in steps of 10.</summary>
+    Private Shared Sub OnAxisTo60PerMm(ByVal d As Global.MIVIRO.RayEval1)
+        For Each tb In New TextBox() {d.RayObjY, d.RayObjX, d.RayObjZ, d.RayObjY4, d.RayObjY5}
+            tb.Text = "0"
+        Next
+        d.Num2Box.Text = "60"
+        d.Num3Box.Text = "10"
     End Sub
 
     ''' <summary>Closes the result windows, then the dialog, which enables the main window again.</summary>
