@@ -52,12 +52,12 @@ Partial Friend Class MIVIRO
             Lens.CurrentCell = Lens.Item(ComAnalysis.LDcol, ComAnalysis.LDrow)
             Exit Sub
         End If
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        ' LensOK starts at 0 and is read after the call. Any nonzero value ends the command
+        ' LensError starts at 0 and is read after the call. Any nonzero value ends the command
         ' silently, because no message is shown here.
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
@@ -115,10 +115,10 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
@@ -173,10 +173,10 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
@@ -229,10 +229,10 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
@@ -296,10 +296,10 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
@@ -361,10 +361,10 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
@@ -414,10 +414,10 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
@@ -468,10 +468,10 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
@@ -523,10 +523,10 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim LensOK As Short = 0
+        Dim LensError As Short = 0
         Dim Pn As Short = 0
-        DEFINI.ConfirmE(Pn, LensOK)
-        If LensOK <> 0 Then
+        DEFINI.ConfirmE(Pn, LensError)
+        If LensError <> 0 Then
             Exit Sub
         End If
 
