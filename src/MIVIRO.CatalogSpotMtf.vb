@@ -177,14 +177,14 @@ Partial Friend Class MIVIRO
 
         End If
         ' nextsurface is passed in as 0 on every call.
-        Dim ConfirmOK As Short = 0
+        Dim ConfirmError As Short = 0
         Dim nextsurface As Short = 0
 
-        ' ConfirmE reports back through ConfirmOK. Zero lets the analysis go on, and any other
+        ' ConfirmE reports back through ConfirmError. Zero lets the analysis go on, and any other
         ' value cancels it before any flag below is changed.
-        DEFINI.ConfirmE(nextsurface, ConfirmOK)
+        DEFINI.ConfirmE(nextsurface, ConfirmError)
 
-        If ConfirmOK <> 0 Then Exit Sub
+        If ConfirmError <> 0 Then Exit Sub
 
         'plot spot diagram at an object point
         PlotSingleRayFlag = 0
@@ -240,12 +240,12 @@ Partial Friend Class MIVIRO
             Exit Sub
         End If
 
-        Dim ConfirmOK As Short = 0
+        Dim ConfirmError As Short = 0
         Dim nextsurface As Short = 0
 
-        DEFINI.ConfirmE(nextsurface, ConfirmOK)
+        DEFINI.ConfirmE(nextsurface, ConfirmError)
 
-        If ConfirmOK <> 0 Then Exit Sub
+        If ConfirmError <> 0 Then Exit Sub
         'Exec image analysis 
         RayInterFace = 2
         EvalInterFace = 2
@@ -313,11 +313,11 @@ Partial Friend Class MIVIRO
             Exit Sub
 
         End If
-        Dim ConfirmOK As Short = 0
+        Dim ConfirmError As Short = 0
         Dim nextsurface As Short = 0
 
-        DEFINI.ConfirmE(nextsurface, ConfirmOK)
-        If ConfirmOK <> 0 Then Exit Sub
+        DEFINI.ConfirmE(nextsurface, ConfirmError)
+        If ConfirmError <> 0 Then Exit Sub
 
         PlotSingleRayFlag = 0
         RayInterFace = 7
@@ -382,11 +382,11 @@ Partial Friend Class MIVIRO
             Exit Sub
 
         End If
-        Dim ConfirmOK As Short = 0
+        Dim ConfirmError As Short = 0
         Dim nextsurface As Short = 0
 
-        DEFINI.ConfirmE(nextsurface, ConfirmOK)
-        If ConfirmOK <> 0 Then Exit Sub
+        DEFINI.ConfirmE(nextsurface, ConfirmError)
+        If ConfirmError <> 0 Then Exit Sub
 
         PlotSingleRayFlag = 0
         RayInterFace = 7
@@ -449,11 +449,11 @@ Partial Friend Class MIVIRO
             Exit Sub
 
         End If
-        Dim ConfirmOK As Short = 0
+        Dim ConfirmError As Short = 0
         Dim nextsurface As Short = 0
 
-        DEFINI.ConfirmE(nextsurface, ConfirmOK)
-        If ConfirmOK <> 0 Then Exit Sub
+        DEFINI.ConfirmE(nextsurface, ConfirmError)
+        If ConfirmError <> 0 Then Exit Sub
 
         PlotSingleRayFlag = 0
         RayInterFace = 51
@@ -507,11 +507,11 @@ Partial Friend Class MIVIRO
 
         End If
 
-        Dim ConfirmOK As Short = 0
+        Dim ConfirmError As Short = 0
         Dim nextsurface As Short = 0
 
-        DEFINI.ConfirmE(nextsurface, ConfirmOK)
-        If ConfirmOK <> 0 Then Exit Sub
+        DEFINI.ConfirmE(nextsurface, ConfirmError)
+        If ConfirmError <> 0 Then Exit Sub
 
         PlotSingleRayFlag = 0
         RayInterFace = 51
