@@ -206,7 +206,7 @@ Partial Friend Class MIVIRO
 	
 	Private Sub Obstruct_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Obstruct.Click
         Dim i As Short
-		Dim OK As Short
+		Dim ConfirmError As Short
 		Dim j As Short
 		
 		' Without open lens data there is no surface to attach an obstruction to.
@@ -230,12 +230,12 @@ Partial Friend Class MIVIRO
 			Exit Sub
 		End If
 		iEntrySurf = i
-		OK = 0
+		ConfirmError = 0
 		j = 0
-		' A non-zero OK from ConfirmE cancels the dialog. OK starts at 0, so only ConfirmE can
+		' A non-zero ConfirmError from ConfirmE cancels the dialog. ConfirmError starts at 0, so only ConfirmE can
 		' stop it.
-		ConfirmE(j, OK)
-		If OK <> 0 Then Exit Sub
+		ConfirmE(j, ConfirmError)
+		If ConfirmError <> 0 Then Exit Sub
 		
 		If Language = "ENG" Then 
 			My.Forms.EntryDialog.Text = "Setting obstruction data"
