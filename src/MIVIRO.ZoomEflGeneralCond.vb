@@ -91,13 +91,13 @@ Partial Friend Class MIVIRO
         ' The wait cursor covers only the ConfirmE call and is reset right after it.
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-        Dim EditOkFlag As Short, Unfix As Short
-        EditOkFlag = 0 : Unfix = 0
+        Dim EditErrFlag As Short, Unfix As Short
+        EditErrFlag = 0 : Unfix = 0
         ' Only the second argument is tested afterwards. Any nonzero value there means the edits
         ' were not accepted, and the handler stops. All three handlers follow this same order.
-        Call DEFINI.ConfirmE(Unfix, EditOkFlag)
+        Call DEFINI.ConfirmE(Unfix, EditErrFlag)
         Cursor.Current = System.Windows.Forms.Cursors.Default
-        If EditOkFlag <> 0 Then
+        If EditErrFlag <> 0 Then
             Exit Sub
         End If
         ' Only infinite object distance is accepted. This branch only shows the message, and the
