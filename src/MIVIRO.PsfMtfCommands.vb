@@ -53,7 +53,7 @@ Partial Class MIVIRO
         GraphInterface = 0
         ' Opens the options window 50 pixels right of and below the main window's top-left corner,
         ' kept above other windows.
-        AbeDrawOption.Top = CInt(Top + 50)
+        AbeDrawOption.Top = Top + 50
         AbeDrawOption.Left = Left + 50
         AbeDrawOption.Show()
         AbeDrawOption.TopMost = True
