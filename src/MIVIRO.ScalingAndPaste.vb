@@ -333,7 +333,7 @@ Partial Friend Class MIVIRO
 		If LensOrAsp = 1 Then
 			DataInsDelFlag = 1
 			' Pasted surfaces go in before the first selected row.
-			InsDelStartV = CShort(TempMin)
+			InsDelStartV = TempMin
 			If Language = "ENG" Then
 				String1 = "'Paste' copied or cut surfaces just before surf." & CStr(InsDelStartV) & "."
 				Dmy = MsgBox(String1, MsgBoxStyle.YesNo, "Paste")
