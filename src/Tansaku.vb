@@ -55,8 +55,8 @@ Partial Friend Class Tansaku
     Private Sub Calc4GLensMove()
         Dim ErrorText As String
         Dim FcsLensTh, BariLensTh, MoveStep, Zstart, BfMove As Double
-        Dim Group1LensRearVtx, CmpFstVtx, Group3LensRearVtx, LastVtx As Double
-        Dim FrontFcs, RearFcs As Double
+        Dim Start_CellTh0, Start_CellTh1, Start_CellTh2, Start_CellTh3 As Double
+        Dim Start_CellBack, RearFcs As Double
         Dim BariPosZone As Short
         Dim GapText As String = ""
         Dim g As Graphics = Kekka.CreateGraphics
@@ -196,11 +196,11 @@ Partial Friend Class Tansaku
                     Start_TempTh3 = Th(CompeNbrV)
                     Start_tempback = Th(Msurf - 1)
                     Start_MaxDataMemory = MaxDataMemory
-                    Group1LensRearVtx = Val(MIVIRO.Lens(2, 0).Value)
-                    CmpFstVtx = Val(MIVIRO.Lens(2, FcsNbrV).Value)
-                    Group3LensRearVtx = Val(MIVIRO.Lens(2, BariNbrV).Value)
-                    LastVtx = Val(MIVIRO.Lens(2, CompeNbrV).Value)
-                    FrontFcs = Val(MIVIRO.Lens(2, Msurf - 1).Value)
+                    Start_CellTh0 = Val(MIVIRO.Lens(2, 0).Value)
+                    Start_CellTh1 = Val(MIVIRO.Lens(2, FcsNbrV).Value)
+                    Start_CellTh2 = Val(MIVIRO.Lens(2, BariNbrV).Value)
+                    Start_CellTh3 = Val(MIVIRO.Lens(2, CompeNbrV).Value)
+                    Start_CellBack = Val(MIVIRO.Lens(2, Msurf - 1).Value)
                 End If
                 g.Clear(Color.White)
                 FcsLensTh = Zstart + i * BfMove
@@ -228,11 +228,11 @@ Partial Friend Class Tansaku
                         Th(BariNbrV) = Start_TempTh2
                         Th(CompeNbrV) = Start_TempTh3
                         Th(Msurf - 1) = Start_tempback
-                        MIVIRO.Lens(2, 0).Value = CStr(Group1LensRearVtx)
-                        MIVIRO.Lens(2, FcsNbrV).Value = CStr(CmpFstVtx)
-                        MIVIRO.Lens(2, BariNbrV).Value = CStr(Group3LensRearVtx)
-                        MIVIRO.Lens(2, CompeNbrV).Value = CStr(LastVtx)
-                        MIVIRO.Lens(2, Msurf - 1).Value = CStr(FrontFcs)
+                        MIVIRO.Lens(2, 0).Value = CStr(Start_CellTh0)
+                        MIVIRO.Lens(2, FcsNbrV).Value = CStr(Start_CellTh1)
+                        MIVIRO.Lens(2, BariNbrV).Value = CStr(Start_CellTh2)
+                        MIVIRO.Lens(2, CompeNbrV).Value = CStr(Start_CellTh3)
+                        MIVIRO.Lens(2, Msurf - 1).Value = CStr(Start_CellBack)
                         ' The label shows the restored gap as the new starting value.
                         GapText = VB6.Format(Th(FcsNbrV), "#0.00000")
                         g.Clear(Color.White)
