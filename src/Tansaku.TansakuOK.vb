@@ -9,7 +9,7 @@ Partial Friend Class Tansaku
     ''' </summary>
     Private Sub TansakuOK()
         Dim ErrCoord, StartSurf, StopSurf As Short
-        Dim Fname As String
+        Dim ErrorText As String
         Dim ObjDist, HPrime As Double
         Dim ObjBeforeDiverge As Short
         Dim CompfocalDistance As Double
@@ -71,14 +71,14 @@ Partial Friend Class Tansaku
             ' rear group. For example, with Msurf = 10, BariNbrV can be at most 8.
             If DEFINI.BariNbrV > DEFINI.Msurf - 2 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid"
-                    Fname = Fname + "（Rear-group is None）"
+                    ErrorText = "Surface Number is invalid"
+                    ErrorText = ErrorText + "（Rear-group is None）"
                     ' Style 48 shows the exclamation icon with an OK button.
-                    MsgBox(Fname, 48, "2-group zoom lens")
+                    MsgBox(ErrorText, 48, "2-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です"
-                    Fname = Fname + "（後群のレンズがありません）"
-                    MsgBox(Fname, 48, "2群ズームポジション探索")
+                    ErrorText = "面番号が不適切です"
+                    ErrorText = ErrorText + "（後群のレンズがありません）"
+                    MsgBox(ErrorText, 48, "2群ズームポジション探索")
                 End If
                 BariNbr.Focus()
                 Return
@@ -88,13 +88,13 @@ Partial Friend Class Tansaku
             ' exactly 1. A value such as 1.0001 is rejected.
             If DEFINI.Rn(DEFINI.BariNbrV, 1) <> 1 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid" + vbCrLf
-                    Fname = Fname + "(Refractive Index of the last surface is not 1.0)"
-                    MsgBox(Fname, 48, "2-group zoom lens")
+                    ErrorText = "Surface Number is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(Refractive Index of the last surface is not 1.0)"
+                    MsgBox(ErrorText, 48, "2-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です" + vbCrLf
-                    Fname = Fname + "（群間の屈折率が1でない）"
-                    MsgBox(Fname, 48, "2群ズームポジション探索")
+                    ErrorText = "面番号が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "（群間の屈折率が1でない）"
+                    MsgBox(ErrorText, 48, "2群ズームポジション探索")
                 End If
                 BariNbr.Focus()
                 Return
@@ -102,13 +102,13 @@ Partial Friend Class Tansaku
 
             If DEFINI.ZtargetV = 0 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Target EFL is invalid" + vbCrLf
-                    Fname = Fname + "(It should not be zero)"
-                    MsgBox(Fname, 48, "2-group zoom lens")
+                    ErrorText = "Target EFL is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(It should not be zero)"
+                    MsgBox(ErrorText, 48, "2-group zoom lens")
                 Else
-                    Fname = "目標焦点距離が不適切です" + vbCrLf
-                    Fname = Fname + "（ゼロ値が指定されている）"
-                    MsgBox(Fname, 48, "2群ズームポジション探索")
+                    ErrorText = "目標焦点距離が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "（ゼロ値が指定されている）"
+                    MsgBox(ErrorText, 48, "2群ズームポジション探索")
                 End If
                 Ztarget.Focus()
                 Return
@@ -125,13 +125,13 @@ Partial Friend Class Tansaku
             ' no surfaces.
             If DEFINI.FcsNbrV >= DEFINI.BariNbrV Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid"
-                    Fname = Fname + "(Last Surf Nbr of 1st-group should be smaller than Last Surf Nbr of 2nd-group)"
-                    MsgBox(Fname, 48, "3-group zoom lens")
+                    ErrorText = "Surface Number is invalid"
+                    ErrorText = ErrorText + "(Last Surf Nbr of 1st-group should be smaller than Last Surf Nbr of 2nd-group)"
+                    MsgBox(ErrorText, 48, "3-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です"
-                    Fname = Fname + "（第2群最終面は第1群最終面より後になければならない）"
-                    MsgBox(Fname, 48, "3群ズームポジション探索")
+                    ErrorText = "面番号が不適切です"
+                    ErrorText = ErrorText + "（第2群最終面は第1群最終面より後になければならない）"
+                    MsgBox(ErrorText, 48, "3群ズームポジション探索")
                 End If
                 FcsNbr.Focus()
                 Return
@@ -139,13 +139,13 @@ Partial Friend Class Tansaku
 
             If DEFINI.BariNbrV > DEFINI.Msurf - 2 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid."
-                    Fname = Fname + "(3rd-group is none)"
-                    MsgBox(Fname, 48, "3-group zoom lens")
+                    ErrorText = "Surface Number is invalid."
+                    ErrorText = ErrorText + "(3rd-group is none)"
+                    MsgBox(ErrorText, 48, "3-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です"
-                    Fname = Fname + "（第2群の後にレンズがありません）"
-                    MsgBox(Fname, 48, "3群ズームポジション探索")
+                    ErrorText = "面番号が不適切です"
+                    ErrorText = ErrorText + "（第2群の後にレンズがありません）"
+                    MsgBox(ErrorText, 48, "3群ズームポジション探索")
                 End If
                 BariNbr.Focus()
                 Return
@@ -155,25 +155,25 @@ Partial Friend Class Tansaku
             ' box. Later gaps are checked on the next run.
             If DEFINI.Rn(DEFINI.FcsNbrV, 1) <> 1 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid" + vbCrLf
-                    Fname = Fname + "(Refractive Index of the last surface is not 1.0)"
-                    MsgBox(Fname, 48, "3-group zoom lens")
+                    ErrorText = "Surface Number is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(Refractive Index of the last surface is not 1.0)"
+                    MsgBox(ErrorText, 48, "3-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です" + vbCrLf
-                    Fname = Fname + "（群間の屈折率が1でない）"
-                    MsgBox(Fname, 48, "3群ズームポジション探索")
+                    ErrorText = "面番号が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "（群間の屈折率が1でない）"
+                    MsgBox(ErrorText, 48, "3群ズームポジション探索")
                 End If
                 FcsNbr.Focus()
                 Return
             ElseIf DEFINI.Rn(DEFINI.BariNbrV, 1) <> 1 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid" + vbCrLf
-                    Fname = Fname + "(Refractive Index of the last surface is not 1.0)"
-                    MsgBox(Fname, 48, "3-group zoom lens")
+                    ErrorText = "Surface Number is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(Refractive Index of the last surface is not 1.0)"
+                    MsgBox(ErrorText, 48, "3-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です" + vbCrLf
-                    Fname = Fname + "（群間の屈折率が1でない）"
-                    MsgBox(Fname, 48, "3群ズームポジション探索")
+                    ErrorText = "面番号が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "（群間の屈折率が1でない）"
+                    MsgBox(ErrorText, 48, "3群ズームポジション探索")
                 End If
                 BariNbr.Focus()
                 Return
@@ -181,13 +181,13 @@ Partial Friend Class Tansaku
 
             If DEFINI.ZtargetV = 0 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Target EFL is invalid" + vbCrLf
-                    Fname = Fname + "(It shoud not be zero.)"
-                    MsgBox(Fname, 48, "3-group zoom lens")
+                    ErrorText = "Target EFL is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(It shoud not be zero.)"
+                    MsgBox(ErrorText, 48, "3-group zoom lens")
                 Else
-                    Fname = "目標焦点距離が不適切です" + vbCrLf
-                    Fname = Fname + "(ゼロ値が指定されている)"
-                    MsgBox(Fname, 48, "3群ズームポジション探索")
+                    ErrorText = "目標焦点距離が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "(ゼロ値が指定されている)"
+                    MsgBox(ErrorText, 48, "3群ズームポジション探索")
                 End If
                 Ztarget.Focus()
                 Return
@@ -203,13 +203,13 @@ Partial Friend Class Tansaku
             ' reported against the box that must change.
             If DEFINI.FcsNbrV >= DEFINI.BariNbrV Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid"
-                    Fname = Fname + "(Last Surf Nbr of 1st group should be smaller than Last Surf Nbr of 2nd group)"
-                    MsgBox(Fname, 48, "4-group zoom lens")
+                    ErrorText = "Surface Number is invalid"
+                    ErrorText = ErrorText + "(Last Surf Nbr of 1st group should be smaller than Last Surf Nbr of 2nd group)"
+                    MsgBox(ErrorText, 48, "4-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です"
-                    Fname = Fname + "（第2群最終面は第1群最終面より後になければならない）"
-                    MsgBox(Fname, 48, "4群ズームポジション探索")
+                    ErrorText = "面番号が不適切です"
+                    ErrorText = ErrorText + "（第2群最終面は第1群最終面より後になければならない）"
+                    MsgBox(ErrorText, 48, "4群ズームポジション探索")
                 End If
                 FcsNbr.Focus()
                 Return
@@ -217,13 +217,13 @@ Partial Friend Class Tansaku
 
             If DEFINI.BariNbrV >= DEFINI.CompeNbrV Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid"
-                    Fname = Fname + "(Last Surf Nbr of 2nd group should be smaller than Last Surf Nbr of 3rd group)"
-                    MsgBox(Fname, 48, "4-group zoom lens")
+                    ErrorText = "Surface Number is invalid"
+                    ErrorText = ErrorText + "(Last Surf Nbr of 2nd group should be smaller than Last Surf Nbr of 3rd group)"
+                    MsgBox(ErrorText, 48, "4-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です"
-                    Fname = Fname + "（第3群最終面は第2群最終面より後になければならない）"
-                    MsgBox(Fname, 48, "4群ズームポジション探索")
+                    ErrorText = "面番号が不適切です"
+                    ErrorText = ErrorText + "（第3群最終面は第2群最終面より後になければならない）"
+                    MsgBox(ErrorText, 48, "4群ズームポジション探索")
                 End If
                 BariNbr.Focus()
                 Return
@@ -231,13 +231,13 @@ Partial Friend Class Tansaku
 
             If DEFINI.CompeNbrV > DEFINI.Msurf - 2 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid"
-                    Fname = Fname + "(4th-group is None)"
-                    MsgBox(Fname, 48, "4-group zoom lens")
+                    ErrorText = "Surface Number is invalid"
+                    ErrorText = ErrorText + "(4th-group is None)"
+                    MsgBox(ErrorText, 48, "4-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です"
-                    Fname = Fname + "(第3群の後にレンズがありません)"
-                    MsgBox(Fname, 48, "4群ズームポジション探索")
+                    ErrorText = "面番号が不適切です"
+                    ErrorText = ErrorText + "(第3群の後にレンズがありません)"
+                    MsgBox(ErrorText, 48, "4群ズームポジション探索")
                 End If
                 CompeNbr.Focus()
                 Return
@@ -245,37 +245,37 @@ Partial Friend Class Tansaku
 
             If DEFINI.Rn(DEFINI.FcsNbrV, 1) <> 1 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid" + vbCrLf
-                    Fname = Fname + "(Refractive index of the Last Surface is not 1.0)"
-                    MsgBox(Fname, 48, "4-group zoom lens")
+                    ErrorText = "Surface Number is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(Refractive index of the Last Surface is not 1.0)"
+                    MsgBox(ErrorText, 48, "4-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です" + vbCrLf
-                    Fname = Fname + "（群間の屈折率が1でない）"
-                    MsgBox(Fname, 48, "4群ズームポジション探索")
+                    ErrorText = "面番号が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "（群間の屈折率が1でない）"
+                    MsgBox(ErrorText, 48, "4群ズームポジション探索")
                 End If
                 FcsNbr.Focus()
                 Return
             ElseIf DEFINI.Rn(DEFINI.BariNbrV, 1) <> 1 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid" + vbCrLf
-                    Fname = Fname + "(Refractive index of the Last surface is not 1.0)"
-                    MsgBox(Fname, 48, "4-group zoom lens")
+                    ErrorText = "Surface Number is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(Refractive index of the Last surface is not 1.0)"
+                    MsgBox(ErrorText, 48, "4-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です" + vbCrLf
-                    Fname = Fname + "（群間の屈折率が1でない）"
-                    MsgBox(Fname, 48, "4群ズームポジション探索")
+                    ErrorText = "面番号が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "（群間の屈折率が1でない）"
+                    MsgBox(ErrorText, 48, "4群ズームポジション探索")
                 End If
                 BariNbr.Focus()
                 Return
             ElseIf DEFINI.Rn(DEFINI.CompeNbrV, 1) <> 1 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid" + vbCrLf
-                    Fname = Fname + "(Refractive index of the Last surface is not 1.0)"
-                    MsgBox(Fname, 48, "4-group zoom lens")
+                    ErrorText = "Surface Number is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(Refractive index of the Last surface is not 1.0)"
+                    MsgBox(ErrorText, 48, "4-group zoom lens")
                 Else
-                    Fname = "面番号が不適切です" + vbCrLf
-                    Fname = Fname + "（群間の屈折率が1でない）"
-                    MsgBox(Fname, 48, "4群ズームポジション探索")
+                    ErrorText = "面番号が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "（群間の屈折率が1でない）"
+                    MsgBox(ErrorText, 48, "4群ズームポジション探索")
                 End If
                 CompeNbr.Focus()
                 Return
@@ -285,13 +285,13 @@ Partial Friend Class Tansaku
             ' Ztarget is shown.
             If (Ztarget.Visible) And (DEFINI.ZtargetV = 0) Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Target EFL is invalid" + vbCrLf
-                    Fname = Fname + "(It shoud not be zero.)"
-                    MsgBox(Fname, 48, "4-group zoom lens")
+                    ErrorText = "Target EFL is invalid" + vbCrLf
+                    ErrorText = ErrorText + "(It shoud not be zero.)"
+                    MsgBox(ErrorText, 48, "4-group zoom lens")
                 Else
-                    Fname = "目標焦点距離が不適切です" + vbCrLf
-                    Fname = Fname + "（ゼロ値が指定されている）"
-                    MsgBox(Fname, 48, "4群ズームポジション探索")
+                    ErrorText = "目標焦点距離が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "（ゼロ値が指定されている）"
+                    MsgBox(ErrorText, 48, "4群ズームポジション探索")
                 End If
                 Ztarget.Focus()
                 Return
@@ -553,13 +553,13 @@ Partial Friend Class Tansaku
 
             If DEFINI.Rn(StartSurf - 1, 1) <> 1 Or DEFINI.Rn(StopSurf, 1) <> 1 Then
                 If ComAnalysis.Language = "ENG" Then
-                    Fname = "Surface Number is invalid " + vbCrLf
-                    Fname = Fname + "(Refractive Index before or after the indicated component is not Air.)"
-                    MsgBox(Fname, 48, "Finite Position(Move Inner Component)")
+                    ErrorText = "Surface Number is invalid " + vbCrLf
+                    ErrorText = ErrorText + "(Refractive Index before or after the indicated component is not Air.)"
+                    MsgBox(ErrorText, 48, "Finite Position(Move Inner Component)")
                 Else
-                    Fname = "面番号が不適切です" + vbCrLf
-                    Fname = Fname + "(移動群の前後の屈折率が1.0でない)"
-                    MsgBox(Fname, 48, "近距離補正（内部移動）")
+                    ErrorText = "面番号が不適切です" + vbCrLf
+                    ErrorText = ErrorText + "(移動群の前後の屈折率が1.0でない)"
+                    MsgBox(ErrorText, 48, "近距離補正（内部移動）")
                 End If
                 BariNbr.Focus()
                 Return
