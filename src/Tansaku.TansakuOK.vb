@@ -12,7 +12,7 @@ Partial Friend Class Tansaku
         Dim ErrorText As String
         Dim ObjDist, HPrime As Double
         Dim ObjBeforeDiverge As Short
-        Dim CompfocalDistance As Double
+        Dim ObjImageDistance As Double
 
         Dim HschenkF, HschenkR As Double
         Dim FfF, FfR, BfF, BfR, Ep, Xpp As Double
@@ -348,7 +348,7 @@ Partial Friend Class Tansaku
                 If DEFINI.GrpAnaType = 2 Then ObjBeforeDiverge = 1
                 If DEFINI.GrpAnaType = 3 Then ObjBeforeDiverge = -1
 
-                DEFINI.Nodp(StartSurf, StopSurf, ObjBeforeDiverge, ObjDist, HPrime, HschenkF, HschenkR, FfF, BfF, Ep, Objectdistance, ImageDistance, Xpp, CompfocalDistance, ErrNodp)
+                DEFINI.Nodp(StartSurf, StopSurf, ObjBeforeDiverge, ObjDist, HPrime, HschenkF, HschenkR, FfF, BfF, Ep, Objectdistance, ImageDistance, Xpp, ObjImageDistance, ErrNodp)
                 ' On nonzero ErrNodp nothing is drawn, and Kekka keeps whatever image it already
                 ' shows.
                 If ErrNodp <> 0 Then
@@ -501,7 +501,7 @@ Partial Friend Class Tansaku
                         dc.DrawString(strMs, fnt, Brushes.Black, yoko, tate)
                     End If
 
-                    writing = DEFINI.MojiForPri(CompfocalDistance, 13)
+                    writing = DEFINI.MojiForPri(ObjImageDistance, 13)
 
                     If ComAnalysis.Language = "ENG" Then
                         strMs = "[    Object-Image Distance]" + writing
