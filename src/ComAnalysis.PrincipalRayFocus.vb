@@ -44,7 +44,7 @@ Partial Module ComAnalysis
         ' K is the distance from the object point to the ray's point on the first surface. It is
         ' negated when Th(0)+RRN is negative, which flips all three starting direction cosines.
         K = (N - XO) ^ 2 + (M - YO) ^ 2 + (Th(0) + RRN - ZO) ^ 2
-        K = System.Math.Sqrt(CDbl(K))
+        K = System.Math.Sqrt(K)
         If (Th(0) + RRN) < 0 Then
             K = -K
         End If
