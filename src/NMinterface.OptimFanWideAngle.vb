@@ -51,10 +51,10 @@ Partial Module NMinterface
 
         RayObjYtemp = dRayObjY
         RayObjXtemp = dRayObjX
-        dRayObjY = dRayObjY * CDbl(SCY0)
-        dRayObjX = dRayObjX * CDbl(SCY0)
+        dRayObjY = dRayObjY * SCY0
+        dRayObjX = dRayObjX * SCY0
 
-        dRayObjZ = dRayObjZ * CDbl(SCY0)
+        dRayObjZ = dRayObjZ * SCY0
         DefocusZ = 0
 
         If FANtype = 0 Or FANtype = 2 Then
