@@ -260,7 +260,7 @@ Partial Friend Class GraphReport
 		size = mygraphics.MeasureString(transTOKEN, myFont)
 		xcc = CSng(jYSS * 0.5)
 		ycc = CSng(ycc + jYSS)
-		mygraphics.DrawString(transTOKEN, myFont, System.Drawing.Brushes.Black, CSng(xcc), CSng(ycc))
+		mygraphics.DrawString(transTOKEN, myFont, System.Drawing.Brushes.Black, xcc, ycc)
 		
 		
 		For i = 1 To NFanField
@@ -326,7 +326,7 @@ Partial Friend Class GraphReport
 					Else
 						txt2 = "半画角比=" & txt2
 					End If
-					.DrawString(txt2, myFont, System.Drawing.Brushes.Black, CSng(xcc), CSng(ycc))
+					.DrawString(txt2, myFont, System.Drawing.Brushes.Black, xcc, ycc)
 					xcc = 10.0#
 					ycc = CSng(ycc + jYSS)
 					' This branch scales FANG linearly, e.g. ratio 0.7 with FANG 20 gives 14
@@ -347,14 +347,14 @@ Partial Friend Class GraphReport
 						transTOKEN = "(" & transTOKEN & "度)"
 					End If
 					
-					.DrawString(transTOKEN, myFont, System.Drawing.Brushes.Black, CSng(xcc), CSng(ycc))
+					.DrawString(transTOKEN, myFont, System.Drawing.Brushes.Black, xcc, ycc)
 				Else
 					If Language = "ENG" Then
 						txt2 = "Field= " & txt2
 					Else
 						txt2 = "物体高比＝" & txt2
 					End If
-					.DrawString(txt2, myFont, System.Drawing.Brushes.Black, CSng(xcc), CSng(ycc))
+					.DrawString(txt2, myFont, System.Drawing.Brushes.Black, xcc, ycc)
 					xcc = 10.0#
 					ycc = CSng(ycc + jYSS * 0.8)
 					Temp2 = FanObjYV(i) * SCY0
@@ -382,7 +382,7 @@ Partial Friend Class GraphReport
 							transTOKEN = "(" & transTOKEN & "度)"
 						End If
 					End If
-					.DrawString(transTOKEN, myFont, System.Drawing.Brushes.Black, CSng(xcc), CSng(ycc))
+					.DrawString(transTOKEN, myFont, System.Drawing.Brushes.Black, xcc, ycc)
 					
 				End If
 				
@@ -397,7 +397,7 @@ Partial Friend Class GraphReport
 				jYSS = size.height
 				xcc = 10.0#
 				ycc = CSng(ycc + jYSS * 0.8)
-				.DrawString(txt2, myFont, System.Drawing.Brushes.Black, CSng(xcc), CSng(ycc))
+				.DrawString(txt2, myFont, System.Drawing.Brushes.Black, xcc, ycc)
 				
 				txt2 = "DY=" & VB6.Format(COMscaleV, "0.00000")
 				size = .MeasureString(txt2, myFont)
@@ -407,7 +407,7 @@ Partial Friend Class GraphReport
 				If i = 1 Then
 					xcc = CSng(as_xzero - jXSS * 0.5)
 					ycc = CSng(ylow - jYSS)
-					.DrawString(txt2, myFont, System.Drawing.Brushes.Black, CSng(xcc), CSng(ycc))
+					.DrawString(txt2, myFont, System.Drawing.Brushes.Black, xcc, ycc)
 				End If
 				
 			End With
@@ -475,11 +475,11 @@ Partial Friend Class GraphReport
 						nY = CSng(yd - TextHeight * 0.5)
 						' Digits are drawn only for wavelengths 1 to 5; later wavelengths still
 						' feed the curve but show no marker.
-						If j = 1 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.DarkGreen, CSng(nX), CSng(nY))
-						If j = 2 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Blue, CSng(nX), CSng(nY))
-						If j = 3 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Red, CSng(nX), CSng(nY))
-						If j = 4 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Cyan, CSng(nX), CSng(nY))
-						If j = 5 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Magenta, CSng(nX), CSng(nY))
+						If j = 1 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.DarkGreen, nX, nY)
+						If j = 2 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Blue, nX, nY)
+						If j = 3 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Red, nX, nY)
+						If j = 4 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Cyan, nX, nY)
+						If j = 5 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Magenta, nX, nY)
 						
 						
 					End If
@@ -561,11 +561,11 @@ Partial Friend Class GraphReport
 						Dim nY As Single
 						nX = CSng(xd - TextWidth * 0.5)
 						nY = CSng(yd - TextHeight * 0.5)
-						If j = 1 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.DarkGreen, CSng(nX), CSng(nY))
-						If j = 2 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Blue, CSng(nX), CSng(nY))
-						If j = 3 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Red, CSng(nX), CSng(nY))
-						If j = 4 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Cyan, CSng(nX), CSng(nY))
-						If j = 5 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Magenta, CSng(nX), CSng(nY))
+						If j = 1 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.DarkGreen, nX, nY)
+						If j = 2 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Blue, nX, nY)
+						If j = 3 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Red, nX, nY)
+						If j = 4 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Cyan, nX, nY)
+						If j = 5 Then mygraphics.DrawString(chr, myFont, System.Drawing.Brushes.Magenta, nX, nY)
 						
 					End If
 				Next 
