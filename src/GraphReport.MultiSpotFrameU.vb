@@ -220,7 +220,7 @@ Partial Friend Class GraphReport
 
         'メリジョナル
         For jj = 1 To MSPDobj
-            gyy = CDbl(SPDobjYV(jj))
+            gyy = SPDobjYV(jj)
             If gyy = 0 Then
                 DBuf = VB6.Format(gyy, "0.000")
             Else
@@ -249,7 +249,7 @@ Partial Friend Class GraphReport
                 fx = 10
                 fy = fy + ly
 
-                gyy = CDbl(SPDobjYV(jj)) * FANG
+                gyy = SPDobjYV(jj) * FANG
                 If gyy = 0 Then
                     DBuf = VB6.Format(gyy, "0.000")
                 Else
@@ -277,12 +277,12 @@ Partial Friend Class GraphReport
                 g.DrawString(DBuf, DrawFont, Brushes.Black, fx, fy)
                 fx = 10
                 fy = fy + (ly * 0.8)
-                gyy = CDbl(SPDobjYV(jj)) * SCY0
+                gyy = SPDobjYV(jj) * SCY0
 
                 If Math.Abs(Th(0)) >= 100000000.0 Then
                     ' The angle comes from the tangent. For example, fraction 0.5 with FANG 20°
                     ' gives atan(0.5·tan 20°) ≈ 10.31°, not 10°.
-                    gyy = Math.Atan(CDbl(SPDobjYV(jj)) * Math.Tan(FANG / 180 * Pi))
+                    gyy = Math.Atan(SPDobjYV(jj) * Math.Tan(FANG / 180 * Pi))
                     gyy = gyy * 180 / Pi
                 End If
 
@@ -308,7 +308,7 @@ Partial Friend Class GraphReport
             End If
             g.DrawString(DBuf, DrawFont, Brushes.Black, fx, fy)
 
-            gyy = CDbl(SaveSPDchiefY(jj))
+            gyy = SaveSPDchiefY(jj)
             If gyy = 0 Then
                 DBuf = VB6.Format(gyy, "0.000")
             Else
