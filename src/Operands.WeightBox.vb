@@ -48,7 +48,7 @@ Partial Friend Class Operands
         ' with a number becomes 0.
         If temp = temp2 Then
             TempText = ""
-            Dim OK As Double = CDbl(Val(OpeWeightBox.Text))
+            Dim OK As Double = Val(OpeWeightBox.Text)
             ' Zero is tested first, because it would otherwise pass the < 0.00001 test and be
             ' shown in exponent form.
             If OK = 0 Then
@@ -88,7 +88,7 @@ Partial Friend Class Operands
 	''' </summary>
 	Private Sub OpeWeightBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OpeWeightBox.Leave
         TempText = ""
-        Dim OK As Double = CDbl(Val(OpeWeightBox.Text))
+        Dim OK As Double = Val(OpeWeightBox.Text)
         If OK = 0 Then
             OpeWeightBox.Text = VB6.Format(OK, "0.000000")
         ElseIf Math.Abs(OK) >= 100000.0# Or Math.Abs(OK) < 0.00001 Then
