@@ -369,9 +369,9 @@ Partial Friend Class GraphReport
 
         Dim dc1 As IntPtr = g.GetHdc()
         Dim dc2 As IntPtr = mem_g.GetHdc()
-        ' &HCC0020 is SRCCOPY, a straight copy of the screen pixels into the bitmap.
+        ' SRCCOPY (&HCC0020) is a straight copy of the screen pixels into the bitmap.
         BitBlt(dc2, 0, 0, _
-  myBitmap.Width, myBitmap.Height, dc1, 0, 0, CInt(&HCC0020))
+  myBitmap.Width, myBitmap.Height, dc1, 0, 0, SRCCOPY)
 
         g.ReleaseHdc(dc1)
         mem_g.ReleaseHdc(dc2)
@@ -393,7 +393,7 @@ Partial Friend Class GraphReport
         Dim dc1 As IntPtr = g.GetHdc()
         Dim dc2 As IntPtr = mem_g.GetHdc()
         BitBlt(dc2, 0, 0, _
-  myBitmap.Width, myBitmap.Height, dc1, 0, 0, CInt(&HCC0020))
+  myBitmap.Width, myBitmap.Height, dc1, 0, 0, SRCCOPY)
 
         g.ReleaseHdc(dc1)
         mem_g.ReleaseHdc(dc2)
