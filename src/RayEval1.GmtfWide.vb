@@ -100,14 +100,14 @@ Partial Friend Class RayEval1
         RayErrFlag = 0
 
         If RayAiming = 1 Then
-            ApRadius = CDbl(Clap(ASTOP))
+            ApRadius = Clap(ASTOP)
             DevIncrement = ApRadius / (0.5 * NpupilDev)
         Else
             If ASTOP = 0 Then
-                ApRadius = CDbl(SAY1) * EntPupilScale
+                ApRadius = SAY1 * EntPupilScale
                 DevIncrement = ApRadius / (0.5 * NpupilDev)
             Else
-                ApRadius = CDbl(SAY0) * EntPupilScale
+                ApRadius = SAY0 * EntPupilScale
                 DevIncrement = ApRadius / (0.5 * NpupilDev)
             End If
         End If
