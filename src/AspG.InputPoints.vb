@@ -6,8 +6,8 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Partial Friend Class AspG
 	Inherits System.Windows.Forms.Form
 
-	' The two AspgControlOption values whose plots carry no title, as in AspG.7 and ASPG2.5: 2 for
-	' the OPD map and 4 for the PSF (RayEval1.14 sets them).
+	' The two AspgControlOption values whose plots carry no title, as in PlotInpData2 and AspG2's
+	' PlotInpData3: 2 for the OPD map and 4 for the PSF (RayEval1's SplineExe sets them).
 	Private Enum enmControlOption As Short
 		ControlTotal0 = 2
 		ControlTotalFit = 4
