@@ -32,7 +32,7 @@ Partial Friend Class RayEval1
         ' With parallel aiming and an object distance of at least 1e8, RayObjYV is a fraction of
         ' the full field angle FANG. It is turned into a height ratio of tangents: FANG = 30 and
         ' RayObjYV = 0.5 give tan 15° / tan 30° = 0.268 / 0.577 ≈ 0.464. yy1 is set only here, so
-        ' the tests at 58 and 131 must stay identical to this one.
+        ' the two later tests of the same condition must stay identical to this one.
         If RayAiming = 1 And Abs(Th(0)) >= 10.0 ^ 8 Then
             yy1 = FANG * RayObjYV 'convert field angle to image height
             If Abs(yy1) >= 90.0 Then
