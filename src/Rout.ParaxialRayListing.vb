@@ -76,7 +76,7 @@ Partial Friend Class Rout
         Moji = Moji & h
         DEFINI.Conv166New(h, TTL)
         Moji = Moji & h
-        DEFINI.Conv166New(h, CDbl(TTL + SysBack))
+        DEFINI.Conv166New(h, TTL + SysBack)
         Moji = Moji & h
         DEFINI.Conv166New(h, SysMag)
         Moji = Moji & h & vbCrLf
@@ -135,7 +135,7 @@ Partial Friend Class Rout
         ElseIf ASTOP <> 0 Then
             ' The entrance pupil radius is printed as a magnitude, so a negative SAY0 shows as
             ' positive.
-            DEFINI.Conv166New(h, CDbl(Math.Abs(SAY0)))
+            DEFINI.Conv166New(h, Math.Abs(SAY0))
             Moji = Moji & h
             DEFINI.Conv166New(h, SysExr)
             Moji = Moji & h
