@@ -115,9 +115,9 @@ Partial Friend Class LevenMarqOptim
         ' Under 100 seconds the time is shown as fixed, for example 12.345. At 100 seconds or more
         ' it is shown as exponent, for example 1.23e02.
         If sw.Elapsed.TotalSeconds < 100 Then
-            sElapsedTime1 = CStr(sw.Elapsed.TotalSeconds.ToString("0.000"))
+            sElapsedTime1 = sw.Elapsed.TotalSeconds.ToString("0.000")
         Else
-            sElapsedTime1 = CStr(sw.Elapsed.TotalSeconds.ToString("0.00e00"))
+            sElapsedTime1 = sw.Elapsed.TotalSeconds.ToString("0.00e00")
         End If
 
         ' Reaching itermax means the run hit its cap rather than meeting the small-change count,
