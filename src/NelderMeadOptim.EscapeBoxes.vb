@@ -10,7 +10,7 @@ Partial Friend Class NelderMeadOptim
 		KeyString = Chr(KeyAscii)
 		If KeyString = vbCr Then
 			TempText = ""
-			s2 = Val(CStr(EscHscaleBox.Text))
+			s2 = Val(EscHscaleBox.Text)
 			' Zero is checked first because it would otherwise fall into the scientific branch
 			' below, since 0 is less than 0.00001.
 			If s2 = 0 Then
@@ -47,7 +47,7 @@ Partial Friend Class NelderMeadOptim
 	Private Sub EscHWscaleBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EscHscaleBox.Leave
 		TempText = ""
 		Dim s2 As Double
-		s2 = Val(CStr(EscHscaleBox.Text))
+		s2 = Val(EscHscaleBox.Text)
 		If s2 = 0 Then
 			EscHscaleBox.Text = VB6.Format(s2, "0.000000")
 		ElseIf (Math.Abs(s2) >= 100000) Or (Math.Abs(s2) < 0.00001) Then 
@@ -69,7 +69,7 @@ Partial Friend Class NelderMeadOptim
 		KeyString = Chr(KeyAscii)
 		If KeyString = vbCr Then
 			TempText = ""
-			s2 = Val(CStr(EscapeWsBox.Text))
+			s2 = Val(EscapeWsBox.Text)
 			If s2 = 0 Then
 				EscapeWsBox.Text = VB6.Format(s2, "0.000000")
 			ElseIf (Math.Abs(s2) >= 100000) Or (Math.Abs(s2) < 0.00001) Then 
@@ -98,7 +98,7 @@ Partial Friend Class NelderMeadOptim
 	Private Sub EscapeWsBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EscapeWsBox.Leave
 		TempText = ""
 		Dim s2 As Double
-		s2 = Val(CStr(EscapeWsBox.Text))
+		s2 = Val(EscapeWsBox.Text)
 		If s2 = 0 Then
 			EscapeWsBox.Text = VB6.Format(s2, "0.000000")
 		ElseIf (Math.Abs(s2) >= 100000) Or (Math.Abs(s2) < 0.00001) Then 
@@ -119,7 +119,7 @@ Partial Friend Class NelderMeadOptim
 		KeyString = Chr(KeyAscii)
 		If KeyString = vbCr Then
 			TempText = ""
-			s2 = Val(CStr(EscapeDtTBox.Text))
+			s2 = Val(EscapeDtTBox.Text)
 			If s2 = 0 Then
 				EscapeDtTBox.Text = VB6.Format(s2, "0.000000")
 			ElseIf (Math.Abs(s2) >= 100000) Or (Math.Abs(s2) < 0.00001) Then 
@@ -148,7 +148,7 @@ Partial Friend Class NelderMeadOptim
 	Private Sub EscapeDtTBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EscapeDtTBox.Leave
 		TempText = ""
 		Dim s2 As Double
-		s2 = Val(CStr(EscapeDtTBox.Text))
+		s2 = Val(EscapeDtTBox.Text)
 		If s2 = 0 Then
 			EscapeDtTBox.Text = VB6.Format(s2, "0.000000")
 		ElseIf (Math.Abs(s2) >= 100000) Or (Math.Abs(s2) < 0.00001) Then 
