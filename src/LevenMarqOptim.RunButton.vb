@@ -428,9 +428,9 @@ Partial Friend Class LevenMarqOptim
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
         If KeyCode = System.Windows.Forms.Keys.Right Then CloseButton.Focus()
-        ' 38 is the Up arrow. Focus goes to the lowest input box that is visible, which depends on
+        ' On Up, focus goes to the lowest input box that is visible, which depends on
         ' whether the escape settings are shown.
-        If KeyCode = 38 Then 'Up
+        If KeyCode = System.Windows.Forms.Keys.Up Then 'Up
 
             If EscapeDtTBox.Visible = True Then
                 EscapeDtTBox.Focus()
@@ -462,10 +462,10 @@ Partial Friend Class LevenMarqOptim
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
-        ' 38 is Up and 40 is Down. Every other key is marked handled.
-        If KeyCode = 38 Then EscapeDtTBox.Focus()
-        If KeyCode = 40 Then LMexeButton.Focus()
-        If KeyCode <> 38 And KeyCode <> 40 Then eventArgs.Handled = True
+        ' Every key other than Up and Down is marked handled.
+        If KeyCode = System.Windows.Forms.Keys.Up Then EscapeDtTBox.Focus()
+        If KeyCode = System.Windows.Forms.Keys.Down Then LMexeButton.Focus()
+        If KeyCode <> System.Windows.Forms.Keys.Up And KeyCode <> System.Windows.Forms.Keys.Down Then eventArgs.Handled = True
     End Sub
 
     Private Sub NVScopeBox_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs)
@@ -544,14 +544,14 @@ Partial Friend Class LevenMarqOptim
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             'カーソルを一つ下のボックスに移す。
             DampIniBox.Focus()
         End If
 
         ' Up and Down are left unhandled so the arrow keys keep working; every other key is marked
         ' handled.
-        If KeyCode <> 38 And KeyCode <> 40 Then
+        If KeyCode <> System.Windows.Forms.Keys.Up And KeyCode <> System.Windows.Forms.Keys.Down Then
             eventArgs.Handled = True
         End If
     End Sub
