@@ -70,13 +70,13 @@ Partial Friend Class NelderMeadOptim
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
-        ' KeyCode 38 is the Up arrow and 40 is the Down arrow. Together with CvScopeBox_KeyDown
+        ' Up and Down move the focus. Together with CvScopeBox_KeyDown
         ' they step through the boxes in the order VariScopeBox, CvScopeBox, ThScopeBox,
         ' ConicScopeBox, CoefScopeBox. Change both handlers together if that order changes.
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             ThScopeBox.Focus()
 
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             CoefScopeBox.Focus()
         Else
 
@@ -183,9 +183,9 @@ Partial Friend Class NelderMeadOptim
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             VariScopeBox.Focus()
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             ThScopeBox.Focus()
         Else
 
