@@ -49,7 +49,7 @@ Friend Class RayEval3
 					OldObjX = 0#
 					OldZsub = 0#
 					'&&&&&&&& defocus 　　20/02/14 *** 
-					ComAnalysis.DefocusZ = CDbl(Val(Parm1Box.Text))
+					ComAnalysis.DefocusZ = Val(Parm1Box.Text)
 					Zsub = ComAnalysis.DefocusZ
 					' ********************************
 
@@ -308,7 +308,7 @@ Friend Class RayEval3
             '　　リターンキーが押された場合レンズデータを更新する
 
             TempText = ""
-            ZLATa = CDbl(Val(AxialY(Index).Text))
+            ZLATa = Val(AxialY(Index).Text)
             ' Example formats: 0 gives "0.000000", 0.5 gives "0.500000", 0.000002 gives
             ' "2.000000E-06", and 250000 gives "2.500000E+05".
             If ZLATa = 0 Then
@@ -371,7 +371,7 @@ Friend Class RayEval3
         Dim Index As Short = AxialY.GetIndex(eventSender)
         Dim ZLATa As Double
         TempText = ""
-        ZLATa = CDbl(Val(AxialY(Index).Text))
+        ZLATa = Val(AxialY(Index).Text)
         If ZLATa = 0 Then
             AxialY(Index).Text = VB6.Format(ZLATa, "0.000000")
         ElseIf System.Math.Abs(ZLATa) >= 100000.0# Or System.Math.Abs(ZLATa) < 0.00001 Then
@@ -411,7 +411,7 @@ Friend Class RayEval3
             ' Each cell must be strictly below the one above it. For example, 1.0, 0.9, 0.9 is
             ' rejected at the third cell, which then gets focus. Val turns non-numeric text into
             ' 0.
-            If CDbl(Val(ObjY(Msurfa - 1).Text)) >= CDbl(Val(ObjY(Msurfa - 2).Text)) Then
+            If Val(ObjY(Msurfa - 1).Text) >= Val(ObjY(Msurfa - 2).Text) Then
                 If Language = "ENG" Then
                     MsgBox("Obj point must be set in decsending order.", MsgBoxStyle.OkOnly, AppName)
                 Else
@@ -426,7 +426,7 @@ Friend Class RayEval3
         '軸上開口比率
         '
         For Msurfa = 2 To 11
-            If CDbl(Val(AxialY(Msurfa - 1).Text)) >= CDbl(Val(AxialY(Msurfa - 2).Text)) Then
+            If Val(AxialY(Msurfa - 1).Text) >= Val(AxialY(Msurfa - 2).Text) Then
                 If Language = "ENG" Then
                     MsgBox("Axial ray height must be set in decsending order.", MsgBoxStyle.OkOnly, AppName)
                 Else
@@ -438,7 +438,7 @@ Friend Class RayEval3
         Next Msurfa
 
         For Msurfa = 1 To 11
-            ComAnalysis.PLObjY(Msurfa) = CDbl(Val(ObjY(Msurfa - 1).Text))
+            ComAnalysis.PLObjY(Msurfa) = Val(ObjY(Msurfa - 1).Text)
 
             Dim Dim_O As Double
             ' With ray aiming and an object distance of 1E8 or more, a ratio times FANG is a field
@@ -459,10 +459,10 @@ Friend Class RayEval3
                 Dim_O = Math.Tan(Dim_O * 3.14159265358979 / 180.0#) / Math.Tan(ComAnalysis.FANG * 3.14159265358979 / 180.0#)
                 ComAnalysis.TempObjHtRates(Msurfa) = Dim_O
             End If
-            ComAnalysis.PLAxialY(Msurfa) = CDbl(Val(AxialY(Msurfa - 1).Text))
+            ComAnalysis.PLAxialY(Msurfa) = Val(AxialY(Msurfa - 1).Text)
         Next Msurfa
 
-        ComAnalysis.DefocusZ = CDbl(Val(Parm1Box.Text))
+        ComAnalysis.DefocusZ = Val(Parm1Box.Text)
 
         ' The handler covers only the trace and the report display; the validation above runs
         ' outside it.
@@ -556,7 +556,7 @@ ErrorHandler:
         Dim Dim_O As Double
 
         For Msurfa = 2 To 11
-            If CDbl(Val(ObjY(Msurfa - 1).Text)) >= CDbl(Val(ObjY(Msurfa - 2).Text)) Then
+            If Val(ObjY(Msurfa - 1).Text) >= Val(ObjY(Msurfa - 2).Text) Then
                 If Language = "ENG" Then
                     MsgBox("Obj point must be set in decsending order.", MsgBoxStyle.OkOnly, AppName)
                 Else
@@ -567,7 +567,7 @@ ErrorHandler:
             End If
         Next Msurfa
         For Msurfa = 2 To 11
-            If CDbl(Val(AxialY(Msurfa - 1).Text)) >= CDbl(Val(AxialY(Msurfa - 2).Text)) Then
+            If Val(AxialY(Msurfa - 1).Text) >= Val(AxialY(Msurfa - 2).Text) Then
                 If Language = "ENG" Then
                     MsgBox("Axial ray height must be set in decsending order.", MsgBoxStyle.OkOnly, AppName)
                 Else
@@ -579,7 +579,7 @@ ErrorHandler:
         Next Msurfa
 
         For Msurfa = 1 To 11
-            ComAnalysis.PLObjY(Msurfa) = CDbl(Val(ObjY(Msurfa - 1).Text))
+            ComAnalysis.PLObjY(Msurfa) = Val(ObjY(Msurfa - 1).Text)
             If ComAnalysis.RayAiming = 1 And Math.Abs(DEFINI.Th(0)) >= 100000000.0# Then
                 Dim_O = ComAnalysis.FANG * ComAnalysis.PLObjY(Msurfa)
                 If Math.Abs(Dim_O) >= 90 Then
@@ -594,10 +594,10 @@ ErrorHandler:
                 Dim_O = Math.Tan(Dim_O * 3.14159265358979 / 180) / Math.Tan(ComAnalysis.FANG * 3.14159265358979 / 180)
                 ComAnalysis.TempObjHtRates(Msurfa) = Dim_O
             End If
-            ComAnalysis.PLAxialY(Msurfa) = CDbl(Val(AxialY(Msurfa - 1).Text))
+            ComAnalysis.PLAxialY(Msurfa) = Val(AxialY(Msurfa - 1).Text)
         Next Msurfa
 
-        ComAnalysis.DefocusZ = CDbl(Val(Parm1Box.Text))
+        ComAnalysis.DefocusZ = Val(Parm1Box.Text)
 
         Cursor.Current = Cursors.WaitCursor
         Call CalcLongAbe()
@@ -735,7 +735,7 @@ ErrorHandler:
             '　　リターンキーが押された場合レンズデータを更新する
 
             TempText = ""
-            ZLATa = CDbl(Val(ObjY(Index).Text))
+            ZLATa = Val(ObjY(Index).Text)
             If ZLATa = 0 Then
                 ObjY(Index).Text = VB6.Format(ZLATa, "0.000000")
             ElseIf System.Math.Abs(ZLATa) >= 100000.0# Or System.Math.Abs(ZLATa) < 0.00001 Then
@@ -795,7 +795,7 @@ ErrorHandler:
         Dim Index As Short = ObjY.GetIndex(eventSender)
         Dim ZLATa As Double
         TempText = ""
-        ZLATa = CDbl(Val(ObjY(Index).Text))
+        ZLATa = Val(ObjY(Index).Text)
         If ZLATa = 0 Then
             ObjY(Index).Text = VB6.Format(ZLATa, "0.000000")
         ElseIf System.Math.Abs(ZLATa) >= 100000.0# Or System.Math.Abs(ZLATa) < 0.00001 Then
@@ -846,7 +846,7 @@ ErrorHandler:
             '　　リターンキーが押された場合レンズデータを更新する
 
             TempText = ""
-            ZLATa = CDbl(Val(Parm1Box.Text))
+            ZLATa = Val(Parm1Box.Text)
             If ZLATa = 0 Then
                 Parm1Box.Text = VB6.Format(ZLATa, "0.000000")
             ElseIf System.Math.Abs(ZLATa) >= 100000.0# Or System.Math.Abs(ZLATa) < 0.00001 Then
@@ -883,7 +883,7 @@ ErrorHandler:
     Private Sub Parm1Box_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Parm1Box.Leave
         Dim ZLATa As Double
         TempText = ""
-        ZLATa = CDbl(Val(Parm1Box.Text))
+        ZLATa = Val(Parm1Box.Text)
         If ZLATa = 0 Then
             Parm1Box.Text = VB6.Format(ZLATa, "0.000000")
         ElseIf System.Math.Abs(ZLATa) >= 100000.0# Or System.Math.Abs(ZLATa) < 0.00001 Then
