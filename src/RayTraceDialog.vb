@@ -51,7 +51,7 @@ Friend Class RayTraceDialog
         On Error GoTo ErrorHandler
         Cursor.Current = Cursors.WaitCursor
 
-        DEFINI.RayObjYV = CDbl(Val(RayObjY.Text))
+        DEFINI.RayObjYV = Val(RayObjY.Text)
         ' Object X and Z are always zero for this trace. Values typed into the hidden RayObjX and
         ' RayObjZ boxes are overwritten here.
         DEFINI.RayObjXV = 0.0#
@@ -81,7 +81,7 @@ Friend Class RayTraceDialog
             RayObjXtemp = 0.0
         End If
 
-        DEFINI.RayRefYV = CDbl(Val(RayRefY.Text))
+        DEFINI.RayRefYV = Val(RayRefY.Text)
         ' The fraction range is enforced only when RayAiming = 1. In the other modes, any value is
         ' scaled by SAY0 or SAY1.
         If (RayAiming = 1) And (System.Math.Abs(DEFINI.RayRefYV) > 1.0#) Then
@@ -94,7 +94,7 @@ Friend Class RayTraceDialog
             Cursor.Current = System.Windows.Forms.Cursors.Default
             Exit Sub
         End If
-        DEFINI.RayRefXV = CDbl(Val(RayRefX.Text))
+        DEFINI.RayRefXV = Val(RayRefX.Text)
         If (RayAiming = 1) And (System.Math.Abs(DEFINI.RayRefXV) > 1.0#) Then
             If Language = "ENG" Then
                 MsgBox("It should be -1.0=<(Fractional Coordinate)<=1.0 for 'Wide Angle' Ray Aiming", MsgBoxStyle.OKOnly, DEFINI.AppName)
@@ -120,7 +120,7 @@ Friend Class RayTraceDialog
 
         End If
 
-        DEFINI.WaveNbrV = CDbl(Val(WaveNbr.Text))
+        DEFINI.WaveNbrV = Val(WaveNbr.Text)
         ' Val returns 0 for non-numeric text, so an empty or invalid entry fails the lower bound.
         ' A fractional value that passes is rounded by CShort before tracing; 1.5 becomes 2.
         If (DEFINI.WaveNbrV < 1) Or (DEFINI.WaveNbrV > DEFINI.Nwave) Then
@@ -511,7 +511,7 @@ ErrorHandler:
                 TempText = ""
                 ' Unlike the Y boxes, Enter here also stores the value in DEFINI.RayObjXV.
                 ' ExeButton_Click still sets it to 0.
-                DEFINI.RayObjXV = CDbl(Val(RayObjX.Text))
+                DEFINI.RayObjXV = Val(RayObjX.Text)
                 If DEFINI.RayObjXV = 0.0# Then
                     RayObjX.Text = VB6.Format(DEFINI.RayObjXV, "0.000000")
                 ElseIf System.Math.Abs(DEFINI.RayObjXV) >= 100000 Or System.Math.Abs(DEFINI.RayObjXV) < 0.00001 Then
@@ -533,7 +533,7 @@ ErrorHandler:
 
     Private Sub RayObjX_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RayObjX.Leave
         TempText = ""
-        DEFINI.RayObjXV = CDbl(Val(RayObjX.Text))
+        DEFINI.RayObjXV = Val(RayObjX.Text)
         If DEFINI.RayObjXV = 0.0# Then
             RayObjX.Text = VB6.Format(DEFINI.RayObjXV, "0.000000")
         ElseIf System.Math.Abs(DEFINI.RayObjXV) >= 100000 Or System.Math.Abs(DEFINI.RayObjXV) < 0.00001 Then
@@ -575,7 +575,7 @@ ErrorHandler:
             Case vbCr
                 TempText = ""
                 ' Enter only reformats. DEFINI.RayObjYV is updated only by ExeButton_Click.
-                SYo = CDbl(Val(RayObjY.Text))
+                SYo = Val(RayObjY.Text)
                 If SYo = 0.0# Then
                     RayObjY.Text = VB6.Format(SYo, "0.000000")
                 ElseIf System.Math.Abs(SYo) >= 100000 Or System.Math.Abs(SYo) < 0.00001 Then
@@ -609,7 +609,7 @@ ErrorHandler:
         Dim SYo As Double
 
         TempText = ""
-        SYo = CDbl(Val(RayObjY.Text))
+        SYo = Val(RayObjY.Text)
         If SYo = 0.0# Then
             RayObjY.Text = VB6.Format(SYo, "0.000000")
         ElseIf System.Math.Abs(SYo) >= 100000 Or System.Math.Abs(SYo) < 0.00001 Then
@@ -650,7 +650,7 @@ ErrorHandler:
         Select Case KEY
             Case vbCr
                 TempText = ""
-                DEFINI.RayObjZV = CDbl(Val(RayObjZ.Text))
+                DEFINI.RayObjZV = Val(RayObjZ.Text)
                 If DEFINI.RayObjZV = 0.0# Then
                     RayObjZ.Text = VB6.Format(DEFINI.RayObjZV, "0.000000")
                 ElseIf System.Math.Abs(DEFINI.RayObjZV) >= 100000 Or System.Math.Abs(DEFINI.RayObjZV) < 0.00001 Then
@@ -670,7 +670,7 @@ ErrorHandler:
 
     Private Sub RayObjZ_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RayObjZ.Leave
         TempText = ""
-        DEFINI.RayObjZV = CDbl(Val(RayObjZ.Text))
+        DEFINI.RayObjZV = Val(RayObjZ.Text)
         If DEFINI.RayObjZV = 0.0# Then
             RayObjZ.Text = VB6.Format(DEFINI.RayObjZV, "0.000000")
         ElseIf System.Math.Abs(DEFINI.RayObjZV) >= 100000 Or System.Math.Abs(DEFINI.RayObjZV) < 0.00001 Then
@@ -715,7 +715,7 @@ ErrorHandler:
         Select Case KEY
             Case vbCr
                 TempText = ""
-                SYo = CDbl(Val(RayRefX.Text))
+                SYo = Val(RayRefX.Text)
                 If SYo = 0.0# Then
                     RayRefX.Text = VB6.Format(SYo, "0.000000")
                 ElseIf System.Math.Abs(SYo) >= 100000 Or System.Math.Abs(SYo) < 0.00001 Then
@@ -748,7 +748,7 @@ ErrorHandler:
     Private Sub RayRefX_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RayRefX.Leave
         Dim SYo As Double
         TempText = ""
-        SYo = CDbl(Val(RayRefX.Text))
+        SYo = Val(RayRefX.Text)
         If SYo = 0.0# Then
             RayRefX.Text = VB6.Format(SYo, "0.000000")
         ElseIf System.Math.Abs(SYo) >= 100000 Or System.Math.Abs(SYo) < 0.00001 Then
@@ -791,7 +791,7 @@ ErrorHandler:
         Select Case KEY
             Case vbCr
                 TempText = ""
-                SYo = CDbl(Val(RayRefY.Text))
+                SYo = Val(RayRefY.Text)
                 If SYo = 0.0# Then
                     RayRefY.Text = VB6.Format(SYo, "0.000000")
                 ElseIf System.Math.Abs(SYo) >= 100000 Or System.Math.Abs(SYo) < 0.00001 Then
@@ -822,7 +822,7 @@ ErrorHandler:
     Private Sub RayRefY_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RayRefY.Leave
         Dim SYo As Double
         TempText = ""
-        SYo = CDbl(Val(RayRefY.Text))
+        SYo = Val(RayRefY.Text)
         If SYo = 0.0# Then
             RayRefY.Text = VB6.Format(SYo, "0.000000")
         ElseIf System.Math.Abs(SYo) >= 100000 Or System.Math.Abs(SYo) < 0.00001 Then
