@@ -583,7 +583,7 @@ L0:
             For iw = 1 To 11
                 ' 11 sets of Y small hatch
                 uy = d + scaY * (iw - 1)
-                oy1 = CSng(uy)
+                oy1 = uy
                 g.DrawLine(Pens.Black, ux, uy, ox1, oy1)
             Next
             '-- x horizontal bar --
@@ -600,7 +600,7 @@ L0:
             For iw = 1 To 6
                 ' 6 sets of X small hatch
                 ux = CSng(dx + scaX * (iw - 1))
-                ox1 = CSng(ux)
+                ox1 = ux
                 g.DrawLine(Pens.Black, ux, uy, ox1, oy1)
             Next iw
             ' 納める最大スケール表示
@@ -746,7 +746,7 @@ L0:
             sy = as_xzero + Pic_width * 0.5
             '-- y vertical bar --
             ux = CSng(as_xzero)
-            uy = CSng(d1)
+            uy = d1
             ox = CSng(as_xzero)
             oy = CSng(s)
             g.DrawLine(Pens.Black, ux, uy, ox, oy)
@@ -757,7 +757,7 @@ L0:
             ox = CSng(as_xzero + scaX)
             For iw = 1 To 11
                 uy = d + scaY * (iw - 1)
-                oy = CSng(uy)
+                oy = uy
                 g.DrawLine(Pens.Black, ux, uy, ox, oy)
             Next iw
             '-- x horizontal bar --
@@ -773,7 +773,7 @@ L0:
             oy = CSng(as_yzero + scaY)
             For iw = 1 To 11
                 ux = CSng(dy + scaX * (iw - 1))
-                ox = CSng(ux)
+                ox = ux
                 g.DrawLine(Pens.Black, ux, uy, ox, oy)
             Next
             str = VB6.Format(FanObjYV(i), "0.000")
