@@ -38,7 +38,7 @@ Friend Class SolCal
 		Else
 			fxval = fvalue
 		End If
-		FxValue = CDbl(fxval)
+		FxValue = fxval
 	End Function
 	
     Private Sub CalExeButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CalExeButton.Click
