@@ -102,7 +102,7 @@ Friend Class EntryDialog
             '' 横倍率設定なのでなにもしない．
         ElseIf (ComAnalysis.iEntryDialog = 1) Then
             ''遮蔽設定です
-            i = CShort(ComAnalysis.iEntrySurf)
+            i = ComAnalysis.iEntrySurf
             DEFINI.IobsV(i) = 0
             DEFINI.COBS(i) = 0
             DEFINI.SetSPcom(i)
@@ -267,7 +267,7 @@ Friend Class EntryDialog
             End If
             MIVIRO.Enabled = False
             Dim i As Short
-            i = CShort(ComAnalysis.iEntrySurf)
+            i = ComAnalysis.iEntrySurf
             DEFINI.EntryNBrV = 0.0#
             '' もう長さデータがあればそれをいれる
             If DEFINI.IobsV(i) Then DEFINI.EntryNBrV = DEFINI.COBS(i)
@@ -331,7 +331,7 @@ Friend Class EntryDialog
                 End If
                 EntryNbr.Focus()
             Else
-                i = CShort(ComAnalysis.iEntrySurf)
+                i = ComAnalysis.iEntrySurf
                 ' 2005.2.8
                 If (DEFINI.EntryNBrV >= DEFINI.Clap(i)) Then
                     If Language = "ENG" Then
@@ -430,7 +430,7 @@ Friend Class EntryDialog
             ' Sends virtual key 0x70 (F1) down, then again with flag 2 (key up). The HelpProvider
             ' set up in Load treats this as an F1 press.
             KeybdEvent(&H70S, 0S, 0S, 0S)
-            KeybdEvent(&H70S, 0S, CShort(&H2S), 0S)
+            KeybdEvent(&H70S, 0S, &H2S, 0S)
 
         Else
 
