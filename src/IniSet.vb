@@ -12,7 +12,7 @@ Partial Module DEFINI
 
         ' Result files (SpdData.txt, OpdData.txt, graph images) go to the Sav folder beside the program.
         SavePath = My.Application.Info.DirectoryPath & "\Sav"
-        ' An object distance of 1E+08 or more is at infinity, as Rout, RoutG and DEFINI.21 test Th(0).
+        ' An object distance of 1E+08 or more is at infinity, as Rout, RoutG and ZoomPosTan4M test Th(0).
         FinInf = 100000000.0# : FinInfStr = "1.0E+08"
         ThMax = 1000000.0# : ThMaxStr = "1.0E+06"
         LensLoLimNbr = 1
