@@ -425,7 +425,7 @@ Partial Friend Class MIVIRO
 
     End Sub
 
-    Private Sub Label2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ParaxLabel.Click
+    Private Sub ParaxLabel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ParaxLabel.Click
     End Sub
 
 

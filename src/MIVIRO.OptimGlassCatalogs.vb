@@ -181,7 +181,7 @@ Partial Friend Class MIVIRO
         LevenMarqOptim.DlsIterMax.Focus()
     End Sub
 
-    Private Sub MenuGEOptim_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuGE_DLS.Click
+    Private Sub MenuGE_DLS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuGE_DLS.Click
         Dim message As String
         If Language = "ENG" Then
             If EditOpen = 0 Then

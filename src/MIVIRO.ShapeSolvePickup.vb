@@ -125,7 +125,7 @@ Partial Friend Class MIVIRO
     ''' Same checks as the positive shape pickup, but the sign is -1 and the dialog opens at 0.4 of
     ''' the screen instead of half.
     ''' </summary>
-    Private Sub PikShapeNegative_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PikShapeNegative.Click
+    Private Sub PikShapeNegative_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PikShapeNegative.Click
         iPickSurf = Lens.CurrentCell.RowIndex
         If iSolvCv(iPickSurf) <> 0 Then
             Dim msg As String

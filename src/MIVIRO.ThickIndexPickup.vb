@@ -52,7 +52,7 @@ Partial Friend Class MIVIRO
 	''' <summary>
 	''' This handler does the same as PikThickNegative0_Click. It is the one wired to the menu item.
 	''' </summary>
-	Private Sub PikThNegative_Click1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PikThNegative.Click
+	Private Sub PikThNegative_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PikThNegative.Click
 		Dim MesStr As String
         iPickSurf = CShort(Lens.CurrentCell.RowIndex)
 		If iSolvTh(iPickSurf) <> 0 Then
