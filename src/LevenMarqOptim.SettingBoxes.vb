@@ -485,7 +485,7 @@ Partial Friend Class LevenMarqOptim
         End If
     End Sub
 
-    Private Sub EscHWscaleBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EscHscaleBox.Leave
+    Private Sub EscHscaleBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EscHscaleBox.Leave
         TempText = ""
         Dim TestVal As Double = VB.Val(EscHscaleBox.Text)
         If TestVal = 0 Then

@@ -44,7 +44,7 @@ Partial Friend Class NelderMeadOptim
 			EscHscaleBox.SelectAll()
 		End If
 	End Sub
-	Private Sub EscHWscaleBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EscHscaleBox.Leave
+	Private Sub EscHscaleBox_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EscHscaleBox.Leave
 		TempText = ""
 		Dim s2 As Double
 		s2 = Val(EscHscaleBox.Text)
