@@ -337,10 +337,9 @@ Friend Class SystemSet
     End Sub
 
     ''' <summary>
-    ''' Despite its name, this handles DiffNoteCheck, which sits between DispBfPosCheck and
-    ''' DispRefSPHcheck.
+    ''' DiffNoteCheck sits between DispBfPosCheck and DispRefSPHcheck.
     ''' </summary>
-    Private Sub DispPVopdLimCheck_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles DiffNoteCheck.KeyDown
+    Private Sub DiffNoteCheck_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles DiffNoteCheck.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
