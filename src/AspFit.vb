@@ -775,7 +775,7 @@ L0:
         Dim Index As Short = IniKei.GetIndex(sender)
         ' Right arrow passes through. Down and Up move between coefficient boxes within 1..NPARM,
         ' and Up on the first box keeps its default handling. Every other key is marked handled.
-        If KeyCode = 39 Then
+        If KeyCode = System.Windows.Forms.Keys.Right Then
 
         ElseIf KeyCode = System.Windows.Forms.Keys.Down And Index < NPARM Then
             IniKei(Index + 1).Focus()

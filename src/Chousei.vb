@@ -715,9 +715,9 @@ eKeyPressHandler:
     Private Sub EndNbr_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles EndNbr.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             StartNbr.Focus()
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             PreScaleButton.Focus()
         Else
             eventArgs.Handled = True
@@ -919,9 +919,9 @@ continue_CHOUSEI_keydown:
     Private Sub ExecButton_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles ExecButton.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             Ctarget.Focus()
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             ExeUpdButton.Focus()
         End If
     End Sub
@@ -1021,9 +1021,9 @@ continue_CHOUSEI_keydown:
     Private Sub Shuryou_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Shuryou.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             ExeUpdButton.Focus()
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             HelpButton.Focus()
         End If
     End Sub
@@ -1042,7 +1042,7 @@ continue_CHOUSEI_keydown:
     Private Sub StartNbr_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles StartNbr.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
-        If KeyCode = 40 Then
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             EndNbr.Focus()
         Else
             eventArgs.Handled = True
@@ -1293,9 +1293,9 @@ continue_CHOUSEI_keydown:
     Private Sub ExeUpdButton_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ExeUpdButton.KeyDown
         Dim KeyCode As Short = e.KeyCode
         Dim Shift As Short = e.KeyData \ &H10000
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             ExecButton.Focus()
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             Shuryou.Focus()
         End If
     End Sub
@@ -1311,9 +1311,9 @@ continue_CHOUSEI_keydown:
     Private Sub PreScaleButton_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles PreScaleButton.KeyDown
         Dim KeyCode As Short = e.KeyCode
         Dim Shift As Short = e.KeyData \ &H10000
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             EndNbr.Focus()
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             Ctarget.Focus()
         End If
     End Sub
@@ -1366,7 +1366,7 @@ continue_CHOUSEI_keydown:
     Private Sub HelpButton_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles HelpButton.KeyDown
         Dim KeyCode As Short = e.KeyCode
         Dim Shift As Short = e.KeyData \ &H10000
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             Shuryou.Focus()
         End If
     End Sub

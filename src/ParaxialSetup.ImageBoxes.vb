@@ -12,17 +12,16 @@ Partial Friend Class ParaxialSetup
 	Private Sub GaussImHeight_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles GaussImHeight.KeyDown
 		Dim KeyCode As Short = eventArgs.KeyCode
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
-        ' 38, 40 and 39 are the Up, Down and Right arrow keys. Up goes to whichever object-side
-        ' field control is enabled.
-        If KeyCode = 38 Then
+        ' Up goes to whichever object-side field control is enabled.
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             If ObjectHeight.Enabled Then
                 ObjectHeight.Focus()
             Else
                 SemiFieldAngle.Focus()
             End If
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             ParaSetButton.Focus()
-        ElseIf KeyCode = 39 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Right Then
             AstopNbr.Focus()
         Else
             ' Other keys are marked handled here.
@@ -154,15 +153,15 @@ Partial Friend Class ParaxialSetup
 		Dim KeyCode As Short = eventArgs.KeyCode
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
         ' Up goes to ObjectNA when it is enabled, and otherwise to the entrance beam radius.
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             If ObjectNA.Enabled Then
                 ObjectNA.Focus()
             Else
                 EntBeamRad.Focus()
             End If
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             WorkFnbr.Focus()
-        ElseIf KeyCode = 39 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Right Then
             P_SysMag.Focus()
         Else
             eventArgs.Handled = 1
@@ -275,11 +274,11 @@ Partial Friend Class ParaxialSetup
 	Private Sub ObjectHeight_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles ObjectHeight.KeyDown
 		Dim KeyCode As Short = eventArgs.KeyCode
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
-        If KeyCode = 38 Then
+        If KeyCode = System.Windows.Forms.Keys.Up Then
             SemiFieldAngle.Focus()
-        ElseIf KeyCode = 40 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Down Then
             GaussImHeight.Focus()
-        ElseIf KeyCode = 39 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Right Then
             AstopNbr.Focus()
         Else
             eventArgs.Handled = 1
@@ -300,13 +299,12 @@ Partial Friend Class ParaxialSetup
 	Private Sub P_SysMag_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles P_SysMag.KeyDown
 		Dim KeyCode As Short = eventArgs.KeyCode
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
-        ' 40 is Down and 37 is Left. Up has nowhere to go from this top field and is left
-        ' unhandled.
-        If KeyCode = 40 Then
+        ' Up has nowhere to go from this top field and is left unhandled.
+        If KeyCode = System.Windows.Forms.Keys.Down Then
             AstopNbr.Focus()
-        ElseIf KeyCode = 38 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
             Exit Sub
-        ElseIf KeyCode = 37 Then
+        ElseIf KeyCode = System.Windows.Forms.Keys.Left Then
             If EntBeamRad.Enabled Then
                 EntBeamRad.Focus()
             Else

@@ -206,14 +206,14 @@ Partial Friend Class ParaxialSetup
 	Private Sub ObjectNA_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles ObjectNA.KeyDown
 		Dim KeyCode As Short = eventArgs.KeyCode
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
-		' Up (38), Down (40) and Right (39) move focus between boxes. Every other key is marked
+		' Up, Down and Right move focus between boxes. Every other key is marked
 		' handled here, and character input goes through KeyPress.
 		Select Case KeyCode
-			Case 38
+			Case System.Windows.Forms.Keys.Up
 				EntBeamRad.Focus()
-			Case 40
+			Case System.Windows.Forms.Keys.Down
 				ImageNA.Focus()
-			Case 39
+			Case System.Windows.Forms.Keys.Right
 				P_SysMag.Focus()
 			Case Else
 				eventArgs.Handled = True
@@ -341,15 +341,15 @@ Partial Friend Class ParaxialSetup
 		Dim KeyCode As Short = eventArgs.KeyCode
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
 		Select Case KeyCode
-			Case 40
+			Case System.Windows.Forms.Keys.Down
 				If ObjectHeight.Enabled = True Then
 					ObjectHeight.Focus()
 				Else
 					GaussImHeight.Focus()
 				End If
-			Case 38
+			Case System.Windows.Forms.Keys.Up
 				WorkFnbr.Focus()
-			Case 39
+			Case System.Windows.Forms.Keys.Right
 				AstopNbr.Focus()
 			Case Else
 				eventArgs.Handled = True
@@ -475,9 +475,9 @@ Partial Friend Class ParaxialSetup
 		Dim KeyCode As Short = eventArgs.KeyCode
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
 		Select Case KeyCode
-			Case 38
+			Case System.Windows.Forms.Keys.Up
 				ImageNA.Focus()
-			Case 40
+			Case System.Windows.Forms.Keys.Down
 				' When |tempSysObj| is 1e8 or more, Down skips the object height box and goes to
 				' the semi-field angle.
 				If System.Math.Abs(tempSysObj) >= 100000000.0# Then
@@ -485,7 +485,7 @@ Partial Friend Class ParaxialSetup
 				Else
 					ObjectHeight.Focus()
 				End If
-			Case 39
+			Case System.Windows.Forms.Keys.Right
 				P_SysMag.Focus()
 			Case Else
 				eventArgs.Handled = True

@@ -169,11 +169,11 @@ Partial Friend Class Tansaku
         If (DEFINI.Mokuteki = 11) And (DEFINI.Gunsu = 4) Then
             ' Arrow navigation applies only when Mokuteki is 11 and Gunsu is 4. In every other
             ' mode the key is marked handled.
-            If KeyCode = 40 Then '↓
+            If KeyCode = System.Windows.Forms.Keys.Down Then '↓
                 ExeCute.Focus()
-            ElseIf KeyCode = 38 Then '↑
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then '↑
                 BfGiven.Focus()
-            ElseIf KeyCode = 39 Then '→
+            ElseIf KeyCode = System.Windows.Forms.Keys.Right Then '→
                 ExeCute.Focus()
             End If
             Exit Sub
@@ -222,28 +222,28 @@ Partial Friend Class Tansaku
         '----------------------------------------------------------
         If (DEFINI.Mokuteki = 1) And (DEFINI.Gunsu = 4) Then
             ' Down goes to BfGiven when it is shown, and to Ztarget otherwise.
-            If KeyCode = 40 Then '↓
+            If KeyCode = System.Windows.Forms.Keys.Down Then '↓
                 If BfGiven.Visible Then
                     BfGiven.Focus()
                     Exit Sub
                 End If
                 Ztarget.Focus()
-            ElseIf KeyCode = 38 Then '↑
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then '↑
                 CompeNbr.Focus()
             End If
             '-------------------------------------------------------------
         ElseIf DEFINI.Mokuteki = 2 Then
-            If KeyCode = 40 Then '↓
+            If KeyCode = System.Windows.Forms.Keys.Down Then '↓
                 ExeCute.Focus()
-            ElseIf KeyCode = 38 Then '↑
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then '↑
                 CompeNbr.Focus()
-            ElseIf KeyCode = 39 Then '→
+            ElseIf KeyCode = System.Windows.Forms.Keys.Right Then '→
                 ExeCute.Focus()
             End If
         ElseIf (DEFINI.Mokuteki = 11) And (DEFINI.Gunsu = 4) Then
-            If KeyCode = 40 Then '↓
+            If KeyCode = System.Windows.Forms.Keys.Down Then '↓
                 BfGiven.Focus()
-            ElseIf KeyCode = 38 Then '↑
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then '↑
                 CompeNbr.Focus()
             End If
             '-------------------------------------------------------------

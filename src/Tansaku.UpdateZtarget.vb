@@ -44,35 +44,34 @@ Partial Friend Class Tansaku
 	Private Sub Ztarget_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Ztarget.KeyDown
 		Dim KeyCode As Short = eventArgs.KeyCode
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
-		' Up (38) goes to the field above, which depends on Mokuteki and Gunsu; Down (40) and
-		' Right (39) go to ExeCute.
+		' Up goes to the field above, which depends on Mokuteki and Gunsu; Down and Right go to ExeCute.
 		If (Mokuteki = 1) And (Gunsu = 2) Then
-			If KeyCode = 38 Then
+			If KeyCode = System.Windows.Forms.Keys.Up Then
 				BariNbr.Focus()
 				
-			ElseIf KeyCode = 40 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Down Then 
 				ExeCute.Focus()
-			ElseIf KeyCode = 39 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Right Then 
 				ExeCute.Focus()
 				
 			End If
 		ElseIf (Mokuteki = 1) And (Gunsu = 3) Then 
-			If KeyCode = 38 Then
+			If KeyCode = System.Windows.Forms.Keys.Up Then
 				BfGiven.Focus()
 				
-			ElseIf KeyCode = 40 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Down Then 
 				ExeCute.Focus()
-			ElseIf KeyCode = 39 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Right Then 
 				ExeCute.Focus()
 				
 			End If
 		ElseIf (Mokuteki = 1) And (Gunsu = 4) Then 
-			If KeyCode = 38 Then
+			If KeyCode = System.Windows.Forms.Keys.Up Then
 				BfGiven.Focus()
 				
-			ElseIf KeyCode = 40 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Down Then 
 				ExeCute.Focus()
-			ElseIf KeyCode = 39 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Right Then 
 				ExeCute.Focus()
 				
 			End If
@@ -81,23 +80,23 @@ Partial Friend Class Tansaku
 			' With Mokuteki 2 the TextBox keeps its default key handling.
 			Exit Sub
 		ElseIf Mokuteki = 3 Then 
-			If KeyCode = 38 Then
+			If KeyCode = System.Windows.Forms.Keys.Up Then
 				BariNbr.Focus()
 				
-			ElseIf KeyCode = 40 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Down Then 
 				ExeCute.Focus()
-			ElseIf KeyCode = 39 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Right Then 
 				ExeCute.Focus()
 				
 			End If
 			
 		ElseIf Mokuteki = 4 Then 
-			If KeyCode = 38 Then
+			If KeyCode = System.Windows.Forms.Keys.Up Then
 				CompeNbr.Focus()
 				
-			ElseIf KeyCode = 40 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Down Then 
 				ExeCute.Focus()
-			ElseIf KeyCode = 39 Then 
+			ElseIf KeyCode = System.Windows.Forms.Keys.Right Then 
 				ExeCute.Focus()
 				
 			End If

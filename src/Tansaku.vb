@@ -375,39 +375,38 @@ Partial Friend Class Tansaku
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
         If Mokuteki = 1 And Gunsu = 2 Then
-            ' Key code 40 is Down arrow and 38 is Up arrow; they move focus between fields
-            ' depending on Mokuteki and Gunsu.
-            If KeyCode = 40 Then
+            ' Down and Up move focus between fields depending on Mokuteki and Gunsu.
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 Ztarget.Focus()
             End If
         ElseIf Mokuteki = 1 And Gunsu = 3 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 BfGiven.Focus()
-            ElseIf KeyCode = 38 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                 FcsNbr.Focus()
             End If
         ElseIf Mokuteki = 1 And Gunsu = 4 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 CompeNbr.Focus()
-            ElseIf KeyCode = 38 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                 FcsNbr.Focus()
             End If
         ElseIf Mokuteki = 11 And Gunsu = 4 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 CompeNbr.Focus()
-            ElseIf KeyCode = 38 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                 FcsNbr.Focus()
             End If
         ElseIf Mokuteki = 2 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 CompeNbr.Focus()
             End If
         ElseIf Mokuteki = 3 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 Ztarget.Focus()
             End If
         ElseIf Mokuteki = 4 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 CompeNbr.Focus()
             End If
         Else
@@ -478,21 +477,21 @@ Partial Friend Class Tansaku
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
         If Mokuteki = 1 And Gunsu = 2 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 If Ztarget.Visible = True Then Ztarget.Focus()
-            ElseIf KeyCode = 38 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                 If ObjGiven.Visible = True Then ObjGiven.Focus()
             End If
         ElseIf Mokuteki = 1 And Gunsu = 3 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 Ztarget.Focus()
-            ElseIf KeyCode = 38 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                 BariNbr.Focus()
             End If
         ElseIf Mokuteki = 1 And Gunsu = 4 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 If Ztarget.Visible = True Then Ztarget.Focus()
-            ElseIf KeyCode = 38 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                 If ObjGiven.Visible = True Then
                     ObjGiven.Focus()
                 Else
@@ -505,9 +504,9 @@ Partial Friend Class Tansaku
         ElseIf Mokuteki = 3 Then
             Exit Sub
         ElseIf Mokuteki = 11 And Gunsu = 4 Then
-            If KeyCode = 40 Then
+            If KeyCode = System.Windows.Forms.Keys.Down Then
                 MoveStepNbr.Focus()
-            ElseIf KeyCode = 38 Then
+            ElseIf KeyCode = System.Windows.Forms.Keys.Up Then
                 ObjGiven.Focus()
             End If
         Else
