@@ -365,7 +365,7 @@ NokoriWakaranNaiErr:
         Dim Kirikae As Double
         Dim LineHeight As Double
         Dim LineBubunHeight As Double
-        Dim Hoge As Double
+        Dim LastLineY As Double
         Dim gr As Graphics
         Dim Point1 As Font
         Dim SB As SolidBrush
@@ -438,11 +438,11 @@ NokoriWakaranNaiErr:
         LineHeight = LineBubunHeight  '※縦にを二重にする
         ' Estimated drawing height: the measured height times the number of data rows, plus 20
         ' percent.
-        Hoge = LineHeight * MaxDataMemory * 1.2     'この行では最後の行のY座標を求めている
+        LastLineY = LineHeight * MaxDataMemory * 1.2     'この行では最後の行のY座標を求めている
 
         ' The drawing area only grows here. It is enlarged before drawing so that the lower rows
         ' are not cut off.
-        If Hoge >= Hyouji.DrawP.Height Then Hyouji.DrawP.Height = Hoge         '書き込み前に少しでも先にサイズを広げてしまう
+        If LastLineY >= Hyouji.DrawP.Height Then Hyouji.DrawP.Height = LastLineY         '書き込み前に少しでも先にサイズを広げてしまう
 
         If ComAnalysis.Language = "ENG" Then
             ' Flag 1 makes the builder return the text without touching the clipboard.

@@ -41,12 +41,12 @@ Partial Friend Class LevenMarqOptim
         Dim OperandN As Short
         Dim EscFMT0 As Double
         Dim dlsFMTstart As Double
-        Dim Piyo1 As Double
+        Dim ChiSquare As Double
         Dim FMTsave As Integer
         Dim Improve_Ratio As Double
         Dim message1 As String
         Dim dlsFMTEsc As Double
-        Dim Piyo2 As Double
+        Dim SimplexFMT As Double
         Dim DistFromLocal As Double
         Dim Piyo3 As Double
         Dim message2 As String
@@ -108,7 +108,7 @@ Partial Friend Class LevenMarqOptim
         '-----------------LeveMarq FITTING----------------------------------
         FMTsave = 0
         ' FMTsave takes the place that MinimizationLMP gives to its iteration counter iterNo.
-        Call LMNoLinearFit(OPfmt, OPtar, OptimizeCom.GeC, Piyo1, FMTsave, ComAnalysis.DlsIterMaxV)
+        Call LMNoLinearFit(OPfmt, OPtar, OptimizeCom.GeC, ChiSquare, FMTsave, ComAnalysis.DlsIterMaxV)
         ' InterruptQuit is cleared here, so the next run does not stop at once. GeC is written
         ' back to VariabX and applied through getFunct with argument 1.
         If ComAnalysis.InterruptQuit = 1 Then
@@ -184,7 +184,7 @@ Partial Friend Class LevenMarqOptim
             FMTsave = 0
             ' The first fit runs while EscapeHVtemp holds EscapeHV. The second fit, after
             ' EscapeHVtemp returns to 0, starts from its result.
-            Call LMNoLinearFit(OPfmt, OPtar, OptimizeCom.GeC, Piyo1, FMTsave, ComAnalysis.DlsIterMaxV)
+            Call LMNoLinearFit(OPfmt, OPtar, OptimizeCom.GeC, ChiSquare, FMTsave, ComAnalysis.DlsIterMaxV)
             If ComAnalysis.InterruptQuit = 1 Then
                 If ComAnalysis.Language = "ENG" Then
                     MsgBox("User Cancel", MsgBoxStyle.OkOnly, DEFINI.AppName)
@@ -201,7 +201,7 @@ Partial Friend Class LevenMarqOptim
             ComAnalysis.EscapeHVtemp = 0
 
             FMTsave = 0
-            Call LMNoLinearFit(OPfmt, OPtar, OptimizeCom.GeC, Piyo1, FMTsave, ComAnalysis.DlsIterMaxV)
+            Call LMNoLinearFit(OPfmt, OPtar, OptimizeCom.GeC, ChiSquare, FMTsave, ComAnalysis.DlsIterMaxV)
             If ComAnalysis.InterruptQuit = 1 Then
                 If ComAnalysis.Language = "ENG" Then
                     MsgBox("User Cancel", MsgBoxStyle.OkOnly, DEFINI.AppName)
@@ -212,7 +212,7 @@ Partial Friend Class LevenMarqOptim
                 CloseButton.Enabled = True
                 Exit For
             End If
-            Piyo2 = NMinterface.getFunct(OptimizeCom.GeC, 0)
+            SimplexFMT = NMinterface.getFunct(OptimizeCom.GeC, 0)
             DistFromLocal = 0
             For i = 1 To OptimizeCom.Nvariab
                 DistFromLocal = DistFromLocal + (OptimizeCom.GeC(i) - OptimizeCom.VariabXL(i)) ^ 2
@@ -223,15 +223,15 @@ Partial Friend Class LevenMarqOptim
             ' 0.16) / 2) ≈ 0.354. With Nvariab = 0 this is 0/0 and gives NaN.
             DistFromLocal = Math.Sqrt(DistFromLocal / OptimizeCom.Nvariab)
 
-            'Simplex解のFMTをPiyo2に置き、改善されているかどうかチェック
+            'Simplex解のFMTをSimplexFMTに置き、改善されているかどうかチェック
             message1 = RSet(iterEsc, 7)
             message1 = message1 + RSet(ComAnalysis.EscapeHV.ToString("0.000E00"), 12) & RSet(ComAnalysis.EscapeWV.ToString("0.000E00"), 12)
             message1 = message1 & RSet(EscFMT0.ToString("0.000E00"), 12)
-            message1 = message1 & RSet(OptimizeCom.EscFMT.ToString("0.000E00"), 12) & RSet(Piyo2.ToString("0.000E00"), 12)
+            message1 = message1 & RSet(OptimizeCom.EscFMT.ToString("0.000E00"), 12) & RSet(SimplexFMT.ToString("0.000E00"), 12)
             ' dlsFMTstart starts as DlsFMT, the merit of the local solution after the first fit. After
-            ' each improving try it drops to that try's Piyo2, so every later try must beat the
+            ' each improving try it drops to that try's SimplexFMT, so every later try must beat the
             ' best value found so far.
-            If Piyo2 < dlsFMTstart Then
+            If SimplexFMT < dlsFMTstart Then
                 For i = 1 To OptimizeCom.Nvariab
                     OptimizeCom.BestC(i) = OptimizeCom.GeC(i)
                 Next i
@@ -242,8 +242,8 @@ Partial Friend Class LevenMarqOptim
                 If DistFromLocal > ComAnalysis.EscapeDtTV Then
                     ' Percentage drop in merit. For example, 2.0E-03 falling to 1.5E-03 gives
                     ' (0.5E-03 / 2.0E-03) * 100 = 25.
-                    Improve_Ratio = (dlsFMTstart - Piyo2) / dlsFMTstart * 100
-                    dlsFMTstart = Piyo2
+                    Improve_Ratio = (dlsFMTstart - SimplexFMT) / dlsFMTstart * 100
+                    dlsFMTstart = SimplexFMT
                     If ComAnalysis.Language = "ENG" Then
                         message1 = message1 & "  Escaped  "   'ENG modify 2014/02/16
                     Else
@@ -255,8 +255,8 @@ Partial Friend Class LevenMarqOptim
 
                     Exit For
                 Else
-                    Improve_Ratio = (dlsFMTstart - Piyo2) / dlsFMTstart * 100
-                    dlsFMTstart = Piyo2
+                    Improve_Ratio = (dlsFMTstart - SimplexFMT) / dlsFMTstart * 100
+                    dlsFMTstart = SimplexFMT
                     If ComAnalysis.Language = "ENG" Then
                         message1 = message1 & "  " & Improve_Ratio.ToString("00.00") & "% improved "  'ENG modify 2014/02/16
                     Else
@@ -387,7 +387,7 @@ Partial Friend Class LevenMarqOptim
         Dim PosTop As Single
 
         Dim resParam(-1) As Double  'add 2013.2.27
-        Dim Piyo1 As Double
+        Dim ChiSquare As Double
         Dim iterNo As Integer
         Dim Matrix1(,) As Double
         Dim OPtar1() As Double
@@ -437,7 +437,7 @@ Partial Friend Class LevenMarqOptim
         ' These are reset before the fit so no value from an earlier run carries into this one.
         ComAnalysis.IncludeEscFlag = 0
 
-        Call LMNoLinearFit(Matrix1, OPtar1, Variable, Piyo1, iterNo, NMinterface.itermax)
+        Call LMNoLinearFit(Matrix1, OPtar1, Variable, ChiSquare, iterNo, NMinterface.itermax)
         ComAnalysis.Test_sw.Stop()
 
         ' On cancel, Variable holds whatever the fit reached. It is applied to the lens, and no

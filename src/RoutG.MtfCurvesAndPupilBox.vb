@@ -167,7 +167,7 @@ Partial Friend Class RoutG
         Dim fo0 As New Font("ＭＳ 明朝", 9, FontStyle.Regular)
         Dim bsb0 As New System.Drawing.SolidBrush(Color.Black)
         Dim sz As New SizeF
-        Dim kurage1, kurage2 As Single
+        Dim TextX, TextY As Single
         Dim sx As Double
 
         Dim r As Double = Clap(1)
@@ -210,8 +210,8 @@ Partial Friend Class RoutG
         sz = gr.MeasureString(s, fo0)
         ' Text starts half a line height from the left edge, and each further row moves down by
         ' one line height q.
-        p = sz.Width : q = sz.Height : kurage1 = q * 0.5 : kurage2 = 0.0F
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        p = sz.Width : q = sz.Height : TextX = q * 0.5 : TextY = 0.0F
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
         If Language = "ENG" Then
             s = "  ***** Spot Diagram generation data *****"
@@ -219,8 +219,8 @@ Partial Friend Class RoutG
             s = "  ***** スポットダイヤグラム生成データ *****"
         End If
         sz = gr.MeasureString(s, fo0)
-        p = sz.Width : q = sz.Height : kurage2 = kurage2 + q : kurage1 = q * 0.5
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        p = sz.Width : q = sz.Height : TextY = TextY + q : TextX = q * 0.5
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
         'Relative Y-object height
         '相対物体高=	     0.000 【半画角= 0.000 度】
@@ -238,7 +238,7 @@ Partial Friend Class RoutG
 
         ' Only the height is used here, to step down to the next row.
         sz = gr.MeasureString(s, fo0)
-        p = sz.Width : q = sz.Height : kurage2 = kurage2 + q : kurage1 = q * 0.5
+        p = sz.Width : q = sz.Height : TextY = TextY + q : TextX = q * 0.5
         Dim chiefangl As Double
         Dim chiefangl2 As String
         ' With RayAiming 1 and |Th(0)| of 1E+08 or more, the field is shown as a fraction of FANG
@@ -301,7 +301,7 @@ Partial Friend Class RoutG
             s = wx & "  主光線像高＝" & s
         End If
         ' Object height and chief-ray height share one row.
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
         If ASTOP > 0 Then
             ComAnalysis.PupilPosition = ComAnalysis.EntPupil        'Ent Pupil：Srf.1 to          0.000
@@ -337,8 +337,8 @@ Partial Friend Class RoutG
             End If
         End If
         ' At this point q is the height measured for the chief-ray value.
-        kurage2 = kurage2 + q : kurage1 = q * 0.5
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        TextY = TextY + q : TextX = q * 0.5
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
         If Language = "ENG" Then
             s = "   Wavelength"        '   Wavelength
@@ -353,10 +353,10 @@ Partial Friend Class RoutG
             ' so the wavelength, weight and ray rows line up in columns.
             s = s & (Format(WaveLen(iWave), "0.00000")).PadLeft(8)
         Next iWave
-        kurage2 = kurage2 + q
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        TextY = TextY + q
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
-        kurage2 = kurage2 + q : kurage1 = q * 0.5
+        TextY = TextY + q : TextX = q * 0.5
         If Language = "ENG" Then
             s = "       Weight"
         Else
@@ -365,14 +365,14 @@ Partial Friend Class RoutG
         For iWave = 1 To Nwave
             s = s & (Format(ComAnalysis.WaveWgt(iWave), "0.00000")).PadLeft(8)
         Next iWave
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
         If Language = "ENG" Then
             s = "Incident rays"
         Else
             s = " 入射光線本数"
         End If
-        kurage2 = kurage2 + q : kurage1 = q * 0.5
+        TextY = TextY + q : TextX = q * 0.5
         For iWave = 1 To Nwave
             w = Npupili(iWave) * 2
             ' When SPDwaveNbr is nonzero, only that wavelength shows its count and the others
@@ -381,28 +381,28 @@ Partial Friend Class RoutG
             ww = Format(w, "####0")
             s = s & ww.PadLeft(8)
         Next iWave
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
         If Language = "ENG" Then
             s = "  Trans. rays"
         Else
             s = " 全系透過本数"
         End If
-        kurage2 = kurage2 + q : kurage1 = q * 0.5
+        TextY = TextY + q : TextX = q * 0.5
         For iWave = 1 To Nwave
             w = Npupilii(iWave) * 2
             If SPDwaveNbr <> 0 And iWave <> SPDwaveNbr Then w = 0
             ww = Format(w, "####0")
             s = s & ww.PadLeft(8)
         Next iWave
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
         If Language = "ENG" Then
             s = "  Trans. rate"     'Trans. rate=0.876
         Else
             s = " 全系透過比率"
         End If
-        kurage2 = kurage2 + q : kurage1 = q * 0.5
+        TextY = TextY + q : TextX = q * 0.5
         For iWave = 1 To Nwave
             p = 0.0#
             w = Npupili(iWave)
@@ -421,7 +421,7 @@ Partial Friend Class RoutG
             End If
             s = s & ww.PadLeft(8)
         Next iWave
-        gr.DrawString(s, fo0, Brushes.Black, kurage1, kurage2)
+        gr.DrawString(s, fo0, Brushes.Black, TextX, TextY)
 
         If Language = "ENG" Then
             ccc = "  X  Blocked before STOP"
@@ -439,22 +439,22 @@ Partial Friend Class RoutG
         If ComAnalysis.ASTOP = 0 Then
             ' The legend sits on the last row of OutQ, and each entry starts where the measured
             ' width of the previous one ends.
-            kurage2 = OutQ.Height - q : kurage1 = q * 0.5
-            gr.DrawString(bbb, fo0, Brushes.DarkGreen, kurage1, kurage2)
+            TextY = OutQ.Height - q : TextX = q * 0.5
+            gr.DrawString(bbb, fo0, Brushes.DarkGreen, TextX, TextY)
             sz = gr.MeasureString(bbb, fo0)
-            p = sz.Width : q = sz.Height : kurage1 = kurage1 + p
-            gr.DrawString(fff, fo0, Brushes.Magenta, kurage1, kurage2)
+            p = sz.Width : q = sz.Height : TextX = TextX + p
+            gr.DrawString(fff, fo0, Brushes.Magenta, TextX, TextY)
         Else
-            kurage2 = OutQ.Height - q : kurage1 = q * 0.5
-            gr.DrawString(bbb, fo0, Brushes.DarkGreen, kurage1, kurage2)
+            TextY = OutQ.Height - q : TextX = q * 0.5
+            gr.DrawString(bbb, fo0, Brushes.DarkGreen, TextX, TextY)
             sz = gr.MeasureString(bbb, fo0)
-            p = sz.Width : q = sz.Height : kurage1 = kurage1 + p
+            p = sz.Width : q = sz.Height : TextX = TextX + p
 
-            gr.DrawString(eee, fo0, Brushes.Magenta, kurage1, kurage2)
+            gr.DrawString(eee, fo0, Brushes.Magenta, TextX, TextY)
             sz = gr.MeasureString(eee, fo0)
-            p = sz.Width : q = sz.Height : kurage1 = kurage1 + p
+            p = sz.Width : q = sz.Height : TextX = TextX + p
 
-            gr.DrawString(ccc, fo0, Brushes.Red, kurage1, kurage2)
+            gr.DrawString(ccc, fo0, Brushes.Red, TextX, TextY)
 
         End If
 
