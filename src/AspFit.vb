@@ -149,11 +149,11 @@ Friend Class AspFit
         ' Checked.
         If CheckAll.CheckState = 1 Then
             For i = 1 To NPARM
-                Check(i).CheckState = 0
+                Check(i).CheckState = 1
             Next i
         Else
             For i = 1 To NPARM
-                Check(i).CheckState = 1
+                Check(i).CheckState = 0
             Next i
         End If
 
