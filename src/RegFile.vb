@@ -875,8 +875,8 @@ L1:
                         AspLineData = Compatibility.VB6.Format(Xdatb(LoopGyo), "########0.00000")
                     End If
                     AspLineData = Compatibility.VB6.Format(AspLineData, "@@@@@@@@@@@@@@@")
+                    Print(9, AspLineData)
                 End If
-                Print(9, AspLineData)
 
                 If System.Math.Abs(Ydata(LoopGyo)) >= 100000000.0 Then
                     AspLineData = Compatibility.VB6.Format(Ydata(LoopGyo), "0.000000E+00")
@@ -885,6 +885,17 @@ L1:
                 End If
                 AspLineData = Compatibility.VB6.Format(AspLineData, "@@@@@@@@@@@@@@@")
                 Print(9, AspLineData)
+
+                ' One-variable data has the column of initial values after the measured one.
+                If AspD3data = 1 Then
+                    If System.Math.Abs(YdataIni(LoopGyo)) >= 100000000.0 Then
+                        AspLineData = Compatibility.VB6.Format(YdataIni(LoopGyo), "0.000000E+00")
+                    Else
+                        AspLineData = Compatibility.VB6.Format(YdataIni(LoopGyo), "########0.00000")
+                    End If
+                    AspLineData = Compatibility.VB6.Format(AspLineData, "@@@@@@@@@@@@@@@")
+                    Print(9, AspLineData)
+                End If
 
                 If System.Math.Abs(YdataSol(LoopGyo)) >= 100000000.0 Then
                     AspLineData = Compatibility.VB6.Format(YdataSol(LoopGyo), "0.000000E+00")

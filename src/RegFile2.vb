@@ -922,8 +922,8 @@ L0:
                         strMess = VB6.Format(Xdatb(kskstp), "########0.00000")
                     End If
                     strMess = VB6.Format(strMess, "@@@@@@@@@@@@@@@")
+                    Print(9, strMess)
                 End If
-                Print(9, strMess)
 
                 If (System.Math.Abs(Ydata(kskstp)) >= 1.0E+08) Then
                     strMess = VB6.Format(Ydata(kskstp), "0.000000E+00")
@@ -935,6 +935,17 @@ L0:
 
 
                 Print(9, strMess)
+
+                ' One-variable data has the column of initial values after the measured one.
+                If (AspD3data = 1) Then
+                    If (System.Math.Abs(YdataIni(kskstp)) >= 1.0E+08) Then
+                        strMess = VB6.Format(YdataIni(kskstp), "0.000000E+00")
+                    Else
+                        strMess = VB6.Format(YdataIni(kskstp), "########0.00000")
+                    End If
+                    strMess = VB6.Format(strMess, "@@@@@@@@@@@@@@@")
+                    Print(9, strMess)
+                End If
 
                 If (System.Math.Abs(YdataSol(kskstp)) >= 1.0E+08) Then
                     strMess = VB6.Format(YdataSol(kskstp), "0.000000E+00")
