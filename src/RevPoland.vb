@@ -271,9 +271,11 @@ L0:
     ''' <summary>
     ''' Evaluates a formula already written in postfix with literal numbers only. Numbers are
     ''' pushed, a function from prime pops one value, and an operator pops two. A comma after a
-    ''' number is skipped as a separator, and a letter ends the routine.
+    ''' number is skipped as a separator, and a letter ends the routine. Returns the value left on
+    ''' the stack, or 0 after a letter, or after a zero divisor or a bad character with Rpol_Error
+    ''' raised.
     ''' </summary>
-    Public Sub rpn_val(ByRef s As String)
+    Public Function rpn_val(ByRef s As String) As Double
 
         Dim slen As Short
         Dim aw As Object
@@ -320,7 +322,7 @@ L0:
                 aw = var(s)
                 If aw > 0 Then
                     token_str = Chr(aw + 64)
-                    Exit Sub
+                    Exit Function
                 Else
                     aw = S_GetNumber(s)
                     If aw >= 0 Then
@@ -343,7 +345,7 @@ L0:
                             If S2 = 0 Then
                                 MsgBox("０では割れません。", MsgBoxStyle.OkOnly, AppName)
                                 Rpol_Error = Rpol_Error + 1
-                                Exit Sub
+                                Exit Function
                             Else
                                 S3 = S1 / S2
                             End If
@@ -353,7 +355,7 @@ L0:
                             MsgBox(s_pointer & "文字目は不要・不正な文字です。" & token_str _
                             , MsgBoxStyle.OkOnly, AppName)
                             Rpol_Error = Rpol_Error + 1
-                            Exit Sub
+                            Exit Function
                         End If
 
                     End If
@@ -363,7 +365,8 @@ L0:
             EatSpace(s)
         Loop
         pop_C(S3)
-    End Sub
+        Return S3
+    End Function
 
     ''' <summary>
     ''' Reads digits, at most one decimal point, then more digits, and returns -1 when nothing was
