@@ -1556,51 +1556,51 @@ Partial Public Class VigSet
         End If
     End Sub
     ''' <summary>
-    ''' Reads all five rows into the shared arrays, checks the ranges row by row, and then derives
-    ''' the full-field values F1VigYL, F1VigYU and F1VigXU.
+    ''' Reads all five rows, checks the ranges row by row, stores the rows in the shared arrays, and
+    ''' then derives the full-field values F1VigYL, F1VigYU and F1VigXU.
     ''' </summary>
     Private Sub SetteiButton_Click(sender As System.Object, e As System.EventArgs) Handles SetteiButton.Click
         Dim It As Short, j As Short
+        Dim ObjV(5) As Double, YLV(5) As Double, YUV(5) As Double, XUV(5) As Double
         ' Nvigset is always 5. Every row is stored, including rows left at object height 0.
         Nvigset = 5
-        ' The arrays are written before the range checks below. A row rejected there is already
-        ' stored in VigObjV, VigYLV, VigYUV and VigXUV. Only the F1 values and the closing wait
-        ' for every check to pass.
+        ' The rows are read and checked in local arrays. VigObjV, VigYLV, VigYUV and VigXUV take
+        ' them only once every check has passed, so a refused Setup leaves them as they were.
         For It = 1 To Nvigset
             Select Case It
                 Case 1
                     ' Empty text reads as 0. An empty Y-Min box therefore stores 0 and then fails
                     ' the Y-Min check below.
-                    VigObjV(It) = Val(ObjY1.Text)
-                    VigYLV(It) = Val(VigYL1.Text)
-                    VigYUV(It) = Val(VigYU1.Text)
-                    VigXUV(It) = Val(VigXU1.Text)
+                    ObjV(It) = Val(ObjY1.Text)
+                    YLV(It) = Val(VigYL1.Text)
+                    YUV(It) = Val(VigYU1.Text)
+                    XUV(It) = Val(VigXU1.Text)
                 Case 2
-                    VigObjV(It) = Val(ObjY2.Text)
-                    VigYLV(It) = Val(VigYL2.Text)
-                    VigYUV(It) = Val(VigYU2.Text)
-                    VigXUV(It) = Val(VigXU2.Text)
+                    ObjV(It) = Val(ObjY2.Text)
+                    YLV(It) = Val(VigYL2.Text)
+                    YUV(It) = Val(VigYU2.Text)
+                    XUV(It) = Val(VigXU2.Text)
                 Case 3
-                    VigObjV(It) = Val(ObjY3.Text)
-                    VigYLV(It) = Val(VigYL3.Text)
-                    VigYUV(It) = Val(VigYU3.Text)
-                    VigXUV(It) = Val(VigXU3.Text)
+                    ObjV(It) = Val(ObjY3.Text)
+                    YLV(It) = Val(VigYL3.Text)
+                    YUV(It) = Val(VigYU3.Text)
+                    XUV(It) = Val(VigXU3.Text)
                 Case 4
-                    VigObjV(It) = Val(ObjY4.Text)
-                    VigYLV(It) = Val(VigYL4.Text)
-                    VigYUV(It) = Val(VigYU4.Text)
-                    VigXUV(It) = Val(VigXU4.Text)
+                    ObjV(It) = Val(ObjY4.Text)
+                    YLV(It) = Val(VigYL4.Text)
+                    YUV(It) = Val(VigYU4.Text)
+                    XUV(It) = Val(VigXU4.Text)
                 Case 5
-                    VigObjV(It) = Val(ObjY5.Text)
-                    VigYLV(It) = Val(VigYL5.Text)
-                    VigYUV(It) = Val(VigYU5.Text)
-                    VigXUV(It) = Val(VigXU5.Text)
+                    ObjV(It) = Val(ObjY5.Text)
+                    YLV(It) = Val(VigYL5.Text)
+                    YUV(It) = Val(VigYU5.Text)
+                    XUV(It) = Val(VigXU5.Text)
             End Select
         Next It
         ' Rows at object height 0 are axial and ignored, so only off-axis heights must differ.
         For It = 2 To Nvigset
             For j = 1 To It - 1
-                If VigObjV(It) <> 0.0# And VigObjV(It) = VigObjV(j) Then
+                If ObjV(It) <> 0.0# And ObjV(It) = ObjV(j) Then
                     If Language = "ENG" Then
                         MsgBox("The same object points are specified.", , AppName)
                     Else
@@ -1616,7 +1616,7 @@ Partial Public Class VigSet
         For It = 1 To Nvigset
             ' Y-Min must satisfy -1 <= v < 0. For example, -1 and -0.2 pass, but 0 fails, so a
             ' lower limit of exactly zero is never accepted.
-            If VigYLV(It) < -1 Or VigYLV(It) >= 0.0# Then
+            If YLV(It) < -1 Or YLV(It) >= 0.0# Then
                 If Language = "ENG" Then
                     MsgBox("Y-Min should be >= -1.0 and < 0.0 .", , AppName)
                 Else
@@ -1626,7 +1626,7 @@ Partial Public Class VigSet
                 Exit Sub
             End If
             ' Y-Max passes when 0 <= v <= 1. Both 0 and 1 are accepted.
-            If VigYUV(It) < 0.0# Or VigYUV(It) > 1.0 Then
+            If YUV(It) < 0.0# Or YUV(It) > 1.0 Then
                 If Language = "ENG" Then
                     MsgBox("Y-Max should be >= 0.0 and < 1.0 .", , AppName)
                 Else
@@ -1636,7 +1636,7 @@ Partial Public Class VigSet
                 Exit Sub
             End If
             ' X-Max passes when 0 <= v <= 1. Both 0 and 1 are accepted.
-            If VigXUV(It) < 0.0# Or VigXUV(It) > 1.0 Then
+            If XUV(It) < 0.0# Or XUV(It) > 1.0 Then
                 If Language = "ENG" Then
                     MsgBox("X-Max should be >= 0.0 and <=1.0 .", , AppName)
                 Else
@@ -1645,6 +1645,9 @@ Partial Public Class VigSet
                 SetteiButton.Focus()
                 Exit Sub
             End If
+        Next It
+        For It = 1 To Nvigset
+            VigObjV(It) = ObjV(It) : VigYLV(It) = YLV(It) : VigYUV(It) = YUV(It) : VigXUV(It) = XUV(It)
         Next It
         ' These defaults describe an unvignetted full field: lower Y -1, upper Y 1, upper X 1.
         ' They stay in force whenever no row has an object height of exactly 1.

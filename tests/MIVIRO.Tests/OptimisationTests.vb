@@ -262,7 +262,7 @@ Public Class OptimisationTests
         Assert.Equal(9, saved.Count(Function(l) l.StartsWith("VARIAB ")))
     End Sub
 
-    ''' <summary>Optimize › Setup Vignetting refuses one off-axis height in two rows; the rows left on axis are ignored.</summary>
+    ''' <summary>Optimize › Setup Vignetting refuses one off-axis height in two rows; the rows left on axis are ignored; a refused Setup then Cancel keeps the rows stored.</summary>
     <Fact>
     Public Sub VignettingRefusesAnOffAxisHeightGivenTwice()
         OpenLens("optim-singlet.miviro")
@@ -283,6 +283,17 @@ Public Class OptimisationTests
         Assert.True(Ui.Run(Function() s.IsDisposed))
         Assert.Equal({0.5, 1.0, 0.0, 0.0, 0.0}, Ui.Run(Function() Global.MIVIRO.ComAnalysis.VigObjV.Skip(1).ToArray()))
         Assert.Equal(-0.8, Ui.Run(Function() Global.MIVIRO.ComAnalysis.F1VigYL))
+        ' A Setup refused for a Y-Min out of range, then Cancel, keeps the rows stored before.
+        Ui.Run(Sub() Ui.MainForm.MenuVigSet.PerformClick())
+        s = Dialog(Of Global.MIVIRO.VigSet)()
+        Ui.Run(Sub()
+                   s.ObjY3.Text = "0.7" : s.VigYL2.Text = "0.5"
+                   s.SetteiButton.PerformClick()
+                   s.CloseButton.PerformClick()
+               End Sub)
+        Assert.Equal({"The same object points are specified.", "Y-Min should be >= -1.0 and < 0.0 ."}, MessagesSince(said))
+        Assert.Equal({0.5, 1.0, 0.0, 0.0, 0.0}, Ui.Run(Function() Global.MIVIRO.ComAnalysis.VigObjV.Skip(1).ToArray()))
+        Assert.Equal(-0.8, Ui.Run(Function() Global.MIVIRO.ComAnalysis.VigYLV(2)))
     End Sub
 
     ''' <summary>What a trial user and an empty setup are refused: ten variables and ten elements at most, no Simplex nor Global Explorer, no DLS run without elements.</summary>
