@@ -85,8 +85,8 @@ Partial Friend Class Rout
 
         If ComAnalysis.Language = "ENG" Then
             Moji &= "       ASTOP Srf"
-            Moji &= "        Ent Pupil"
-            Moji &= "       Exit Pupil"
+            Moji &= ControlChars.Tab & "        Ent Pupil"
+            Moji &= ControlChars.Tab & "       Exit Pupil"
             ' With ASTOP = 0 the two pupil radius columns become a single blank cell, here and in
             ' the value row further down, so the two checks must stay in step.
             If ComAnalysis.ASTOP = 0 Then

@@ -74,6 +74,12 @@ Public Class ListingsTests
             Assert.Equal(back, focal(4), 5)
             Assert.Equal(f / 10, Below(text, "F-Nbr")(3), 5)
             Assert.Equal(exitPupil, Below(text, "Exit Pupil")(2), 5)
+            ' Each heading line has as many tab-separated cells as the value line below it.
+            Dim lines = text.Split({vbCrLf}, StringSplitOptions.None)
+            For Each heading In {"E.F.L.", "Magnification", "Exit Pupil", "F-Nbr", "Image Height"}
+                Dim k = Array.FindIndex(lines, Function(l) l.Contains(heading))
+                Assert.Equal(lines(k + 1).Split(ControlChars.Tab).Length, lines(k).Split(ControlChars.Tab).Length)
+            Next
             Ui.Run(Sub() Rout.Close())
             Assert.True(Ui.Run(Function() main.Enabled))
         Next
