@@ -436,8 +436,9 @@ Error5:
     End Sub
 
     ''' <summary>
-    ''' Tab-separated form of the Seidel table. Each row starts with a tab and the last row is
-    ''' labelled as the total. There is no error handler, so failures propagate to the caller.
+    ''' Tab-separated form of the Seidel table. Each row starts with its surface number under "No."
+    ''' and the last row is labelled as the total. There is no error handler, so failures propagate
+    ''' to the caller.
     ''' </summary>
     Private Sub Seidel3Out0(ByRef Moji As String)
         Cursor.Current = Cursors.WaitCursor
@@ -473,7 +474,7 @@ Error5:
                 Temp = X.ToString("0")
                 Temp = RSet(Temp, 4)
             End If
-            Moji &= ControlChars.Tab & Temp
+            Moji &= Temp
 
             For D = 3 To 7
                 Ht = ComAnalysis.Seidel3V(X, D)

@@ -108,7 +108,10 @@ Public Class ListingsTests
             Ui.Run(Sub() Ui.MainForm.Seidel3abe.PerformClick())
             Ui.Settle()
             Assert.Equal("Seidel 3rd Order Aberration", Ui.Run(Function() Rout.Text))
-            totals.Add(Numbers(Row(Ui.Run(Function() Listing(Rout, "Seidel3Out0")), "TTL"))(0))
+            Dim table = Ui.Run(Function() Listing(Rout, "Seidel3Out0"))
+            ' The total row has as many tab-separated cells as the heading, its label under "No.".
+            Assert.Equal(table.Split({vbCrLf}, StringSplitOptions.None)(0).Split(ControlChars.Tab).Length, Row(table, "TTL").Split(ControlChars.Tab).Length)
+            totals.Add(Numbers(Row(table, "TTL"))(0))
             Ui.Run(Sub() Rout.Close())
         Next
         Dim s As Double
