@@ -313,10 +313,12 @@ Partial Class GraphReport
                 AdjustMTF(Ip, Frequency, RS, MtfAdj, 0, "G")
                 RS = MtfAdj
                 MtfRS(Ip, iFrq) = RS
-                ' RMC and RMS are stored before AdjustMTF, while RS is stored after it, so the
-                ' polychromatic meridional curve combines unadjusted components.
-                MtfRMC(Ip, iFrq) = RMC
-                MtfRMS(Ip, iFrq) = RMS
+                ' RMC and RMS are stored with the meridional adjustment, as RS is with the
+                ' sagittal one, since the polychromatic meridional curve is built from them.
+                AdjustMTF(Ip, Frequency, RMC, MtfAdj, 1, "G")
+                MtfRMC(Ip, iFrq) = MtfAdj
+                AdjustMTF(Ip, Frequency, RMS, MtfAdj, 1, "G")
+                MtfRMS(Ip, iFrq) = MtfAdj
                 ' The sine term carries the one-sided spread along Y. The sagittal response uses
                 ' only the cosine, since X is sampled on one side only.
                 RM = Math.Sqrt(RMC * RMC + RMS * RMS)
