@@ -248,8 +248,10 @@ Partial Friend Class GraphReport
 					AdjustMTF(I_Renamed, Frequency, RS, dum, 0, "G")
 					RS = dum
 					MtfRS(I_Renamed, iFrq) = RS
-					MtfRMC(I_Renamed, iFrq) = RMC
-					MtfRMS(I_Renamed, iFrq) = RMS
+					AdjustMTF(I_Renamed, Frequency, RMC, dum, 1, "G")
+					MtfRMC(I_Renamed, iFrq) = dum
+					AdjustMTF(I_Renamed, Frequency, RMS, dum, 1, "G")
+					MtfRMS(I_Renamed, iFrq) = dum
 					
 					' This is the modulus of the meridional transfer function, built from its
 					' cosine and sine parts.

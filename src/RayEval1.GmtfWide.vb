@@ -436,11 +436,13 @@ Partial Friend Class RayEval1
                 AdjustMTF(iWav, Frequency, RS, AdjMTF, 0, "G")
                 RS = AdjMTF
                 MtfRS(iWav, iFrq) = RS
-                MtfRMC(iWav, iFrq) = RMC
-                MtfRMS(iWav, iFrq) = RMS
+                ' RMC and RMS are stored with the meridional adjustment, as RS is with the sagittal
+                ' one, since the averaged meridional curve is built from them.
+                AdjustMTF(iWav, Frequency, RMC, AdjMTF, 1, "G")
+                MtfRMC(iWav, iFrq) = AdjMTF
+                AdjustMTF(iWav, Frequency, RMS, AdjMTF, 1, "G")
+                MtfRMS(iWav, iFrq) = AdjMTF
 
-                ' The modulus is taken from the means before adjustment, so MtfRMC and MtfRMS are
-                ' stored unadjusted.
                 RM = Math.Sqrt(RMC * RMC + RMS * RMS)
                 AdjustMTF(iWav, Frequency, RM, AdjMTF, 1, "G")
                 RM = AdjMTF

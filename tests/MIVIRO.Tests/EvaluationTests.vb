@@ -138,6 +138,30 @@ Public Class EvaluationTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' At 25 degrees the geometric MTF's meridional cutoff 2NA/wave cos^3 (63 lp/mm) lies below the sagittal
+    ''' 2NA/wave cos (77 lp/mm): each averaged curve ends at its own.
+    ''' </summary>
+    <Fact>
+    Public Sub GeometricMtfOffAxisEndsEachCurveAtItsCutoff()
+        Ui.OpenLens("Lenses/eval-slow.miviro")
+        Try
+            Evaluate(Ui.MainForm.MultiMTF, Sub(d)
+                                               For Each tb In New TextBox() {d.RayObjY, d.RayObjX, d.RayObjZ, d.RayObjY4, d.RayObjY5}
+                                                   tb.Text = "12.5"                        ' 12.5 x 2 degrees
+                                               Next
+                                               d.Num2Box.Text = "80"
+                                               d.Num3Box.Text = "10"
+                                           End Sub)
+            Assert.Equal(1S, Ui.Run(Function() MMTFtyp(1)))
+            Assert.Equal(0.0, Ui.Run(Function() MMTFG(1, 1, 7)))                   ' 70 lp/mm
+            Assert.NotEqual(0.0, Ui.Run(Function() MMTFG(1, 2, 7)))
+            Assert.Equal(0.0, Ui.Run(Function() MMTFG(1, 2, 8)))
+        Finally
+            CloseAll()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub EvaluationDialogRefusesWhatItCannotRun()
         Ui.OpenLens("Lenses/eval-slow.miviro")

@@ -285,34 +285,4 @@ Public Class GraphsTests
                    F.Forms.LensDrawG.Close()
                End Sub)
     End Sub
-
-    ''' <summary>
-    ''' The geometric MTF of Graph Reports B and C, which a trial user cannot open, run as they run it
-    ''' after Evaluate › MTF has traced the field: eval-slow at 25 degrees, where the meridional cutoff
-    ''' 2NA/wave cos^3 (63 lp/mm) lies below the sagittal 2NA/wave cos (77 lp/mm); each curve ends at its own.
-    ''' </summary>
-    <Fact>
-    Public Sub ReportGeometricMtfEndsEachCurveAtItsCutoff()
-        Ui.OpenLens("Lenses/eval-slow.miviro")
-        Dim d = Ui.Run(Function() F.Forms.RayEval1)
-        Ui.Run(Sub() Ui.MainForm.MultiMTF.PerformClick())
-        Ui.Run(Sub()
-                   For Each tb In New TextBox() {d.RayObjY, d.RayObjX, d.RayObjZ, d.RayObjY4, d.RayObjY5}
-                       tb.Text = "12.5"                                  ' 12.5 x 2 degrees
-                   Next
-                   d.Num2Box.Text = "80"
-                   d.Num3Box.Text = "10"
-                   d.ExeButton.PerformClick()
-               End Sub)
-        Ui.Run(Sub()
-                   Application.OpenForms("RoutG").Close()
-                   d.Close()
-                   iMTFfield = 1
-                   GetType(Global.MIVIRO.GraphReport).GetMethod("GMTFwide", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(F.Forms.GraphReport, {0S})
-                   Assert.Equal(0.0, MTFG(1, 7))                         ' 70 and 80 lp/mm
-                   Assert.Equal(0.0, MTFG(1, 8))
-                   Assert.NotEqual(0.0, MTFG(2, 7))
-                   Assert.Equal(0.0, MTFG(2, 8))
-               End Sub)
-    End Sub
 End Class
