@@ -181,16 +181,17 @@ Partial Module NMinterface
                         OPDcalFlag = 0
 
                         If RayAiming = 1 Then
-                            ' When ioutR is 0, the trace uses the stop-aimed coordinates. Yobj0
-                            ' and Xobj0 are then reset to the grid point, so the stored pupil data
-                            ' refers to the grid.
+                            ' When ioutR is 0, the trace uses the stop-aimed coordinates; a point
+                            ' the stop aiming refused is not traced and keeps its error codes.
+                            ' Yobj0 and Xobj0 are then reset to the grid point, so the stored
+                            ' pupil data refers to the grid.
                             If ioutR = 0 Then
                                 TSKEW_forOptim(k, Nstep, yobj, xobj, zobj, Yobj0, Xobj0, MM, IMsave)
-                                Yobj0 = Ykeep
-                                Xobj0 = Xkeep
-                            Else
-                                TSKEW_forOptim(k, Nstep, yobj, xobj, zobj, Pin, Xobj0, MM, IMsave)
                             End If
+                            Yobj0 = Ykeep
+                            Xobj0 = Xkeep
+                        Else
+                            TSKEW_forOptim(k, Nstep, yobj, xobj, zobj, Pin, Xobj0, MM, IMsave)
                         End If
                     End If
 

@@ -340,4 +340,28 @@ Public Class OptimisationTests
         Assert.Equal({"Not available for Unregistered user.", "Not available for Unregistered user."}, MessagesSince(said))
         Assert.Empty(Ui.Run(Function() Application.OpenForms.OfType(Of Global.MIVIRO.NelderMeadOptim)().ToArray()))
     End Sub
+
+    ''' <summary>With ray aiming, a spot size operand marks as lost the pupil points whose ray the stop aiming cannot find, as its count of good rays does.</summary>
+    <Fact>
+    Public Sub AimedSpotSizeMarksTheRaysItLoses()
+        ' The triplet of Lenses/raystop-triplet10.miviro with a first radius of 8: at full field some
+        ' rays aimed at the stop miss the lens.
+        Dim work = Path.Combine(Path.GetTempPath(), "optim-tests", "optim-aimed-r8.miviro")
+        Directory.CreateDirectory(Path.GetDirectoryName(work))
+        File.WriteAllText(work, File.ReadAllText("Lenses/raystop-triplet10.miviro").Replace("RTG  1   22 ", "RTG  1   8 "))
+        Ui.OpenLens(work)
+        Ui.Run(Sub() Ui.MainForm.MenuOperands.PerformClick())
+        Dim o = Dialog(Of Global.MIVIRO.Operands)()
+        Ui.Run(Sub()
+                   o.OpeTypComboBox.SelectedIndex = 14 ' SPDRAD
+                   o.OpeObjBox.Text = "1" : o.jsOpeBox.Text = "0" : o.jeOpeBox.Text = "10"
+                   o.AddButton.PerformClick()
+                   o.CloseButton.PerformClick()
+               End Sub)
+        Ui.Run(Sub()
+                   Dim points = CInt(Global.MIVIRO.ComAnalysis.NSPDsave(1)), good = CInt(Global.MIVIRO.ComAnalysis.NSPDtran(1))
+                   Assert.InRange(good, 1, points - 1)
+                   Assert.Equal(good, Global.MIVIRO.ComAnalysis.IPupilMemory.Skip(1).Take(points).Count(Function(e) e = 0))
+               End Sub)
+    End Sub
 End Class
