@@ -356,7 +356,6 @@ Partial Friend Class NelderMeadOptim
         Me.Enabled = True
         CloseButton.Enabled = False
         EscIterSave = 0
-        GEflag = 0
         If GEflag = 0 Then
             Minimization1()
         Else
