@@ -58,9 +58,6 @@ Partial Friend Class LevenMarqOptim
         EscapeHVtemp = -1.0#
         Esc0FMT = getFunct(Variable1, 0)
         OpeStartFmt = Esc0FMT
-        ' chi starts at the merit of the starting design, not of the first fit. So the first cycle
-        ' counts as an improvement whenever its LocalFMTi beats the starting design.
-        chi = OpeStartFmt
         For i = 1 To Nvariab
             BestC(i) = Variable1(i)
             GeC(i) = Variable1(i)
@@ -102,6 +99,9 @@ Partial Friend Class LevenMarqOptim
         Next i
 
         DlsFMT = getFunct(GeC, 0)
+        ' chi starts at the merit of the local solution, so a cycle counts as an improvement only
+        ' when its LocalFMTi beats that solution.
+        chi = DlsFMT
         EscapeHV = EscapeHsV
         EscapeHVtemp = EscapeHV
         EscapeWV = EscapeWsV
