@@ -545,6 +545,7 @@ Partial Module DEFINI
             s = "近軸横倍率:  (" & str & ")" & dum_str
         End If
         gr.DrawString(s, cp, System.Drawing.Brushes.Black, ctr, y)
+        Tansaku.Kekka.Image = bm
 
         ' Row 0 layout, which readers of DataMemory depend on: 1 target, 2 e, 3 h, 4 move, 5
         ' front spacing, 6 rear spacing, 7 object distance, 8 total thickness, 9 image
@@ -579,7 +580,8 @@ Partial Module DEFINI
         End If
 
         Finally
-            col.Dispose() : gr.Dispose() : bm.Dispose() : cp.Dispose()
+            col.Dispose() : gr.Dispose() : cp.Dispose()
+            If Tansaku.Kekka.Image IsNot bm Then bm.Dispose()
         End Try
     End Sub
 End Module
