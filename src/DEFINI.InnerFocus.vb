@@ -6,10 +6,10 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Partial Module DEFINI
     ''' <summary>
     ''' Finds new spacings Th(e-1) and Th(h) so the object-to-image distance equals ZtargetV,
-    ''' then draws an original/corrected table and stores the results in DataMemory row 0.
-    ''' Ercheck returns 0 on success or 1 to 6 for a rejected input; a failure with BLs4
-    ''' &lt;&gt; 0 leaves Ercheck at 0. Every exit before the Th assignments leaves Th
-    ''' unchanged.
+    ''' then draws an original/corrected table and stores the results in DataMemory row 0 and
+    ''' ThTemp. Ercheck returns 0 on success or 1 to 6 for a rejected input; a failure with BLs4
+    ''' &lt;&gt; 0 leaves Ercheck at 0. Th is left unchanged on every path; Update Th copies
+    ''' ThTemp into it.
     ''' </summary>
     Public Sub InnerFocus(ByRef Ercheck)
         Dim cp As New System.Drawing.Font("ＭＳ 明朝", 10, System.Drawing.FontStyle.Regular)
@@ -44,7 +44,7 @@ Partial Module DEFINI
         Dim str As String
         Dim dum_str As String
 
-        Dim Th2, Th3, K1, Zd2, Zd3, U1, U3, U1Here, U2Here, U3Here, TotalTh, Th4 As Double
+        Dim Th2, Th3, K1, Zd2, Zd3, U1, U3, U1Here, U2Here, U3Here, TotalTh, Th4, ThL As Double
 
 
         Ercheck = 0
@@ -283,11 +283,13 @@ Partial Module DEFINI
             BGs4 = BOs4
         End If
 
-        ' Keep the original object distance, front spacing and rear spacing for the
-        ' "(original)" column. When e = 1, Th3 and Th2 hold the same value.
+        ' Keep the original object distance, front spacing, rear spacing and image distance for
+        ' the "(original)" column and the restore at the end. When e = 1, Th3 and Th2 hold the
+        ' same value.
         Th3 = Th(0)
         Th2 = Th(e - 1)
         K1 = Th(h)
+        ThL = Th(Msurf - 1)
 
         ' All failure exits come before this point, so Th is only written once every solve has
         ' succeeded. When e = 1, Th(0) and Th(e-1) are the same element; the later write wins,
@@ -568,6 +570,8 @@ Partial Module DEFINI
         For ITR = 0 To Msurf
             ThTemp(ITR) = Th(ITR)
         Next ITR
+        ' Th goes back to the original design; the result stays in ThTemp and DataMemory.
+        Th(0) = Th3 : Th(e - 1) = Th2 : Th(h) = K1 : Th(Msurf - 1) = ThL
 
         ' The update button appears only when DemoFlag is 0.
         If (DemoFlag = 0) Then
