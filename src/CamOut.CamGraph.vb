@@ -7,8 +7,7 @@ Partial Public Class CamOut
 
     Private Sub Cam_Graph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cam_Graph.Click
 
-        ' The bitmap is created once and reused, so each click draws over whatever earlier clicks
-        ' drew.
+        ' The bitmap is created once and reused; it is cleared below before each new drawing.
         If DrawP.Image Is Nothing Then
             DrawP.Image = New Bitmap(DrawP.ClientRectangle.Width, DrawP.ClientRectangle.Height)
         End If
@@ -63,6 +62,7 @@ Partial Public Class CamOut
             dotpen.Dispose()
             Exit Sub
         End If
+        ki.Clear(Color.White)
         ' The step range is widened by five steps on each side so the track, its width and the end
         ' caps run past both ends of the design data. The loops then read Astep, Xstep and Cstep
         ' from index -5 up to NstepV + 5, so those arrays must cover that range. The saved values
@@ -709,6 +709,7 @@ Partial Public Class CamOut
         pen.Dispose()
         dotpen.Dispose()
         ki.Dispose()
+        DrawP.Invalidate()
     End Sub
 
 End Class

@@ -22,12 +22,13 @@ Partial Public Class CamOut
 		Dim Sizu As System.Drawing.SizeF
 		Sizu = New System.Drawing.SizeF
 
-        ' An existing image is drawn over without being cleared first.
+        ' An existing image is reused and cleared first, so no earlier chart shows through.
         If DrawP.Image Is Nothing Then
             DrawP.Image = New System.Drawing.Bitmap(DrawP.ClientRectangle.Width, DrawP.ClientRectangle.Height)
         End If
 
         syuG = Graphics.FromImage(DrawP.Image)
+        syuG.Clear(System.Drawing.Color.White)
 		syuF = New System.Drawing.Font("ＭＳ 明朝", 9, System.Drawing.FontStyle.Regular)
 		syuP = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
 		syuPn = New Pen(System.Drawing.Color.Black, 5)
