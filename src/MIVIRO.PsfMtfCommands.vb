@@ -179,6 +179,8 @@ Partial Class MIVIRO
         PlotSingleRayFlag = 0
         RayInterFace = 7
         EvalInterFace = 7
+        FFT2flag = 1
+        FftDirectFlag = 0
         iCheckOPD = 2
         DefocusZ = 0.0#
 

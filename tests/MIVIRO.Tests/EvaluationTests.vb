@@ -95,12 +95,19 @@ Public Class EvaluationTests
     Public Sub MtfOfTheSlowSingletFollowsTheDiffractionLimit()
         Ui.OpenLens("Lenses/eval-slow.miviro")
         Try
-            ' As after the program's start: no MTF run yet, no pupil grid taken.
+            ' As after the program's start: no MTF run yet, no pupil grid taken; and with the
+            ' method flags a direct PSF run leaves, which the FFT MTF must not follow.
             Ui.Run(Sub()
                        iCheckOPD = 0
                        NpupilDev = 0
+                       FFT2flag = 0
+                       FftDirectFlag = 1
                    End Sub)
-            Evaluate(Ui.MainForm.MultiMTF, AddressOf OnAxisTo60PerMm)
+            Evaluate(Ui.MainForm.MultiMTF, Sub(d)
+                                               OnAxisTo60PerMm(d)
+                                               d.OptionButton(3).Checked = True        ' 128 x 128 pupil grid (96 if direct)
+                                           End Sub)
+            Assert.Equal(128S, Ui.Run(Function() mmNPupilDev))
             Dim cutoff = 2 * (2.5 / 100) / Wave                                   ' 85.1 lp/mm
             For Each k In {2, 5}                                                   ' 20 and 50 lp/mm
                 Dim phi = Math.Acos(10 * k / cutoff)
