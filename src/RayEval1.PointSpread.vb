@@ -295,7 +295,7 @@ Partial Friend Class RayEval1
 
                     iyc = iyc - 1
                     ' The mirror column takes the traced value. SpdMemory holds only the traced
-                    ' half, so the direct sums below use those rays alone.
+                    ' half, so the direct sums below off the y axis add each ray's mirror at -x.
                     WaveMap(ix, iyc) = WaveMap(ix, iy)
                     AmpMap(ix, iyc) = AmpMap(ix, iy)
                     If IncidentTelecen = 1 Then
@@ -314,7 +314,8 @@ Partial Friend Class RayEval1
             ' Dividing each squared sum by n = Mpupil squared normalises the intensity so that
             ' rays all in phase give 1. For example, 100 rays with equal OPD give a sum of 100,
             ' and 100^2 / 10000 = 1. With no rays, n is 0, the division is skipped and the
-            ' intensity stays 0.
+            ' intensity stays 0. Sums that add the mirror rays hold 2 * Mpupil terms and divide
+            ' by 4 * n.
             n = Mpupil * Mpupil
 
             If FFT2flag = 1 Then
@@ -486,12 +487,20 @@ Partial Friend Class RayEval1
                                 UmpRE2 = UmpRE2 + Cos(WampN * OpdW)
                                 UmpIM2 = UmpIM2 + Sin(WampN * OpdW)
 
+                                ' The mirror ray at -x meets (ys, xs) as the traced ray meets (ys, -xs).
+                                OpdW = CalcOpd(Mpupil, ys, -xs)
+                                If ImageOpdError <> 0 Then
+                                    Exit Sub
+                                End If
+                                UmpRE2 = UmpRE2 + Cos(WampN * OpdW)
+                                UmpIM2 = UmpIM2 + Sin(WampN * OpdW)
+
                             Next Mpupil
                         End If
 
                         If n > 0 Then
-                            UmpRE2 = UmpRE2 ^ 2 / (n)
-                            UmpIM2 = UmpIM2 ^ 2 / (n)
+                            UmpRE2 = UmpRE2 ^ 2 / (4 * n)
+                            UmpIM2 = UmpIM2 ^ 2 / (4 * n)
                         End If
 
 
@@ -537,12 +546,20 @@ Partial Friend Class RayEval1
                                 UmpRE2 = UmpRE2 + Cos(WampN * OpdW)
                                 UmpIM2 = UmpIM2 + Sin(WampN * OpdW)
 
+                                ' The mirror ray at -x meets (ys, xs) as the traced ray meets (ys, -xs).
+                                OpdW = CalcOpd(Mpupil, ys, -xs)
+                                If ImageOpdError <> 0 Then
+                                    Exit Sub
+                                End If
+                                UmpRE2 = UmpRE2 + Cos(WampN * OpdW)
+                                UmpIM2 = UmpIM2 + Sin(WampN * OpdW)
+
                             Next Mpupil
                         End If
 
                         If n > 0 Then
-                            UmpRE2 = UmpRE2 ^ 2 / (n)
-                            UmpIM2 = UmpIM2 ^ 2 / (n)
+                            UmpRE2 = UmpRE2 ^ 2 / (4 * n)
+                            UmpIM2 = UmpIM2 ^ 2 / (4 * n)
                         End If
 
                         OPDintP = UmpRE2 + UmpIM2
@@ -584,12 +601,20 @@ Partial Friend Class RayEval1
                                 UmpRE2 = UmpRE2 + Cos(WampN * OpdW)
                                 UmpIM2 = UmpIM2 + Sin(WampN * OpdW)
 
+                                ' The mirror ray at -x meets (ys, xs) as the traced ray meets (ys, -xs).
+                                OpdW = CalcOpd(Mpupil, ys, -xs)
+                                If ImageOpdError <> 0 Then
+                                    Exit Sub
+                                End If
+                                UmpRE2 = UmpRE2 + Cos(WampN * OpdW)
+                                UmpIM2 = UmpIM2 + Sin(WampN * OpdW)
+
                             Next Mpupil
                         End If
 
                         If n > 0 Then
-                            UmpRE2 = UmpRE2 ^ 2 / (n)
-                            UmpIM2 = UmpIM2 ^ 2 / (n)
+                            UmpRE2 = UmpRE2 ^ 2 / (4 * n)
+                            UmpIM2 = UmpIM2 ^ 2 / (4 * n)
                         End If
 
                         OPDintP = UmpRE2 + UmpIM2

@@ -86,6 +86,20 @@ Public Class EvaluationTests
                        Assert.Equal(0, Xdatb(k), 0.000000001)
                        Assert.Equal(strehl, Ydata(k), 0.0001)                         ' 0.9988
                    End Sub)
+            CloseWindows()
+            ' The field sum over the pupil (Kirchhoff) gives the same peak, and on axis the same
+            ' value where x and y are swapped (0.0019 at (1, 2) steps). Its menu item is disabled,
+            ' so its handler is called as the item would.
+            Ui.Run(Sub() Ui.MainForm.PSPKirchhoff_Click(Nothing, Nothing))
+            Ui.Run(Sub() Dialog.RayObjY.Text = "0")
+            Ui.Run(Sub() Dialog.ExeButton.PerformClick())
+            Ui.Run(Sub()
+                       Dim at = Function(y As Double, x As Double) Ydata(Enumerable.Range(1, NOBS).First(Function(i) Math.Abs(Xdatb(i) - y) < 0.000000001 AndAlso Math.Abs(Xdata(i) - x) < 0.000000001))
+                       Assert.Equal(strehl, at(0, 0), 0.0001)
+                       For Each s In {1, 2, 4}
+                           Assert.Equal(at(s * PatchDel, 2 * s * PatchDel), at(2 * s * PatchDel, s * PatchDel), 0.0000001)
+                       Next
+                   End Sub)
         Finally
             CloseAll()
         End Try
