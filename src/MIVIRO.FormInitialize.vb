@@ -483,21 +483,21 @@ Partial Friend Class MIVIRO
         End If
 
         ' brst feeds the English help and nist the Japanese help. Both are copied onto the same
-        ' MIVIRO.chm path.
+        ' MIVIRO.chm path. A missing source is reported and the start goes on without the copy.
         If ComAnalysis.Language = "ENG" Then
             chmLogPrimalFN = AppRootPath & "\brst"
             If File.Exists(chmLogPrimalFN) = True Then
+                File.Copy(chmLogPrimalFN, chmWorkPath, True)
             Else
                 MessageBox.Show("Illegal File Access(MIVIRO-Form_Initialize-bs)")
             End If
-            File.Copy(chmLogPrimalFN, chmWorkPath, True)
         Else
             chmLogPrimalFN = AppRootPath & "\nist"
             If File.Exists(chmLogPrimalFN) = True Then
+                File.Copy(chmLogPrimalFN, chmWorkPath, True)
             Else
                 MessageBox.Show("ファイルアクセスが不正です(ELSのForm_Initialize-ns)")
             End If
-            File.Copy(chmLogPrimalFN, chmWorkPath, True)
         End If
     End Sub
 End Class
