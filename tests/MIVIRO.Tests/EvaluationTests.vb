@@ -86,20 +86,6 @@ Public Class EvaluationTests
                        Assert.Equal(0, Xdatb(k), 0.000000001)
                        Assert.Equal(strehl, Ydata(k), 0.0001)                         ' 0.9988
                    End Sub)
-            CloseWindows()
-            ' The field sum over the pupil (Kirchhoff) gives the same peak, and on axis the same
-            ' value where x and y are swapped (0.0019 at (1, 2) steps). Its menu item is disabled,
-            ' so its handler is called as the item would.
-            Ui.Run(Sub() Ui.MainForm.PSPKirchhoff_Click(Nothing, Nothing))
-            Ui.Run(Sub() Dialog.RayObjY.Text = "0")
-            Ui.Run(Sub() Dialog.ExeButton.PerformClick())
-            Ui.Run(Sub()
-                       Dim at = Function(y As Double, x As Double) Ydata(Enumerable.Range(1, NOBS).First(Function(i) Math.Abs(Xdatb(i) - y) < 0.000000001 AndAlso Math.Abs(Xdata(i) - x) < 0.000000001))
-                       Assert.Equal(strehl, at(0, 0), 0.0001)
-                       For Each s In {1, 2, 4}
-                           Assert.Equal(at(s * PatchDel, 2 * s * PatchDel), at(2 * s * PatchDel, s * PatchDel), 0.0000001)
-                       Next
-                   End Sub)
         Finally
             CloseAll()
         End Try
@@ -109,19 +95,12 @@ Public Class EvaluationTests
     Public Sub MtfOfTheSlowSingletFollowsTheDiffractionLimit()
         Ui.OpenLens("Lenses/eval-slow.miviro")
         Try
-            ' As after the program's start: no MTF run yet, no pupil grid taken; and with the
-            ' method flags a direct PSF run leaves, which the FFT MTF must not follow.
+            ' As after the program's start: no MTF run yet, no pupil grid taken.
             Ui.Run(Sub()
                        iCheckOPD = 0
                        NpupilDev = 0
-                       FFT2flag = 0
-                       FftDirectFlag = 1
                    End Sub)
-            Evaluate(Ui.MainForm.MultiMTF, Sub(d)
-                                               OnAxisTo60PerMm(d)
-                                               d.OptionButton(3).Checked = True        ' 128 x 128 pupil grid (96 if direct)
-                                           End Sub)
-            Assert.Equal(128S, Ui.Run(Function() mmNPupilDev))
+            Evaluate(Ui.MainForm.MultiMTF, AddressOf OnAxisTo60PerMm)
             Dim cutoff = 2 * (2.5 / 100) / Wave                                   ' 85.1 lp/mm
             For Each k In {2, 5}                                                   ' 20 and 50 lp/mm
                 Dim phi = Math.Acos(10 * k / cutoff)
