@@ -205,8 +205,9 @@ Friend Module Ui
                     queue.Clear()
                 End Sub)
             Settle()
+            ' A box answered is hidden before its ShowDialog returns to the code that raised it: the key is done once no form is modal.
             For i = 1 To 100
-                If Not Run(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal AndAlso f.Visible)) Then Exit For
+                If Not Run(Function() Application.OpenForms.Cast(Of Form)().Any(Function(f) f.Modal)) Then Exit For
                 Threading.Thread.Sleep(100)
             Next
         Next
